@@ -1,0 +1,12 @@
+Imports System.IO
+Imports System.IO.IsolatedStorage
+Public Class IsoStorage
+    ''' <summary>
+    ''' Checks the application store, the one ClsFeedHistory writes to, not the site store.
+    ''' </summary>
+    Public Shared Function fileExist(ByVal File As String)
+        Dim storage As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForApplication
+        If storage.FileExists(File) = True Then Return True Else Return False
+    End Function
+
+End Class

@@ -1,0 +1,4 @@
+Option Strict Off
+Option Explicit On
+Partial Public Class CtrlPageSpecialDetail
+End Class

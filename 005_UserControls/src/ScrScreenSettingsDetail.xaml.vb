@@ -1,0 +1,5 @@
+Imports System.Windows.Threading
+
+Partial Class ScrScreenSettingsDetail
+    
+End Class

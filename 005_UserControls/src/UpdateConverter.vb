@@ -1,0 +1,66 @@
+Imports System.Windows.Data
+Imports System.Windows.Media
+Imports System.Globalization
+
+''' <summary>
+''' Returns the pencil icon for every bound value, including Nothing. There is no Try here, so
+''' an error building the image reaches the binding instead of being swallowed.
+''' </summary>
+<ValueConversion(GetType(String), GetType(System.Windows.Media.Imaging.BitmapImage))> _
+Public Class UpdateConverter
+    Implements IValueConverter
+    Public Function Convert(ByVal value As Object, _
+                            ByVal targetType As Type, _
+                            ByVal parameter As Object, _
+                            ByVal culture As CultureInfo) As Object _
+                            Implements IValueConverter.Convert
+
+        ' value is bound source property.
+
+        Dim url As String = TryCast(value, String)
+
+        ' The path is relative, so Pencil.png must be reachable at Resources/Pencil.png from
+        ' where WPF resolves relative image paths.
+        Dim p5 As System.Windows.Media.Imaging.BitmapImage = TryCast(New System.Windows.Media.Imaging.BitmapImage(New Uri("./Resources/Pencil.png", UriKind.Relative)), System.Windows.Media.Imaging.BitmapImage)
+        Return p5
+    End Function
+
+    Public Function ConvertBack(ByVal value As Object, _
+                ByVal targetType As Type, _
+                ByVal parameter As Object, _
+                ByVal culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
+
+        ' ConvertBack is not implemented for a OneWay binding.
+        Throw New Exception("Cant convert back")
+    End Function
+End Class
+''' <summary>
+''' Gives the same output as UpdateConverter. A change to one icon does not carry over to the
+''' other.
+''' </summary>
+<ValueConversion(GetType(String), GetType(System.Windows.Media.Imaging.BitmapImage))> _
+Public Class UpdateConverter2
+    Implements IValueConverter
+    Public Function Convert(ByVal value As Object, _
+                            ByVal targetType As Type, _
+                            ByVal parameter As Object, _
+                            ByVal culture As CultureInfo) As Object _
+                            Implements IValueConverter.Convert
+
+        ' value is bound source property.
+
+        Dim url As String = TryCast(value, String)
+
+        Dim p5 As System.Windows.Media.Imaging.BitmapImage = TryCast(New System.Windows.Media.Imaging.BitmapImage(New Uri("./Resources/Pencil.png", UriKind.Relative)), System.Windows.Media.Imaging.BitmapImage)
+        Return p5
+    End Function
+
+    Public Function ConvertBack(ByVal value As Object, _
+                ByVal targetType As Type, _
+                ByVal parameter As Object, _
+                ByVal culture As CultureInfo) As Object Implements IValueConverter.ConvertBack
+
+        ' ConvertBack is not implemented for a OneWay binding.
+        Throw New Exception("Cant convert back")
+    End Function
+End Class

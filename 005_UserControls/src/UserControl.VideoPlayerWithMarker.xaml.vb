@@ -1,0 +1,6 @@
+''' <summary>
+''' Name and namespace must match x:Class in the paired XAML.
+''' </summary>
+Public Class VideoPlayerWithMarker
+
+End Class
