@@ -15,7 +15,7 @@ Public Class ClsRssFeed
     ''' sets it.
     ''' </summary>
     Public Function Save()
-        Dim Store As System.IO.IsolatedStorage.IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForApplication
+        Dim Store As System.IO.IsolatedStorage.IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForAssembly
         ' FileMode.Create replaces any existing file, so each save rewrites the whole list.
         Using Stream As New IsolatedStorageFileStream(Me.FileName, FileMode.Create, Store)
 
@@ -100,13 +100,11 @@ Public Class ClsRssFeed
     Sub New(ByVal XmlFileName As String, ByVal source As SourceXML)
         Dim reader As XmlReader
         Dim stream As Stream
-        Dim streamResourceInfo As StreamResourceInfo
         Select Case source
             Case SourceXML.EmbeddedFile 'si c'est un fichier qui est inclus dans le xap
 
-                ' The relative Uri is resolved against the application package.
-                streamResourceInfo = Application.GetResourceStream(New Uri(XmlFileName, UriKind.Relative))
-                stream = streamResourceInfo.Stream
+                ' The name is resolved against the program's own folder.
+                stream = A.GetResourceStream(XmlFileName)
                 reader = XmlReader.Create(stream)
                 Me.CurrentLocation = SourceXML.EmbeddedFile
             Case SourceXML.XMLString 'si c'est une variable string
@@ -124,7 +122,7 @@ Public Class ClsRssFeed
                     Exit Sub
                 End If
 
-                Dim IsoStore As System.IO.IsolatedStorage.IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForApplication
+                Dim IsoStore As System.IO.IsolatedStorage.IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForAssembly
                 ' The whole file is read into a string and the stream is closed before parsing.
                 ' The file is not held open while the reader runs or when Save reopens it.
                 Dim sr As New StreamReader(IsoStore.OpenFile(XmlFileName, FileMode.Open, FileAccess.Read))

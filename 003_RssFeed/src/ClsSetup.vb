@@ -16,7 +16,7 @@ Public Class ClsSetup
     Public CurrentLocation As SourceXML
     'save
     Public Function Save()
-        Using MyStore As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForApplication()
+        Using MyStore As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForAssembly()
             ' FileMode.Create truncates an existing file, so every Save rewrites the whole
             ' document.
             Using MyFileStream As New IsolatedStorageFileStream(FileName, FileMode.Create, MyStore)
@@ -38,9 +38,9 @@ Public Class ClsSetup
                     ' of the saved output.
                     xmlOut.WriteStartElement("items") 'Items Element
 
-                    'Write the Setup element, once for each item
+                    'Write the item element the loader reads, once for each item
                     For xi As Integer = 0 To ColSetup.Count - 1
-                        xmlOut.WriteStartElement("Setup")
+                        xmlOut.WriteStartElement("item")
                         ' Boolean and Long properties are converted to text implicitly, with
                         ' Booleans written as True or False. The loader converts these back the
                         ' same implicit way.
@@ -92,8 +92,7 @@ Public Class ClsSetup
         Dim rd As XmlReader
         Select Case source
             Case RssFeed.SourceXML.EmbeddedFile
-                Dim strrl = Application.GetResourceStream(New Uri(XmlFileName, UriKind.Relative))
-                Dim s = strrl.Stream
+                Dim s = A.GetResourceStream(XmlFileName)
                 rd = Xml.XmlReader.Create(s)
                 CurrentLocation = SourceXML.EmbeddedFile
             Case RssFeed.SourceXML.XMLString
@@ -106,7 +105,7 @@ Public Class ClsSetup
                 ' CurrentLocation keeps its default value in that case.
                 FileName = XmlFileName
                 If IsoStorage.fileExist(XmlFileName) = False Then Exit Sub
-                Dim st As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForApplication()
+                Dim st As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForAssembly()
                 ' The file is read fully and closed before parsing, so it is not held open while
                 ' the XML is processed.
                 Dim file = New System.IO.StreamReader(st.OpenFile(XmlFileName, FileMode.Open, FileAccess.Read))

@@ -11,7 +11,7 @@ Public Class ClsStateItems
     Public CurrentLocation As SourceXML
     'save
     Public Function Save()
-        Using MyStore As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForApplication()
+        Using MyStore As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForAssembly()
             ' FileMode.Create truncates an existing file, so every Save rewrites the whole list.
             Using MyFileStream As New IsolatedStorageFileStream(FileName, FileMode.Create, MyStore)
                 'Using extra settings to have a nice indented "human readable XML" layout
@@ -60,8 +60,7 @@ Public Class ClsStateItems
         Dim rd As XmlReader
         Select Case source
             Case RssFeed.SourceXML.EmbeddedFile
-                Dim strrl = Application.GetResourceStream(New Uri(XmlFileName, UriKind.Relative))
-                Dim s = strrl.Stream
+                Dim s = A.GetResourceStream(XmlFileName)
                 rd = Xml.XmlReader.Create(s)
                 CurrentLocation = SourceXML.EmbeddedFile
             Case RssFeed.SourceXML.XMLString
@@ -73,7 +72,7 @@ Public Class ClsStateItems
                 ' FileName is set before the existence check, so a missing file still gives an
                 ' empty list that Save can create under that name.
                 If IsoStorage.fileExist(XmlFileName) = False Then Exit Sub
-                Dim st As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForApplication()
+                Dim st As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForAssembly()
                 ' The file is read fully and closed before parsing, so it is not held open while
                 ' the XML is processed.
                 Dim file = New System.IO.StreamReader(st.OpenFile(XmlFileName, FileMode.Open, FileAccess.Read))

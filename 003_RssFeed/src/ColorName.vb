@@ -204,7 +204,7 @@ Public Class ColorName
     ''' Only names are recognised. A hex code such as "#FF0000", an empty string or a misspelt name
     ''' all fall to Case Else and give opaque black. A null argument throws at ToUpper.
     ''' </summary>
-    Public Shared Function GetColorFromString(ByVal NameColor As String) As System.Windows.Media.Color
+    Public Shared Function GetColorFromString(ByVal NameColor As String) As Color
         Dim hexaColor As String = ""
 
         ' The labels are literal strings, not the Shared fields above. Reassigning a field
@@ -512,9 +512,9 @@ Public Class ColorName
     ''' full opacity. Example: "#80FF8000" gives A=128, R=255, G=128, B=0, while "FF8000" gives
     ''' A=255 with the same RGB.
     ''' </summary>
-    Public Shared Function GetColorFromHexa(ByVal hexaColor As String) As System.Windows.Media.Color
+    Public Shared Function GetColorFromHexa(ByVal hexaColor As String) As Color
         Dim A As Byte
-        Dim resultColor As New System.Windows.Media.Color
+        Dim resultColor As New Color
         Dim start As Byte = 0
 
         ' Replace drops every "#", not only a leading one, so "#FF#0000" is read as "FF0000". A

@@ -34,6 +34,10 @@ Module A
         If UCase(txt) = "1" Or txt = "-1" Then Return True
         Return False
     End Function
+    ' A file packaged with the program (in Silverlight, one in the xap) is one beside it.
+    Function GetResourceStream(ByVal FileName As String) As IO.Stream
+        Return IO.File.OpenRead(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, FileName))
+    End Function
     Function ConvertUf8(txt As String) As String
         ' The longer sequence is replaced first, or its shorter prefix would match inside it and
         ' leave a stray character.

@@ -2,10 +2,10 @@ Imports System.IO
 Imports System.IO.IsolatedStorage
 Public Class IsoStorage
     ''' <summary>
-    ''' Checks the application store, the one ClsFeedHistory writes to, not the site store.
+    ''' Checks the user store of this assembly, the one ClsFeedHistory writes to, not the site store.
     ''' </summary>
     Public Shared Function fileExist(ByVal File As String)
-        Dim storage As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForApplication
+        Dim storage As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForAssembly
         If storage.FileExists(File) = True Then Return True Else Return False
     End Function
 

@@ -1,5 +1,3 @@
-Imports System.Windows
-Imports System.Windows.Media
 
 ''' <summary>
 ''' One feed item as shown in the reader. It holds the raw item fields and display options parsed
@@ -267,8 +265,8 @@ Public Class RssFeedItem
             ' and in the same order. StringBuilder.Replace is case-sensitive.
             Dim decodeList As String() = New String() {"&nbsp;", "&amp;", "&quot;", "&lt;", _
                "&gt;", "&reg;", "&copy;", "&bull;", "&trade;", "&#39;"}
-            Dim decodeString As String() = New String() {" ", "&", """", "<", ">", "Â®", _
-                "Â©", "â€¢", "â„¢", "'"}
+            Dim decodeString As String() = New String() {" ", "&", """", "<", ">", "®", _
+                "©", "•", "™", "'"}
             ' "&amp;" is replaced before "&lt;" and "&gt;", so "&amp;lt;" ends up as "<" and can
             ' then be removed as part of a tag.
             For a = 0 To decodeList.Length - 1
@@ -339,7 +337,7 @@ Public Class RssFeedItem
     Private _ColorAutor As SolidColorBrush
     Private _ColorDescription As SolidColorBrush
     Private _TargetLink As String
-    Private _FontBold As System.Windows.FontWeight
+    Private _FontBold As FontWeight
     Private _Index As Integer
     Private _ImageStretch As Stretch = Stretch.None
     ''' <summary>
@@ -694,11 +692,11 @@ Public Class RssFeedItem
         End Set
     End Property
 
-    Public Property FontBold() As System.Windows.FontWeight
+    Public Property FontBold() As FontWeight
         Get
             Return _FontBold
         End Get
-        Set(ByVal value As System.Windows.FontWeight)
+        Set(ByVal value As FontWeight)
             _FontBold = value
         End Set
     End Property
@@ -828,13 +826,15 @@ Public Class RssFeedItem
     End Property
 
     ''' <summary>
-    ''' Cuts long text to about 200 characters, ending at the first space found from position 200
-    ''' onward, then appends "...". For example, with 250 characters and a space at position 205, it
-    ''' keeps 205 characters and adds "...". With no such space it keeps exactly 200. No return type
-    ''' is declared, so the result is typed Object.
+    ''' Cuts long text to about options.RssMaxDescription characters, ending at the first space
+    ''' found from that position onward, then appends "...". For example, with a limit of 200, 250
+    ''' characters and a space at position 205, it keeps 205 characters and adds "...". With no such
+    ''' space it keeps exactly the limit; a limit of 0 gives "". No return type is declared, so the
+    ''' result is typed Object.
     ''' </summary>
     Function getFirstPart(ByVal txt As String)
-        Dim NCH As Integer = 200
+        Dim NCH As Integer = options.RssMaxDescription
+        If NCH = 0 Then Return ""
         ' The length checked is that of _Description2, not txt, so this is correct only while the
         ' caller passes _Description2 itself.
         If Len(_Description2) > NCH Then

@@ -4,7 +4,7 @@ Imports System.Xml
 
 ''' <summary>
 ''' Remembers which feed items were already seen and keeps their identifiers as XML in the
-''' application's isolated storage.
+''' user's isolated storage.
 ''' </summary>
 Public Class ClsFeedHistory
     Public FileName As String
@@ -15,7 +15,7 @@ Public Class ClsFeedHistory
     ''' loading constructor looks for.
     ''' </summary>
     Public Function Save()
-        Dim storage As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForApplication
+        Dim storage As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForAssembly
         Dim stream As New IsolatedStorageFileStream(FileName, FileMode.Create, storage)
         Using stream
             Dim settings As New XmlWriterSettings()
@@ -47,8 +47,7 @@ Public Class ClsFeedHistory
 
         Select Case source
             Case SourceXML.EmbeddedFile
-                Dim info As System.Windows.Resources.StreamResourceInfo = System.Windows.Application.GetResourceStream(New Uri(XmlFileName, UriKind.Relative))
-                Dim stream As System.IO.Stream = info.Stream
+                Dim stream As System.IO.Stream = A.GetResourceStream(XmlFileName)
                 r = XmlReader.Create(stream)
                 Me.CurrentLocation = SourceXML.EmbeddedFile
 
@@ -62,7 +61,7 @@ Public Class ClsFeedHistory
                 ' A missing history file leaves the list empty but FileName set, so a later Save
                 ' creates the file.
                 If IsoStorage.fileExist(XmlFileName) = False Then Exit Sub
-                Dim storage As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForApplication
+                Dim storage As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForAssembly
                 ' The file is read whole and closed before parsing, so it is not held open while
                 ' the XML is read.
                 Dim reader As New StreamReader(storage.OpenFile(XmlFileName, FileMode.Open, FileAccess.Read))
@@ -82,7 +81,7 @@ Public Class ClsFeedHistory
                         str = r.Name
                         If str = "FeedHistory" Then
                             fOb = New FeedHistoryItem
-                            fOb.Index = 1
+                            fOb.Index = i
                             i += 1
                         End If
                     ' Text goes by the name of the last element opened, so Guid text lands on the
