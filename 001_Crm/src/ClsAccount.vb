@@ -627,7 +627,7 @@ Public Class ClsAccount
             GetDefaulValues()
             AddNew()
         Else
-            Fetch(New System.Guid(CStr(DvwAccount(0).Item("AccountId"))))
+            Fetch(New System.Guid(DvwAccount(0).Item("AccountId").ToString))
         End If
     End Function
     '=========================================================================================

@@ -584,7 +584,7 @@ Public Class ClsBrowsers
             AddNew()
             Return False
         Else
-            Me.Fetch(New Guid(CStr(DvwBrowsers(0).Item("BrowserID"))))
+            Me.Fetch(New Guid(DvwBrowsers(0).Item("BrowserID").ToString))
         End If
     End Function
 

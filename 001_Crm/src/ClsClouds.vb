@@ -1195,7 +1195,7 @@ Public Class ClsClouds
             GetDefaulValues()
             AddNew()
         Else
-            Fetch(New Guid(CStr(DvwClouds.Item(0)("CloudID"))))
+            Fetch(New Guid(DvwClouds.Item(0)("CloudID").ToString))
         End If
 
     End Function

@@ -624,7 +624,7 @@ Public Class ClsConnections
             GetDefaulValues()
             AddNew() 'one row for connections
         Else
-            Fetch(New Guid(CStr(DvwConnections(0)("ConnectionID"))))
+            Fetch(New Guid(DvwConnections(0)("ConnectionID").ToString))
         End If
     End Function
 

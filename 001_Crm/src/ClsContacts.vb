@@ -678,7 +678,7 @@ Public Class ClsContacts
 			GetDefaulValues()
 			AddNew()
 		Else
-			Fetch(New Guid(CStr(DvwContacts(0).Item("ContactID"))))
+			Fetch(New Guid(DvwContacts(0).Item("ContactID").ToString))
 		End If
 	End Function
 	Public Sub GetDefaulValues()

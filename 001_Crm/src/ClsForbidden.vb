@@ -513,7 +513,7 @@ Public Class ClsForbidden
             Me.GetDefaulValues()
             Me.AddNew()
         Else
-            Me.Fetch(New Guid(CStr(Me.DvwForbidden.Item(0).Item("ForBiddenID"))))
+            Me.Fetch(New Guid(Me.DvwForbidden.Item(0).Item("ForBiddenID").ToString))
         End If
     End Function
     Public Sub GetDefaulValues()

@@ -516,7 +516,7 @@ Public Class ClsForbiddenWords
             GetDefaulValues()
             AddNew()
         Else
-            Fetch(New Guid(CStr(DvwForbiddenWords.Item(0)("ForbiddenWordID"))))
+            Fetch(New Guid(DvwForbiddenWords.Item(0)("ForbiddenWordID").ToString))
         End If
 
     End Function

@@ -431,7 +431,7 @@ Public Class ClsGroupToClouds
             AddNew()
         Else
             ' The column value goes through its string form to build the Guid passed to Fetch.
-            Fetch(New System.Guid(CStr(DvwGroupToClouds(0)("CloudToGroupID"))))
+            Fetch(New System.Guid(DvwGroupToClouds(0)("CloudToGroupID").ToString))
         End If
     End Function
     

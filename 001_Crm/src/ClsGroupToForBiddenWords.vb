@@ -529,7 +529,7 @@ Public Class ClsGroupToForBiddenWords
             AddNew()
         Else
             ' Row 0 follows the view's current order, not any key order.
-            Fetch(New Guid(CStr(DvwGroupToForBiddenWords(0)("GroupToForBiddenWordsID"))))
+            Fetch(New Guid(DvwGroupToForBiddenWords(0)("GroupToForBiddenWordsID").ToString))
         End If
     End Function
 

@@ -516,7 +516,7 @@ Public Class ClsGroupToForbidden
         Else
             ' Reads from the cached list, which may be stale until ResetList or
             ' GetListGroupToForbidden reloads it.
-            Fetch(New Guid(CStr(DvwGroupToForbidden(0).Item("ForbiddenToGroupID"))))
+            Fetch(New Guid(DvwGroupToForbidden(0).Item("ForbiddenToGroupID").ToString))
         End If
     End Function
 

@@ -440,7 +440,7 @@ Public Class ClsGroupToMap
             GetDefaulValues()
             AddNew()
         Else
-            Fetch(New Guid(CStr(DvwGroupToMap(0).Item("MapToGroupID"))))
+            Fetch(New Guid(DvwGroupToMap(0).Item("MapToGroupID").ToString))
         End If
     End Function
     '

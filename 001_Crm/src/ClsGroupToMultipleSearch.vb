@@ -460,8 +460,8 @@ Public Class ClsGroupToMultipleSearch
             GetDefaulValues()
             AddNew()
         Else
-            ' The key is read through CStr and parsed back into a Guid before the row is fetched.
-            Fetch(New System.Guid(CStr(DvwGroupToMultipleSearch(0)("MultipleSearchToGroupID"))))
+            ' The key is read through its text form and parsed back into a Guid before the row is fetched.
+            Fetch(New System.Guid(DvwGroupToMultipleSearch(0)("MultipleSearchToGroupID").ToString))
         End If
 
     End Function

@@ -295,7 +295,7 @@ Public Class ClsGroupToProgram
             GetDefaulValues()
             AddNew()
         Else
-            Fetch(New Guid(CStr(DvwGroupToProgram.Item(0).Item("FavoriteToGroupID"))))
+            Fetch(New Guid(DvwGroupToProgram.Item(0).Item("FavoriteToGroupID").ToString))
         End If
     End Function
 

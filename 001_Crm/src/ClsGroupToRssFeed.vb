@@ -490,7 +490,7 @@ vbTab & vbTab & "RssFeedToGroupID = ?"
             AddNew()
 
         Else
-            Fetch(New Guid(CType(Me.DvwGroupToRssFeed(0)("RssFeedToGroupID"), String)))
+            Fetch(New Guid(Me.DvwGroupToRssFeed(0)("RssFeedToGroupID").ToString))
 
         End If
     End Function

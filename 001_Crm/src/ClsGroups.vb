@@ -607,7 +607,7 @@ vbTab & vbTab & "GroupID = ?"
             GetDefaulValues()
             AddNew()
         Else
-            Fetch(New Guid(CStr(DvwGroups(0).Item("GroupID"))))
+            Fetch(New Guid(DvwGroups(0).Item("GroupID").ToString))
         End If
     End Function
 

@@ -617,7 +617,7 @@ Public Class ClsMap
 			GetDefaulValues()
 			AddNew()
 		Else
-			Fetch(New Guid(CStr(DvwMap(0)("MapID"))))
+			Fetch(New Guid(DvwMap(0)("MapID").ToString))
 		End If
 	End Function
 	Public Sub GetDefaulValues()

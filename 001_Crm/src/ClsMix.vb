@@ -354,7 +354,7 @@ If DvwMix.Count = 0 Then
 	GetDefaulValues()
 	AddNew()
 Else
-	Fetch(New Guid(CStr(DvwMix.Item(0).Item("MixID"))))
+	Fetch(New Guid(DvwMix.Item(0).Item("MixID").ToString))
 End If
 End Function
 Sub GetDefaulValues()

@@ -729,7 +729,7 @@ Public Class ClsMultipleLink
             GetDefaulValues()
             AddNew()
         Else
-            Fetch(New Guid(CStr(DvwMultipleLink(0)("MutipleLinkID"))))
+            Fetch(New Guid(DvwMultipleLink(0)("MutipleLinkID").ToString))
         End If
     End Function
 #End Region

@@ -538,7 +538,7 @@ Public Function FetchFirst() As Boolean
         GetDefaulValues()
         AddNew()
     Else
-        Fetch(New Guid(CStr(DvwMultipleLink_To_Link(0)("MultipleToLinkID"))))
+        Fetch(New Guid(DvwMultipleLink_To_Link(0)("MultipleToLinkID").ToString))
     End If
 End Function
 Public Sub GetDefaulValues()

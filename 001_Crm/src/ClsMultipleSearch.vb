@@ -691,7 +691,7 @@ Public Class ClsMultipleSearch
             Call GetDefaulValues()
             Call AddNew()
         Else
-            Call Fetch(New Guid(CStr(DvwMultipleSearch(0).Item("MultipeSearchID"))))
+            Call Fetch(New Guid(DvwMultipleSearch(0).Item("MultipeSearchID").ToString))
         End If
 
     End Function

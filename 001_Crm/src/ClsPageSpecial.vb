@@ -642,7 +642,7 @@ Public Class ClsPageSpecial
             GetDefaulValues()
             AddNew()
         Else
-            Fetch(New Guid(CStr(DvwPageSpecial(0)("PageSpecialID"))))
+            Fetch(New Guid(DvwPageSpecial(0)("PageSpecialID").ToString))
         End If
     End Function
 

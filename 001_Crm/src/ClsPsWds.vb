@@ -602,7 +602,7 @@ Public Class ClsPsWds
             GetDefaulValues()
             AddNew()
         Else
-            Fetch(New System.Guid(CStr(DvwPsWds(0).Item("PsWdID"))))
+            Fetch(New System.Guid(DvwPsWds(0).Item("PsWdID").ToString))
         End If
     End Function
     Sub GetDefaulValues()

@@ -1193,7 +1193,7 @@ Public Class ClsRssFeed
             AddNew()
         Else
 
-            Fetch(New System.Guid(CStr(DvwRssFeed.Item(0).Item("RssFeedID"))))
+            Fetch(New System.Guid(DvwRssFeed.Item(0).Item("RssFeedID").ToString))
 
         End If
 

@@ -815,8 +815,8 @@ Public Class ClsSearch
             GetDefaulValues()
             AddNew()
         Else
-            ' The key is read through CStr, so the column value must convert to a Guid string.
-            Fetch(New Guid(CStr(DvwSearch(0).Item("SearchID"))))
+            ' The key is read through ToString, so the column value must give a Guid string.
+            Fetch(New Guid(DvwSearch(0).Item("SearchID").ToString))
         End If
     End Function
 

@@ -941,7 +941,7 @@ Public Class ClsSearchRobots
             GetDefaulValues()
             AddNew()
         Else
-            Fetch(New Guid(CStr(DvwSearchRobots(0)("SearchRobotsID"))))
+            Fetch(New Guid(DvwSearchRobots(0)("SearchRobotsID").ToString))
         End If
 
     End Function

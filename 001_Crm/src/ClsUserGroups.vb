@@ -647,7 +647,7 @@ Public Class ClsUserGroups
         Else
             ' The id column is converted through its text form because the Guid constructor takes
             ' a string.
-            Fetch(New Guid(CStr(DvwUserGroups.Item(0)("UserGroupID"))))
+            Fetch(New Guid(DvwUserGroups.Item(0)("UserGroupID").ToString))
         End If
     End Function
 

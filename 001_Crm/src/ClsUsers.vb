@@ -1600,7 +1600,7 @@ Public Class ClsUsers
             AddNew()
         Else
             ' The UserID cell is converted to text and then parsed back into a Guid.
-            Me.Fetch(New Guid(CStr(DvwUsers(0)("UserID"))))
+            Me.Fetch(New Guid(DvwUsers(0)("UserID").ToString))
         End If
 
     End Function

@@ -959,7 +959,7 @@ Public Class ClsWindowsProgram
             GetDefaulValues()
             AddNew()
         Else
-            Fetch(New Guid(CStr(DvwWindowsProgram(0)("WindowProgramID"))))
+            Fetch(New Guid(DvwWindowsProgram(0)("WindowProgramID").ToString))
         End If
     End Function
     Public Sub GetDefaulValues()

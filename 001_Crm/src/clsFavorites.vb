@@ -1404,7 +1404,7 @@ Public Class ClsFavorites
             GetDefaulValues()
             AddNew()
         Else
-            Fetch(New Guid(CStr(DvwFavorites(0)("FavoriteID"))))
+            Fetch(New Guid(DvwFavorites(0)("FavoriteID").ToString))
         End If
 
     End Function

@@ -498,7 +498,7 @@ Public Class ClsGroupToMultipleLink
             GetDefaulValues()
             AddNew()
         Else
-            Fetch(New Guid(CType(DvwGroupToMultipleLink(0)("MultipleLinkToGroupID"), String)))
+            Fetch(New Guid(DvwGroupToMultipleLink(0)("MultipleLinkToGroupID").ToString))
         End If
 
     End Function

@@ -455,7 +455,7 @@ Public Class ClsGroupToSearchRobots
             Call GetDefaulValues()
             AddNew()
         Else
-            Fetch(New System.Guid(CStr(DvwGroupToSearchRobots(0)("SearchRobotToGroupID"))))
+            Fetch(New System.Guid(DvwGroupToSearchRobots(0)("SearchRobotToGroupID").ToString))
         End If
     End Function
     Public Sub GetDefaulValues()
