@@ -270,4 +270,23 @@ Public Class DataJobsTests
         Assert.True(c.DeleteAll())
         Assert.False(c.HasItems())
     End Sub
+
+    <Fact>
+    Public Sub MixedList()
+        TestDatabase.Create()
+        Dim g As New ClsGroups : g.GroupName = "Daily" : Assert.True(g.AddNew())
+        Dim f As New ClsFavorites : f.Name = "Paper" : f.Description = "news" : f.GroupID = g.GroupID : Assert.True(f.AddNew())
+        Dim w As New ClsWindowsProgram : w.Name = "Pad" : w.GroupID = g.GroupID : Assert.True(w.AddNew())
+        Dim m As New ClsMix
+        Assert.Equal(2, m.GetListMix().Count)
+        Assert.Equal(8, m.GetMixType(w.WindowProgramID))
+        m.fetchMix(f.FavoriteID)
+        Assert.Equal("news", m.Description)
+        Assert.Equal("Daily", m.GetGroupName()(0)("GroupName"))
+        w.Name = "Notepad" : Assert.True(w.Update())
+        Assert.Equal(w.WindowProgramID, m.GetListMix("Name = 'NOTEPAD'")(0)("MixID"))
+        Assert.True(f.Delete())
+        m.ResetList() : m.FetchFirst()
+        Assert.Equal("Notepad", m.Name)
+    End Sub
 End Class

@@ -8,9 +8,9 @@ Imports Crm
 ' Makes a fresh database file from 001_Crm's Schema.sql (its text run once against a new file, as the
 ' README says) and points ClsGlobal at it, the way the program names its Jet file (*.Alb).
 Public Module TestDatabase
-    Public Function Create() As String
+    Public Function Create(Optional ByVal extension As String = ".Alb") As String
         ClsGlobal.CloseConnection()
-        Dim file As String = Path.Combine(Path.GetTempPath(), "crm-" & Guid.NewGuid().ToString("N") & ".Alb")
+        Dim file As String = Path.Combine(Path.GetTempPath(), "crm-" & Guid.NewGuid().ToString("N") & extension)
         Using connection As New SqliteConnection("Data Source=" & file)
             connection.Open()
             Using command As SqliteCommand = connection.CreateCommand()
