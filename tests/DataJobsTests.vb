@@ -157,6 +157,7 @@ Public Class DataJobsTests
         Assert.Equal(2, ml.GetListMultipleLink().Count)
         Assert.True(ml.Fetch(b.MutipleLinkID))
         Assert.True(ml.ExistsName("evening"))
+        Assert.Empty(ml.GrGroupName(True))
         ml.Name = "Night" : ml.OneTabItems = 4 : Assert.True(ml.Update())
         Dim l1 As New ClsMultipleLink_To_Link : l1.MultipleLinkID = a.MutipleLinkID : l1.ReferenceID = f.FavoriteID : l1.TypeLinkId = 1 : Assert.True(l1.AddNew())
         Dim l2 As New ClsMultipleLink_To_Link : l2.MultipleLinkID = a.MutipleLinkID : l2.ReferenceID = m.MapID : l2.TypeLinkId = 4 : Assert.True(l2.AddNew())
@@ -288,5 +289,17 @@ Public Class DataJobsTests
         Assert.True(f.Delete())
         m.ResetList() : m.FetchFirst()
         Assert.Equal("Notepad", m.Name)
+    End Sub
+
+    <Fact>
+    Public Sub ScreenSettingsTable()
+        TestDatabase.Create()
+        options.setCon(ClsGlobal.GetConnectionString()) : options.init()
+        Assert.True(options.PreOpen)
+        options.PreOpen = False : options.Version = 3 : options.StartPage = "http://start.example"
+        options.init()
+        Assert.False(options.PreOpen)
+        Assert.Equal(3, options.Version)
+        Assert.Equal("http://start.example", options.StartPage)
     End Sub
 End Class

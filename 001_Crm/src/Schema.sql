@@ -4,7 +4,8 @@
 -- Types as the stand-in reads them back: GUID -> System.Guid (kept as lower-case text), BIT -> Boolean
 -- (0/1), INT -> Integer, DATETIME -> Date, DOUBLE -> Double. Text is COLLATE NOCASE: Jet compares text
 -- without regard to case. The INTEGER PRIMARY KEY AUTOINCREMENT columns are the autonumbers that the
--- classes leave out of their Insert and read back with Max().
+-- classes leave out of their Insert and read back with Max(). Contacts.Hidden and MultipleLink.Hidden are
+-- only read (GrGroupName/GetGroupName with NoHidden), so they keep their default.
 CREATE TABLE Account (
     AccountId GUID PRIMARY KEY DEFAULT (lower(hex(randomblob(4)) || '-' || hex(randomblob(2)) || '-' || hex(randomblob(2)) || '-' || hex(randomblob(2)) || '-' || hex(randomblob(6)))),
     AccountName TEXT COLLATE NOCASE,
@@ -86,7 +87,8 @@ CREATE TABLE Contacts (
     GuidReceiver GUID,
     Sequence INT,
     ExcludeCloudWebsite BIT DEFAULT 0,
-    ImageBlock TEXT COLLATE NOCASE
+    ImageBlock TEXT COLLATE NOCASE,
+    Hidden BIT DEFAULT 0
 );
 CREATE TABLE ContactView (
     Number INT PRIMARY KEY,
@@ -257,7 +259,8 @@ CREATE TABLE MultipleLink (
     OneTabItems INT,
     FitOnePage BIT DEFAULT 0,
     LinksSameTab BIT DEFAULT 0,
-    ImageBlock TEXT COLLATE NOCASE
+    ImageBlock TEXT COLLATE NOCASE,
+    Hidden BIT DEFAULT 0
 );
 CREATE TABLE MultipleLink_To_Link (
     MultipleToLinkID GUID PRIMARY KEY,
