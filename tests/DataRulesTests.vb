@@ -22,8 +22,7 @@ Public Class DataRulesTests
         Try
             user.Administrator = False : user.UserID = me1 : user.UserGroupID = userGroup
             Dim f As New ClsFavorites
-            Dim names As DataView = f.GetListFavorites()
-            names.Sort = "Name"
+            Dim names As DataView = f.GetListFavorites("Url Is Null Order By Name")
             Assert.Equal(New Object() {"Own", "Shared"}, New Object() {names(0)("Name"), names(1)("Name")})
             Assert.Equal(2, New ClsMix().GetListMix().Count)
             ' Everything except what the group names, and except others' private items.

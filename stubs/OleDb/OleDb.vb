@@ -3,6 +3,7 @@
 ' Mono.Data.Sqlite. Only the members the code calls. A connection string names the SQLite file by its
 ' "Data Source=" (the Jet string ClsGlobal builds) or is the file path itself; the file must exist
 ' (it is made from 001_Crm/src/Schema.sql). Parameters bind by position, for "@name" and "?" alike.
+' Jet SQL that SQLite does not take is rewritten: Delete * From, Select Top N, {guid {...}} and = -1.
 ' Guids are stored as lower-case text (BinaryGUID=False), so quoted Guid text compares as it does in Jet;
 ' text columns are declared COLLATE NOCASE in the schema, as Jet compares text without regard to case.
 ' The source is compiled into each project that names OleDb types (see NOTES.md).
