@@ -30,4 +30,34 @@ Public Class CommonFunctions
         If text.StartsWith("tel:", StringComparison.OrdinalIgnoreCase) Then Return DetailTypePhone
         Return DetailTypeWebsite
     End Function
+
+    ''' <summary>
+    ''' A folder path that ends with a backslash, so a file name can be joined straight onto it.
+    ''' </summary>
+    Public Shared Function plusbar(ByVal path As String) As String
+        If path = "" OrElse path.EndsWith("\") OrElse path.EndsWith("/") Then Return path
+        Return path & "\"
+    End Function
+
+    ''' <summary>
+    ''' A web address that ends with a slash, so a page name can be joined straight onto it.
+    ''' </summary>
+    Public Shared Function plusbarWeb(ByVal url As String) As String
+        If url = "" OrElse url.EndsWith("/") Then Return url
+        Return url & "/"
+    End Function
+
+    ''' <summary>
+    ''' The time now in GMT as an RSS date, e.g. "Mon, 15 Jun 2009 20:45:30 GMT".
+    ''' </summary>
+    Public Shared Function getGTMDateTime() As String
+        Return Date.UtcNow.ToString("r", Globalization.CultureInfo.InvariantCulture)
+    End Function
+
+    ''' <summary>
+    ''' Opens the address in the system's browser (or the program the system gives it).
+    ''' </summary>
+    Public Shared Sub NavigateTo(ByVal url As String)
+        Process.Start(New ProcessStartInfo(url) With {.UseShellExecute = True})
+    End Sub
 End Class
