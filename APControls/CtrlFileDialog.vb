@@ -19,6 +19,14 @@ Public Class CtrlFileDialog
         panel.Children.Add(BtnBrowse)
         panel.Children.Add(TxtPath)
         Content = panel
+        Focusable = True
+        IsTabStop = False
+    End Sub
+
+    ''' <summary>Focus given to the box goes on to its text.</summary>
+    Protected Overrides Sub OnGotKeyboardFocus(ByVal e As System.Windows.Input.KeyboardFocusChangedEventArgs)
+        MyBase.OnGotKeyboardFocus(e)
+        If e.NewFocus Is Me Then TxtPath.Focus()
     End Sub
 
     Public Property Text As String
@@ -47,10 +55,6 @@ Public Class CtrlFileDialog
             TxtPath.MaxLength = value
         End Set
     End Property
-
-    Public Shadows Function Focus() As Boolean
-        Return TxtPath.Focus()
-    End Function
 
     Private Sub BtnBrowse_Click(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles BtnBrowse.Click
         If IsDirectory Then

@@ -24,6 +24,14 @@ Public Class SearchAlfabet
         panel.Children.Add(BtnAlfabet)
         panel.Children.Add(TxtSearch)
         Content = panel
+        Focusable = True
+        IsTabStop = False
+    End Sub
+
+    ''' <summary>Focus given to the box goes on to its text.</summary>
+    Protected Overrides Sub OnGotKeyboardFocus(ByVal e As KeyboardFocusChangedEventArgs)
+        MyBase.OnGotKeyboardFocus(e)
+        If e.NewFocus Is Me Then TxtSearch.Focus()
     End Sub
 
     Public Sub setFocusText()
