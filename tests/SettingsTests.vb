@@ -30,6 +30,41 @@ Public Class SettingsTests
         Assert.Equal("anna", options.LastUserName)
     End Sub
 
+    ' As the program's start: the registry names the database, whose row ID = 1 holds the table settings.
+    Private Shared Sub StartWithFreshDatabase()
+        options.init()
+        options.ConnectionDatabase = TestDatabase.Create()
+        options.setCon(Crm.ClsGlobal.ConnectionDatabase())
+        options.init()
+    End Sub
+
+    <Fact>
+    Public Sub TableSettingsComeFromTheNamedDatabaseAndMissingOnesGiveDefaults()
+        StartWithFreshDatabase()
+        options.WelcomeMessage = "hello"
+        options.HistoryKeep = False
+        options.ViewContacts = 5
+        options.init()
+        Assert.Equal("hello", options.WelcomeMessage)
+        Assert.False(options.HistoryKeep)
+
+        StartWithFreshDatabase()
+        Assert.Equal("", options.WelcomeMessage)
+        Assert.True(options.HistoryKeep)
+        Assert.Equal(0L, options.ViewContacts)
+    End Sub
+
+    <Fact>
+    Public Sub SpeakSpeaksOnlyWhenSoundIsOn()
+        StartWithFreshDatabase()
+        Dim spoken As IEnumerable(Of String) = GetType(speaker).GetField("foo", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing).Spoken
+        speaker.Speak("sound off")
+        options.Sound = True
+        speaker.Speak("sound on")
+        Assert.DoesNotContain("sound off", spoken)
+        Assert.Contains("sound on", spoken)
+    End Sub
+
     <Fact>
     Public Sub SettingUserIdRecordsLastUser()
         options.init()

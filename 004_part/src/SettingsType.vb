@@ -42,6 +42,7 @@ Public Class SettingParameter
                         ' so the default applies.
                         _Value = ClsRegistry.RegValue(RegistryHive.CurrentUser, Root, Name)
                     Case SettingsType.Table
+                        _Value = ""
                         Dim Count As Integer
                         Dim cmd As New System.Data.OleDb.OleDbCommand
                         Dim acon As New System.Data.OleDb.OleDbConnection
