@@ -580,7 +580,7 @@ Public Class ClsFavorites
                 " ?, " & _
                 " ?, " & _
                 " ?, " & _
-                " ?)"
+                " ?, ?)"
         End If
 
         ' Same positional rule as in Update: the Add order must follow the column list of the
