@@ -330,23 +330,34 @@ Public Class DataJobs2Tests
         Assert.False(q.HasItems())
     End Sub
 
+    ' The saved connections live in their own database, the one options.ConnectionDatabase names, as
+    ' Connection.SelectConnection opens it.
     <Fact>
     Public Sub SavedConnections()
-        TestDatabase.Create()
-        Dim a As New ClsConnections : a.Name = "Local" : a.AccesDatabase = "/tmp/a.Alb" : Assert.True(a.AddNew())
-        Dim b As New ClsConnections : b.Name = "Server" : b.ConnectionString = "Data Source=/tmp/b.db" : b.DefaultValue = True : Assert.True(b.AddNew())
-        Dim c As New ClsConnections
-        Assert.Equal(2, c.GetListConnections().Count)
-        Assert.Equal(b.ConnectionID, c.GetDefaultID())
-        Assert.True(c.Fetch(a.ConnectionID))
-        c.Encryption = "x" : c.DefaultValue = True : Assert.True(c.Update())
-        Assert.Equal(a.ConnectionID, c.GetDefaultID())
-        Assert.True(c.PutDefaultOff())
-        Assert.Equal(Guid.Empty, c.GetDefaultID())
-        Assert.True(c.Delete())
-        c.ResetList() : c.FetchFirst()
-        Assert.Equal("Server", c.Name)
-        Assert.True(c.DeleteAll())
-        Assert.False(c.HasItems())
+        Dim before As String = options.ConnectionDatabase
+        Try
+            options.ConnectionDatabase = TestDatabase.Create()
+            Dim main As String = TestDatabase.Create()
+            Dim db As String = ClsGlobal.buidconnectionStringAccess(options.ConnectionDatabase)
+            Dim a As New ClsConnections : a.ConnectionStringDatabase = db : a.Name = "Local" : a.AccesDatabase = main : Assert.True(a.AddNew())
+            Dim b As New ClsConnections : b.ConnectionStringDatabase = db : b.Name = "Server" : b.ConnectionString = "Data Source=/tmp/b.db" : b.DefaultValue = True : Assert.True(b.AddNew())
+            Dim c As New ClsConnections : c.ConnectionStringDatabase = db
+            Assert.Equal(b.ConnectionID, c.GetListConnections("Name like '%serv%'")(0)("ConnectionID"))
+            Assert.Equal(0, ClsGlobal.Query("Select * From Connections").Count)
+            Assert.Equal(b.ConnectionID, c.GetDefaultID())
+            Assert.True(c.Fetch(a.ConnectionID))
+            Assert.Equal(main, c.AccesDatabase)
+            c.Encryption = "x" : c.DefaultValue = True : Assert.True(c.Update())
+            Assert.Equal(a.ConnectionID, c.GetDefaultID())
+            Assert.True(c.PutDefaultOff())
+            Assert.Equal(Guid.Empty, c.GetDefaultID())
+            Assert.True(c.Delete())
+            c.ResetList() : c.FetchFirst()
+            Assert.Equal("Server", c.Name)
+            Assert.True(c.DeleteAll())
+            Assert.False(c.HasItems())
+        Finally
+            options.ConnectionDatabase = before
+        End Try
     End Sub
 End Class
