@@ -1461,9 +1461,8 @@ Public Class ClsClouds
                 End If
                 If FieldExist("PassWord", Dvw) Then
                     If Not IsDBNull(Dvw(i)("PassWord")) Then
-                        ' AddNew encrypts whatever is placed here, so the source column must hold
-                        ' the plain password.
-                        PassWord = CType(Dvw(i)("PassWord"), String)
+                        ' An export holds the password as stored (encrypted); AddNew encrypts it again.
+                        PassWord = New CommonLib.CryptoCore().DecryptString(CType(Dvw(i)("PassWord"), String))
                     End If
                 End If
                 If FieldExist("Hint", Dvw) Then

@@ -913,8 +913,8 @@ Public Class ClsSearch
                 End If
                 If FieldExist("PassWord", Dvw) Then
                     If Not IsDBNull(Dvw(I).Item("PassWord")) Then
-                        ' Imported passwords must be plain text, because AddNew encrypts them.
-                        PassWord = Dvw(I).Item("PassWord")
+                        ' An export holds the password as stored (encrypted); AddNew encrypts it again.
+                        PassWord = New CommonLib.CryptoCore().DecryptString(Dvw(I).Item("PassWord"))
                     End If
                 End If
                 If FieldExist("Hint", Dvw) Then

@@ -10,9 +10,11 @@ Public Class ExportBuisiness
        Dim export As New Export
 
        Public Function ExportMultipleLink_To_Link(ByVal CloudID As Guid, ByVal write As Boolean)
-
-
-
+           export.ExportMultipleLink_To_Link(CloudID)
+           If write Then
+               export.writeToFile()
+           End If
+           Return True
        End Function
        ''' <summary>
        ''' Adds the cloud row, then its group row. Any exception returns False, and tables added
@@ -49,7 +51,11 @@ Public Class ExportBuisiness
            End Try
        End Function
        Public Function ExportMultipleSearch_To_Search(ByVal MultipSearchId As Guid, ByVal write As Boolean) As Boolean
-
+           export.ExportMultipleSearch_To_Search(MultipSearchId)
+           If write Then
+               export.writeToFile()
+           End If
+           Return True
        End Function
        ''' <summary>
        ''' Adds only the search row. Unlike the other kinds, no group row goes with it.
@@ -137,7 +143,7 @@ Public Class ExportBuisiness
                ClsGlobal.QueryNoView("Delete from Map where GroupID = {guid {" & GroupID.ToString & "}}", "")
                ClsGlobal.QueryNoView("Delete from WindowsProgram where GroupID = {guid {" & GroupID.ToString & "}}", "")
                ClsGlobal.QueryNoView("Delete from MultipleLink where GroupID = {guid {" & GroupID.ToString & "}}", "")
-               ClsGlobal.QueryNoView("Delete from MultipleSearh where GroupID = {guid {" & GroupID.ToString & "}}", "")
+               ClsGlobal.QueryNoView("Delete from MultipleSearch where GroupID = {guid {" & GroupID.ToString & "}}", "")
                ' Reached only when every delete returned without an exception.
                Refresh.AllRefresh()
            Catch ex As Exception
@@ -238,10 +244,10 @@ Public Class ExportBuisiness
                For i As Integer = 0 To dt.Count - 1
                    ' As with links, a null ID here throws, and the whole export returns False.
                    ItemID = New Guid(Convert.ToString(dt.Item(i).Item("MultipleSearch_To_SearchID")))
-                   SearchID = New Guid(Convert.ToString(dt.Item(i).Item("SearchID")))
+                   SearchID = New Guid(Convert.ToString(dt.Item(i).Item("FavoriteID")))
                    export.ExportMultipleSearch_To_Search(ItemID)
-                   ' Linked searches are added without their group rows.
-                   export.ExportSearch(SearchID)
+                   ' The linked favourites are added without their group rows.
+                   export.ExportFavorites(SearchID)
                Next
 
                If write Then

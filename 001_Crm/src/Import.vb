@@ -60,6 +60,7 @@ Public Class Import
                         oViewMultipleLink_To_Link.ImportDataView(ds.Tables(i).DefaultView)
                     Case "MultipleSearch".ToUpper
                         oViewMultipleSearch = New ClsMultipleSearch
+                        oViewMultipleSearch.ImportDataView(ds.Tables(i).DefaultView)
                     Case "MultipleSearch_To_Search".ToUpper
                         oViewMultipleSearch_To_Search = New ClsMultipleSearch_To_Search
                         oViewMultipleSearch_To_Search.ImportDataView(ds.Tables(i).DefaultView)

@@ -1670,9 +1670,8 @@ Public Class ClsFavorites
                 End If
                 If FieldExist("PassWord", Dvw) Then
                     If Not IsDBNull(Dvw.Item(i)("PassWord")) Then
-                        ' Saved through AddNew, which encrypts it, so the source is expected to
-                        ' hold the plain password.
-                        PassWord = Dvw.Item(i)("PassWord")
+                        ' An export holds the password as stored (encrypted); AddNew encrypts it again.
+                        PassWord = New CommonLib.CryptoCore().DecryptString(Dvw.Item(i)("PassWord"))
                     End If
                 End If
                 If FieldExist("Hint", Dvw) Then
