@@ -109,4 +109,98 @@ Public Class ExportImportTests
         Found("Favorites", kept, "Kept")
         Assert.True(New ClsGroups().Fetch(g.GroupID))
     End Sub
+
+    ' Records copied by ID into a second database file, groups first: a record the target holds is
+    ' updated, the others added; a bundle brings its link rows and what they point at (types 1 to 5).
+    <Fact>
+    Public Sub ExportToDatabaseCopiesRecordsByID()
+        Dim targetFile As String = TestDatabase.Create()
+        Dim target As String = ClsGlobal.ToConnectionstring(targetFile)
+        Dim source As String = ClsGlobal.ToConnectionstring(TestDatabase.Create())
+        Dim g As New ClsGroups : g.GroupName = "Work" : Assert.True(g.AddNew())
+        Dim kinds() As String = {"Favorites", "RssFeed", "SearchRobots", "Map", "Clouds", "WindowsProgram", "MultipleSearch", "Search"}
+        Dim ids As New List(Of Guid)
+        For Each kind As String In kinds
+            ids.Add(Make(kind, kind, g.GroupID))
+        Next
+        Dim bundle As Guid = Make("MultipleLink", "Bundle", g.GroupID)
+        Dim links As New List(Of Guid)
+        For i As Integer = 0 To 4
+            Dim l As New ClsMultipleLink_To_Link : l.MultipleLinkID = bundle : l.ReferenceID = ids(i) : l.TypeLinkId = i + 1 : Assert.True(l.AddNew())
+            links.Add(l.MultipleToLinkID)
+        Next
+        Dim t As New ClsMultipleSearch_To_Search : t.MultipeSearchID = ids(6) : t.FavoriteID = ids(0) : Assert.True(t.AddNew())
+        Dim old As New ClsFavorites : old.ConnectionStringDatabase = target : old.NoNewGuid = True : old.FavoriteID = ids(0) : old.Name = "Old" : Assert.True(old.AddNew())
+
+        Dim copy As New ExportBuisinessDataBase
+        copy.ExportMultipleLink(copy.Liston(bundle), source, target)
+        copy.ExportWindowsProgram(copy.Liston(ids(5)), source, target)
+        copy.ExportMultipleSearch(copy.Liston(ids(6)), source, target)
+        copy.ExportMultipleSearch_To_Search(copy.Liston(t.MultipleSearch_To_SearchID), source, target)
+        copy.ExportSearch(copy.Liston(ids(7)), source, target)
+        ClsGlobal.MSAccesFile = targetFile
+        For i As Integer = 0 To kinds.Length - 1
+            Found(kinds(i), ids(i), kinds(i))
+        Next
+        Found("MultipleLink", bundle, "Bundle")
+        For Each id As Guid In links
+            Assert.True(New ClsMultipleLink_To_Link().Fetch(id))
+        Next
+        Assert.True(New ClsMultipleSearch_To_Search().Fetch(t.MultipleSearch_To_SearchID))
+        Assert.True(New ClsGroups().Fetch(g.GroupID))
+        Assert.Equal(1, New ClsFavorites().GetListFavorites().Count)
+    End Sub
+
+    ' Import adds only what the database lacks (a record it holds keeps its values), and refuses a
+    ' file with a DTD.
+    <Fact>
+    Public Sub ImportAddsOnlyWhatIsMissing()
+        TestDatabase.Create()
+        Dim business As New ExportBuisiness
+        Dim id As Guid = Make("Favorites", "Before", Guid.Empty)
+        Assert.True(business.ExportFavorites(id, False))
+        Dim file As String = Written(business)
+        Dim f As New ClsFavorites : Assert.True(f.Fetch(id)) : f.Name = "After" : f.PassWord = "After" : Assert.True(f.Update())
+        Assert.True(New Import().Import(file))
+        Found("Favorites", id, "After")
+        Assert.Equal(1, f.GetListFavorites().Count)
+        System.IO.File.WriteAllText(file, "<!DOCTYPE NewDataSet []><NewDataSet/>")
+        Assert.False(New Import().Import(file))
+    End Sub
+
+    ' A web-cloud field as the document carries it: each character as four hex digits of its code
+    ' plus the code of the key's character at the same place.
+    Private Function Coded(ByVal word As String, ByVal key As String) As String
+        Dim text As New System.Text.StringBuilder
+        For i As Integer = 0 To word.Length - 1
+            text.Append((AscW(word(i)) + AscW(key(i Mod key.Length))).ToString("X4"))
+        Next
+        Return text.ToString
+    End Function
+
+    ' The fields after the password are decoded with WbGuid as key, those before it are not; the
+    ' contact is saved before AddToContacts asks (through clsMessageBox, which throws without a
+    ' display) whether to import the details too.
+    <Fact>
+    Public Sub WebCloudDocumentBecomesAContact()
+        TestDatabase.Create()
+        Dim key As String = Guid.NewGuid().ToString()
+        Dim xml As String = "<WebClouds><Title>Team</Title><WbGuid>" & key & "</WbGuid><Password>" & Coded("pw", key) & "</Password>" &
+            "<DescriptionRoot>" & Coded("Our links", key) & "</DescriptionRoot><StartPage>" & Coded("http://start.example", key) & "</StartPage><View>Tree</View>" &
+            "<WebCloud><Name>" & Coded("Home", key) & "</Name><Url>" & Coded("http://home.example", key) & "</Url><GroupName>" & Coded("Web", key) & "</GroupName></WebCloud>" &
+            "<WebCloud><Name>" & Coded("Mail", key) & "</Name><Url>" & Coded("mailto:team@home.example", key) & "</Url><GroupName>" & Coded("WEB", key) & "</GroupName></WebCloud></WebClouds>"
+        Dim cloud As New ClsWebCloud(xml, SourceXML.XMLString)
+        Assert.False(cloud.HasError, cloud.ErrorMessage)
+        Assert.Equal("pw", cloud.Password)
+        Assert.Equal("http://start.example", cloud.StartPage)
+        Assert.Equal(New String() {"WEB"}, cloud.lstGroups.ToArray())
+        Assert.True(cloud.Fetch(cloud.GetListWebCloud("Name = 'Mail'")(0)("WebcloudID")))
+        Assert.Equal("mailto:team@home.example", cloud.Url)
+        Assert.Throws(Of TypeInitializationException)(Sub() cloud.AddToContacts())
+        Dim contact As New ClsContacts
+        Assert.True(contact.Fetch(contact.GetListContacts("Name = 'Team'")(0)("ContactID")))
+        Assert.Equal("Our links", contact.Description)
+        Assert.Equal("http://start.example", contact.Startpage)
+        Assert.Equal(1, contact.ViewWebCloud)
+    End Sub
 End Class

@@ -130,7 +130,7 @@ Public Class ClsWebCloud
             If clsMessageBox.MessageBoxYesNo("You have already a contact with this name: " & Title & ". Do you want to overwrite this contact?.", "Import Details") Then
                 contact.Fetch(dv(0)("ContactId"))
                 contact.Name = Title
-                contact.Description = Description
+                contact.Description = DescriptionRoot
                 contact.ViewWebCloud = ViewTextToNumber(View)
                 contact.Startpage = StartPage
                 contact.CloudWebSite = UrlCloudWebSite
@@ -156,7 +156,7 @@ Public Class ClsWebCloud
         End If
         If overwrite Then
             contact.Name = Title
-            contact.Description = Description
+            contact.Description = DescriptionRoot
             contact.ViewWebCloud = ViewTextToNumber(View)
             contact.Startpage = StartPage
             contact.CloudWebSite = UrlCloudWebSite
