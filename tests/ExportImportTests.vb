@@ -1,0 +1,206 @@
+Imports System.IO
+Imports System.Reflection
+Imports Crm
+
+' Export to an XML file and Import back, DeleteFullGroup, the copy into a second database, and the
+' web-cloud document read into a contact.
+Public Class ExportImportTests
+    ' What an ExportBuisiness collected, written as Export.writeToFile writes it once the save dialog named a file.
+    Private Function Written(ByVal business As ExportBuisiness) As String
+        Dim collected As Export = GetType(ExportBuisiness).GetField("export", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(business)
+        Dim file As String = Path.GetTempFileName()
+        collected.DatasetExport.WriteXml(file)
+        Return file
+    End Function
+
+    Private Function Item(ByVal kind As String) As Object
+        Return Activator.CreateInstance(GetType(Export).Assembly.GetType("Crm.Cls" & kind, True, True))
+    End Function
+
+    Private Function IdName(ByVal kind As String) As String
+        Select Case kind
+            Case "Clouds" : Return "CloudID"
+            Case "Favorites" : Return "FavoriteID"
+            Case "MultipleLink" : Return "MutipleLinkID"
+            Case "MultipleSearch" : Return "MultipeSearchID"
+            Case "WindowsProgram" : Return "WindowProgramID"
+            Case Else : Return kind & "ID"
+        End Select
+    End Function
+
+    Private Function HasPassword(ByVal kind As String) As Boolean
+        Return kind = "Clouds" OrElse kind = "Favorites" OrElse kind = "Search"
+    End Function
+
+    ' A record of the kind, in the group, added through its class; its password is its name.
+    Private Function Make(ByVal kind As String, ByVal name As String, ByVal group As Guid) As Guid
+        Dim o As Object = Item(kind)
+        o.Name = name
+        If HasPassword(kind) Then o.PassWord = name
+        If kind <> "Search" Then o.GroupID = group
+        Assert.True(o.AddNew())
+        Return CallByName(o, IdName(kind), CallType.Get)
+    End Function
+
+    Private Sub Found(ByVal kind As String, ByVal id As Guid, ByVal name As String)
+        Dim o As Object = Item(kind)
+        Assert.True(o.Fetch(id), kind & " " & name)
+        Assert.Equal(name, o.Name)
+        If HasPassword(kind) Then Assert.Equal(name, o.PassWord)
+    End Sub
+
+    ' Two records of a kind exported through one ExportBuisiness, a fresh database, Import: the
+    ' records come back with their groups (Groups: a group's items; a bundle: its link rows and the
+    ' favourites they point at; a link row exported alone: that row).
+    <Theory>
+    <InlineData("Clouds")> <InlineData("Favorites")> <InlineData("Map")> <InlineData("RssFeed")>
+    <InlineData("Search")> <InlineData("SearchRobots")> <InlineData("WindowsProgram")> <InlineData("Groups")>
+    <InlineData("MultipleLink")> <InlineData("MultipleSearch")> <InlineData("MultipleLink_To_Link")> <InlineData("MultipleSearch_To_Search")>
+    Public Sub ExportedRecordsComeBackThroughImport(ByVal kind As String)
+        TestDatabase.Create()
+        Dim business As New ExportBuisiness
+        Dim records As String = If(kind = "Groups", "Favorites", kind.Split("_"c)(0))
+        Dim rowsAlone As Boolean = kind.Contains("_")
+        Dim ids As New List(Of Guid), groups As New List(Of Guid), links As New List(Of Guid), favorites As New List(Of Guid)
+        For i As Integer = 0 To 1
+            Dim g As New ClsGroups : g.GroupName = "Group" & i : Assert.True(g.AddNew())
+            groups.Add(g.GroupID)
+            ids.Add(Make(records, kind & i, g.GroupID))
+            If records.StartsWith("Multiple") Then favorites.Add(Make("Favorites", "Linked" & i, g.GroupID))
+            If records = "MultipleLink" Then
+                Dim l As New ClsMultipleLink_To_Link : l.MultipleLinkID = ids(i) : l.ReferenceID = favorites(i) : l.TypeLinkId = 1 : Assert.True(l.AddNew())
+                links.Add(l.MultipleToLinkID)
+            ElseIf records = "MultipleSearch" Then
+                Dim l As New ClsMultipleSearch_To_Search : l.MultipeSearchID = ids(i) : l.FavoriteID = favorites(i) : Assert.True(l.AddNew())
+                links.Add(l.MultipleSearch_To_SearchID)
+            End If
+            Assert.True(CallByName(business, "Export" & kind, CallType.Method, If(kind = "Groups", g.GroupID, If(rowsAlone, links.Last, ids(i))), False))
+        Next
+        Dim file As String = Written(business)
+        TestDatabase.Create()
+        Assert.True(New Import().Import(file))
+        For i As Integer = 0 To 1
+            If records = "MultipleLink" Then Assert.True(New ClsMultipleLink_To_Link().Fetch(links(i)))
+            If records = "MultipleSearch" Then Assert.True(New ClsMultipleSearch_To_Search().Fetch(links(i)))
+            If rowsAlone Then Continue For
+            Found(records, ids(i), kind & i)
+            If kind <> "Search" Then Assert.True(New ClsGroups().Fetch(groups(i)))
+            If favorites.Count > 0 Then Found("Favorites", favorites(i), "Linked" & i)
+        Next
+    End Sub
+
+    ' The items of every kind in the group go; those of another group and the group row (which the
+    ' screen deletes next) stay.
+    <Fact>
+    Public Sub DeleteFullGroupRemovesTheGroupsItems()
+        TestDatabase.Create()
+        Dim g As New ClsGroups : g.GroupName = "Gone" : Assert.True(g.AddNew())
+        Dim other As New ClsGroups : other.GroupName = "Kept" : Assert.True(other.AddNew())
+        Dim kinds() As String = {"Clouds", "Favorites", "Map", "RssFeed", "WindowsProgram", "MultipleLink", "MultipleSearch"}
+        Dim ids As New List(Of Guid)
+        For Each kind As String In kinds
+            ids.Add(Make(kind, kind, g.GroupID))
+        Next
+        Dim kept As Guid = Make("Favorites", "Kept", other.GroupID)
+        Call New ExportBuisiness().DeleteFullGroup(g.GroupID)
+        For i As Integer = 0 To kinds.Length - 1
+            Assert.False(Item(kinds(i)).Fetch(ids(i)), kinds(i))
+        Next
+        Found("Favorites", kept, "Kept")
+        Assert.True(New ClsGroups().Fetch(g.GroupID))
+    End Sub
+
+    ' Records copied by ID into a second database file, groups first: a record the target holds is
+    ' updated, the others added; a bundle brings its link rows and what they point at (types 1 to 5).
+    <Fact>
+    Public Sub ExportToDatabaseCopiesRecordsByID()
+        Dim targetFile As String = TestDatabase.Create()
+        Dim target As String = ClsGlobal.ToConnectionstring(targetFile)
+        Dim source As String = ClsGlobal.ToConnectionstring(TestDatabase.Create())
+        Dim g As New ClsGroups : g.GroupName = "Work" : Assert.True(g.AddNew())
+        Dim kinds() As String = {"Favorites", "RssFeed", "SearchRobots", "Map", "Clouds", "WindowsProgram", "MultipleSearch", "Search"}
+        Dim ids As New List(Of Guid)
+        For Each kind As String In kinds
+            ids.Add(Make(kind, kind, g.GroupID))
+        Next
+        Dim bundle As Guid = Make("MultipleLink", "Bundle", g.GroupID)
+        Dim links As New List(Of Guid)
+        For i As Integer = 0 To 4
+            Dim l As New ClsMultipleLink_To_Link : l.MultipleLinkID = bundle : l.ReferenceID = ids(i) : l.TypeLinkId = i + 1 : Assert.True(l.AddNew())
+            links.Add(l.MultipleToLinkID)
+        Next
+        Dim t As New ClsMultipleSearch_To_Search : t.MultipeSearchID = ids(6) : t.FavoriteID = ids(0) : Assert.True(t.AddNew())
+        Dim old As New ClsFavorites : old.ConnectionStringDatabase = target : old.NoNewGuid = True : old.FavoriteID = ids(0) : old.Name = "Old" : Assert.True(old.AddNew())
+
+        Dim copy As New ExportBuisinessDataBase
+        copy.ExportMultipleLink(copy.Liston(bundle), source, target)
+        copy.ExportWindowsProgram(copy.Liston(ids(5)), source, target)
+        copy.ExportMultipleSearch(copy.Liston(ids(6)), source, target)
+        copy.ExportMultipleSearch_To_Search(copy.Liston(t.MultipleSearch_To_SearchID), source, target)
+        copy.ExportSearch(copy.Liston(ids(7)), source, target)
+        ClsGlobal.MSAccesFile = targetFile
+        For i As Integer = 0 To kinds.Length - 1
+            Found(kinds(i), ids(i), kinds(i))
+        Next
+        Found("MultipleLink", bundle, "Bundle")
+        For Each id As Guid In links
+            Assert.True(New ClsMultipleLink_To_Link().Fetch(id))
+        Next
+        Assert.True(New ClsMultipleSearch_To_Search().Fetch(t.MultipleSearch_To_SearchID))
+        Assert.True(New ClsGroups().Fetch(g.GroupID))
+        Assert.Equal(1, New ClsFavorites().GetListFavorites().Count)
+    End Sub
+
+    ' Import adds only what the database lacks (a record it holds keeps its values), and refuses a
+    ' file with a DTD.
+    <Fact>
+    Public Sub ImportAddsOnlyWhatIsMissing()
+        TestDatabase.Create()
+        Dim business As New ExportBuisiness
+        Dim id As Guid = Make("Favorites", "Before", Guid.Empty)
+        Assert.True(business.ExportFavorites(id, False))
+        Dim file As String = Written(business)
+        Dim f As New ClsFavorites : Assert.True(f.Fetch(id)) : f.Name = "After" : f.PassWord = "After" : Assert.True(f.Update())
+        Assert.True(New Import().Import(file))
+        Found("Favorites", id, "After")
+        Assert.Equal(1, f.GetListFavorites().Count)
+        System.IO.File.WriteAllText(file, "<!DOCTYPE NewDataSet []><NewDataSet/>")
+        Assert.False(New Import().Import(file))
+    End Sub
+
+    ' A web-cloud field as the document carries it: each character as four hex digits of its code
+    ' plus the code of the key's character at the same place.
+    Private Function Coded(ByVal word As String, ByVal key As String) As String
+        Dim text As New System.Text.StringBuilder
+        For i As Integer = 0 To word.Length - 1
+            text.Append((AscW(word(i)) + AscW(key(i Mod key.Length))).ToString("X4"))
+        Next
+        Return text.ToString
+    End Function
+
+    ' The fields after the password are decoded with WbGuid as key, those before it are not; the
+    ' contact is saved before AddToContacts asks (through clsMessageBox, which throws without a
+    ' display) whether to import the details too.
+    <Fact>
+    Public Sub WebCloudDocumentBecomesAContact()
+        TestDatabase.Create()
+        Dim key As String = Guid.NewGuid().ToString()
+        Dim xml As String = "<WebClouds><Title>Team</Title><WbGuid>" & key & "</WbGuid><Password>" & Coded("pw", key) & "</Password>" &
+            "<DescriptionRoot>" & Coded("Our links", key) & "</DescriptionRoot><StartPage>" & Coded("http://start.example", key) & "</StartPage><View>Tree</View>" &
+            "<WebCloud><Name>" & Coded("Home", key) & "</Name><Url>" & Coded("http://home.example", key) & "</Url><GroupName>" & Coded("Web", key) & "</GroupName></WebCloud>" &
+            "<WebCloud><Name>" & Coded("Mail", key) & "</Name><Url>" & Coded("mailto:team@home.example", key) & "</Url><GroupName>" & Coded("WEB", key) & "</GroupName></WebCloud></WebClouds>"
+        Dim cloud As New ClsWebCloud(xml, SourceXML.XMLString)
+        Assert.False(cloud.HasError, cloud.ErrorMessage)
+        Assert.Equal("pw", cloud.Password)
+        Assert.Equal("http://start.example", cloud.StartPage)
+        Assert.Equal(New String() {"WEB"}, cloud.lstGroups.ToArray())
+        Assert.True(cloud.Fetch(cloud.GetListWebCloud("Name = 'Mail'")(0)("WebcloudID")))
+        Assert.Equal("mailto:team@home.example", cloud.Url)
+        Assert.Throws(Of TypeInitializationException)(Sub() cloud.AddToContacts())
+        Dim contact As New ClsContacts
+        Assert.True(contact.Fetch(contact.GetListContacts("Name = 'Team'")(0)("ContactID")))
+        Assert.Equal("Our links", contact.Description)
+        Assert.Equal("http://start.example", contact.Startpage)
+        Assert.Equal(1, contact.ViewWebCloud)
+    End Sub
+End Class
