@@ -108,7 +108,10 @@ Public Class GridContactDetail
         End Set
     End Property
     Dim _SelectValue As System.Guid
-    WriteOnly Property SelectValue() As System.Guid
+    Property SelectValue() As System.Guid
+        Get
+            Return _SelectValue
+        End Get
         Set(ByVal Value As System.Guid)
             _SelectValue = Value
         End Set

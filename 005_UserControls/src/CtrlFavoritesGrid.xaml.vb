@@ -137,7 +137,10 @@ Partial Public Class GridFavorites
             _IsRowSelected = Value
         End Set
     End Property
-    Public WriteOnly Property SelectValue() As Guid
+    Public Property SelectValue() As Guid
+        Get
+            Return _SelectValue
+        End Get
         Set(ByVal Value As Guid)
             _SelectValue = Value
         End Set

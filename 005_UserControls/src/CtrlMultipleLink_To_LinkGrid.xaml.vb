@@ -125,7 +125,10 @@ Partial Public Class GridMultipleLink_To_Link
     End Property
     Private _IsRowSelected As Boolean
 
-    Public WriteOnly Property SelectValue() As Guid
+    Public Property SelectValue() As Guid
+        Get
+            Return _SelectValue
+        End Get
         Set(ByVal value As Guid)
 
             _SelectValue = value

@@ -106,7 +106,10 @@ Public Class GridUserGroups
     End Property
 
     Dim _SelectValue As Guid
-    Public WriteOnly Property SelectValue() As Guid
+    Public Property SelectValue() As Guid
+        Get
+            Return _SelectValue
+        End Get
         Set(ByVal value As Guid)
             _SelectValue = value
         End Set

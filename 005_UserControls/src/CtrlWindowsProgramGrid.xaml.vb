@@ -117,6 +117,9 @@ Public Class GridWindowsProgram
     Private _SelectValue As Guid
     Property SelectValue() As Guid
         'Property is used to return the ID from the Class of the Grid
+        Get
+            Return _SelectValue
+        End Get
         Set(ByVal Value As Guid)
             _SelectValue = Value
         End Set

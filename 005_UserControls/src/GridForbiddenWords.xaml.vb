@@ -105,7 +105,10 @@ Partial Public Class GridForbiddenWords
     End Property
 
     Private _SelectValue As Guid
-    Public WriteOnly Property SelectValue() As Guid
+    Public Property SelectValue() As Guid
+        Get
+            Return _SelectValue
+        End Get
         Set(ByVal Value As Guid)
             _SelectValue = Value
         End Set

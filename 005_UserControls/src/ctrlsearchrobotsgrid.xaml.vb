@@ -130,8 +130,11 @@ Partial Public Class GridSearchRobots
     End Property
     'The field id into the data view
     Private _SelectValue As Guid
-    Public WriteOnly Property SelectValue() As Guid
+    Public Property SelectValue() As Guid
 
+        Get
+            Return _SelectValue
+        End Get
         Set(ByVal value As Guid)
             _SelectValue = value
         End Set
