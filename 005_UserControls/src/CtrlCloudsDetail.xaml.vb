@@ -298,7 +298,7 @@ Partial Public Class CtrlCloudsDetail
             End If
             ' Speech runs whenever there is a message. The dialog above appears only when sound is
             ' off.
-            APBasic.speaker.Speak("" + Commando)
+            speaker.Speak("" + Commando)
         End If
     End Function
 

@@ -104,7 +104,7 @@ Partial Public Class CtrlContactDetailDetail
         End If
         ' Set as soon as the input passes, before Update or AddNew runs, so it stays True even
         ' when either of them fails.
-        Refresh_ContactDetail = True
+        Refresh.Refresh_ContactDetail = True
         save = True
         ' Re-fetching means fields not on this screen, such as ContactID and Sequence, keep their
         ' stored values, and only the screen fields are overwritten.

@@ -120,7 +120,7 @@ Public Class CtrlContactsDetail
         ' When input fails, the function exits with its default result of False and the record
         ' is not touched.
         If CheckInput() = False Then Exit Function
-        Refresh_Contacts = True
+        Refresh.Refresh_Contacts = True
         save = True
         If status = Mode.Update Then
             ' Reload the stored record first so fields this form does not show, such as

@@ -110,7 +110,7 @@ Partial Public Class CtrlForbiddenDetail
         ' Exit Function leaves save at its default of False, so a failed input check keeps the
         ' screen open and nothing is written.
         If CheckInput() = False Then Exit Function
-        Refresh_Forbidden = True
+        Refresh.Refresh_Forbidden = True
         save = True
         ' In update mode the stored record is fetched again by the id given to ShowForUpdate, so
         ' the typed values are written onto that record.

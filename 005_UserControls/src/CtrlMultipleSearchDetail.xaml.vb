@@ -113,7 +113,7 @@ Partial Public Class CtrlMultipleSearchDetail
             Exit Function
         End If
 
-        Refresh_MultipleSearch = True
+        Refresh.Refresh_MultipleSearch = True
         save = True
 
         If status = Mode.Update Then

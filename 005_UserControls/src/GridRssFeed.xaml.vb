@@ -536,7 +536,7 @@ Partial Public Class GridRssFeed
 					Exit Sub
 				End If
 				RssFeed.SaveAll()
-				Refresh_RssFeed = True
+				Refresh.Refresh_RssFeed = True
 
 
 
@@ -884,7 +884,7 @@ Partial Public Class GridRssFeed
         Try
             Dim r1 As DataRowView = CType(Me.LstRssFeed.SelectedItem, DataRowView)
             Dim selected As Integer = Me.LstRssFeed.SelectedIndex
-            Refresh_RssFeed = True
+            Refresh.Refresh_RssFeed = True
             Dim i As Integer
             For i = 0 To DvwRssFeed.Count - 1
                 ' The first row has no row above, so it never matches and nothing moves. With no
@@ -937,7 +937,7 @@ Partial Public Class GridRssFeed
 		Try
              Dim r1 As DataRowView = CType(Me.LstRssFeed.SelectedItem, DataRowView)
              Dim selected As Integer = Me.LstRssFeed.SelectedIndex
-             Refresh_RssFeed = True
+             Refresh.Refresh_RssFeed = True
              Dim i As Integer
              For i = 0 To DvwRssFeed.Count - 1
                  If DvwRssFeed.Item(i)("RssFeedID") = r1("RssFeedID") AndAlso i <> DvwRssFeed.Count - 1 Then

@@ -124,7 +124,7 @@ Partial Public Class CtrlRssFeedDetail
         If Not CheckInput() Then
             Return False
         End If
-        Refresh_RssFeed = True
+        Refresh.Refresh_RssFeed = True
         Dim returnvalue As Boolean = True
 
         ' In update mode the record is fetched again before screen values are copied in. Fields
