@@ -874,7 +874,7 @@ Public Class GridRssFeedRoot
 
             ' e.Result throws when the download failed or was cancelled, so the catch skips the
             ' whole import.
-            Dim RssFeed As New RsFeedreaderLight.ClsRssFeed(e.Result, RsFeedreaderLight.SourceXML.StringXML)
+            Dim RssFeed As New Global.RssFeed.ClsRssFeed(e.Result, Global.RssFeed.SourceXML.XMLString)
             FeedRoot.title = RssFeed.title
             FeedRoot.link = RssFeed.link
             FeedRoot.description = RssFeed.description
