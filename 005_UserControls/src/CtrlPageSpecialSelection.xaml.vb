@@ -1,7 +1,7 @@
 Imports Crm.ClsPageSpecial
 Imports Crm.ClsGuid
 Imports System.Windows.input
-Imports Interfaces.ISelection
+Imports Interfaces
 Imports System.Windows.Media.Animation
 
 Imports Crm.ClsRelation

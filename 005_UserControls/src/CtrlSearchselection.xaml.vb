@@ -4,7 +4,7 @@ Imports System.Windows.Controls.Primitives
 Imports System.Windows.Data
 Imports System.Windows.Documents
 Imports System.Windows.Input
-Imports Interfaces.ISelection
+Imports Interfaces
 Imports System.Data.SqlClient
 Imports System.ComponentModel
 

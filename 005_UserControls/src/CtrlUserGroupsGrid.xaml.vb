@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 Imports System.Windows.Automation.Peers
-Imports DataAccess.Crm
+Imports Crm
 Imports APControls
 Imports System.Windows
 Imports System.Windows.Controls
@@ -17,8 +17,8 @@ Public Class GridUserGroups
     Public Event SelectionChanged(ByVal UserGroupID As Guid)
     Public Event NavigateClick(ByVal url As String, ByVal name As String, ByVal uniqueIdentifier As String, ByVal Parent As String, ByVal confirmation As Boolean)
     Public Event Click_AddNew()
-    Public Event Click_Delete(ByVal RvSelected As Data.DataRowView)
-    Public Event Click_Update(ByVal RvSelected As Data.DataRowView)
+    Public Event Click_Delete(ByVal RvSelected As DataRowView)
+    Public Event Click_Update(ByVal RvSelected As DataRowView)
     'this Properties Redirect used only when grdmain is used (for magement), in other case must be false
     Public Redirect As Boolean
     Public Event AddNew(ByVal UserGroupID As Guid)
@@ -153,12 +153,12 @@ Public Class GridUserGroups
         ColActionFields.statusSearchButton(NewItem.Editable)
     End Sub
 
-    Dim _DvwUserGroups As Data.DataView
-    Public Property DvwUserGroups() As Data.DataView
+    Dim _DvwUserGroups As DataView
+    Public Property DvwUserGroups() As DataView
         Get
             Return _DvwUserGroups
         End Get
-        Set(ByVal value As Data.DataView)
+        Set(ByVal value As DataView)
             _DvwUserGroups = value
             ' The ListView binds ItemsSource to its DataContext, so replacing the view here is
             ' what refreshes the grid.

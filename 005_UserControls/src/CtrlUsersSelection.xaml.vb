@@ -3,7 +3,7 @@ Imports System.Windows.Controls
 Imports System.Data
 Imports System.Windows.Data
 Imports System.ComponentModel
-Imports Interfaces.ISelection
+Imports Interfaces
 Imports System.Windows.Input
 
 Partial Public Class CtrlUsersSelection
