@@ -11,7 +11,7 @@ Public Class CtrlBrowsersSelection
         Block = 2
     End Enum
 
-    Public Sub Unload() Implements Interfaces.ISelection.Unload
+    Public Sub Unload()
         ' The new instance does not get the connection string. ConnectionString has to be set
         ' again, as AddNewITem does.
         browsers = New Crm.ClsBrowsers
@@ -66,7 +66,7 @@ Public Class CtrlBrowsersSelection
         SetFocusText()
         _IsLoading = False
     End Sub
-    Public Sub GridEditInvisible() Implements Interfaces.ISelection.GridEditInvisible
+    Public Sub GridEditInvisible()
         ' Hidden keeps the footer's space in the layout, while Collapsed removes the menu item
         ' entirely.
         SptExtendedEditFooter.Visibility = Visibility.Hidden
@@ -118,7 +118,7 @@ Public Class CtrlBrowsersSelection
     ''' Sorting by group name first keeps each group's rows together and in group order, with
     ''' Sequence ordering the rows within a group.
     ''' </summary>
-    Public Function loadAlfabet2() Implements Interfaces.ISelection.loadAlfabet
+    Public Function loadAlfabet2()
 
         Dim vv As System.ComponentModel.ICollectionView
         dvw = browsers.GetListBrowsers(ExtraFilter)
@@ -154,7 +154,7 @@ Public Class CtrlBrowsersSelection
     ' <summary>
     ' Occurs when item clicked and long
     ' </summary>
-    Public Event ClickItemLong(ByVal ID As Guid, ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Implements Interfaces.ISelection.ClickItemLong
+    Public Event ClickItemLong(ByVal ID As Guid) Implements Interfaces.ISelection.ClickItemLong
     ' <summary>
     ' Occurs when clicked edit
     ' </summary>
@@ -183,7 +183,7 @@ Public Class CtrlBrowsersSelection
     ''' <summary>
     ''' If nothing is selected, the function ends without a Return and gives Guid.Empty.
     ''' </summary>
-    Public Function GetBrowserID() As System.Guid Implements Interfaces.ISelection.GetBrowserID
+    Public Function GetBrowserID() As System.Guid
         If LstBrowsers.SelectedIndex <> -1 Then
             Dim drv As DataRowView = CType(LstBrowsers.SelectedItem, DataRowView)
 
@@ -193,7 +193,7 @@ Public Class CtrlBrowsersSelection
     ''' <summary>
     ''' With no selection this does nothing, and ReturnOk and BrowserID keep their previous values.
     ''' </summary>
-    Public Sub OkClick() Implements Interfaces.ISelection.OkClick
+    Public Sub OkClick()
         If LstBrowsers.SelectedIndex <> -1 Then
             BrowserID = GetBrowserID()
             RaiseEvent ClickItem(BrowserID)
@@ -203,7 +203,7 @@ Public Class CtrlBrowsersSelection
     Public Property ReturnOk As Boolean Implements Interfaces.ISelection.ReturnOk
 
     Private _browserid As New Guid
-    Public Property BrowserID() As Guid Implements Interfaces.ISelection.ItemID
+    Public Property BrowserID() As Guid
         Get
             Return _browserid
         End Get
@@ -250,7 +250,7 @@ Public Class CtrlBrowsersSelection
         SetFocusText()
     End Sub
 
-    Public Sub Addnew() Implements Interfaces.ISelection.Addnew
+    Public Sub Addnew()
         AddNewITem()
     End Sub
     Public Sub AddNewITem() Handles imgAddNew.MouseDown
@@ -277,7 +277,7 @@ Public Class CtrlBrowsersSelection
         End If
     End Sub
 
-    Public Sub Delete() Implements Interfaces.ISelection.Delete
+    Public Sub Delete()
         deleteItem()
     End Sub
     Public Sub deleteItem() Handles imgDelete.MouseDown
@@ -299,7 +299,7 @@ Public Class CtrlBrowsersSelection
         End If
     End Sub
 
-    Public Sub update() Implements Interfaces.ISelection.update
+    Public Sub update()
         UptdateItem()
     End Sub
 
@@ -377,7 +377,7 @@ Public Class CtrlBrowsersSelection
     Public Sub Refresh() Implements Interfaces.ISelection.Refresh
 
     End Sub
-    Public Function LayoutSelectionScreen() Implements Interfaces.ISelection.LayoutSelectionScreen
+    Public Function LayoutSelectionScreen()
         Me.LstBrowsers.MinHeight = 200
         Me.LstBrowsers.BorderThickness = New System.Windows.Thickness(1)
     End Function

@@ -187,7 +187,7 @@ Partial Public Class CtrlCloudsSelection
         End If
         setview(viewLayout.Alfabet)
     End Function
-    Public Function PossibleToDo() As Boolean  Implements Interfaces.ISelection.PossibleToDo
+    Public Function PossibleToDo() As Boolean
         If user.Administrator Then
             Return True
         End If
@@ -219,11 +219,11 @@ Partial Public Class CtrlCloudsSelection
 
 #Region " Events"
     Public Event ClickItem(ByVal ID As System.Guid) Implements Interfaces.ISelection.ClickItem
-    Public Event ClickItemLong(ByVal ID As System.Guid, ByVal ID2 As System.Guid) Implements Interfaces.ISelection.ClickItemLong
+    Public Event ClickItemLong(ByVal ID As Guid) Implements Interfaces.ISelection.ClickItemLong
     Public Event ClickEdit() Implements Interfaces.ISelection.ClickEdit
     Public Event ClickClose() Implements Interfaces.ISelection.ClickClose
-    Public Event ClickItemUrl(ByVal guid As System.Guid, ByVal [end] As Integer) Implements Interfaces.ISelection.ClickItemUrl
-    Public Event ClickItemListUrl(ByVal guid As System.Guid, ByVal end2 As Integer) Implements Interfaces.ISelection.ClickItemListUrl
+    Public Event ClickItemUrl(ByVal Url As String) Implements Interfaces.ISelection.ClickItemUrl
+    Public Event ClickItemListUrl(ByVal Urls As List(Of String)) Implements Interfaces.ISelection.ClickItemListUrl
 
 #End Region
 
@@ -241,7 +241,7 @@ Partial Public Class CtrlCloudsSelection
         End If
     End Function
 
-    Public Function GetCloudID() As Guid Implements Interfaces.ISelection.GetCloudID
+    Public Function GetCloudID() As Guid
         ' With no selection nothing is returned, so the caller gets Guid.Empty.
         If LstClouds.SelectedIndex <> -1 Then
             Dim dr As DataRowView = CType(LstClouds.SelectedItem, DataRowView)
@@ -260,7 +260,7 @@ Partial Public Class CtrlCloudsSelection
     End Sub
     Public Property ReturnOk As Boolean  Implements Interfaces.ISelection.ReturnOk 
     Private _cloudid As New Guid
-    Public Property CloudID As Guid Implements Interfaces.ISelection.CloudID
+    Public Property CloudID As Guid
         Get
             Return _cloudid
         End Get
@@ -306,7 +306,7 @@ Partial Public Class CtrlCloudsSelection
         RaiseEvent ClickEdit()
     End Sub
 
-    Public Sub openSelection() Implements Interfaces.ISelection.openSelection
+    Public Sub openSelection()
 
     End Sub
 
@@ -316,7 +316,7 @@ Partial Public Class CtrlCloudsSelection
     Public Sub Addnew() Handles imgAddNew.MouseDown
         AddNewITem()
     End Sub
-    Public Sub AddNewITem() Implements Interfaces.ISelection.Addnew
+    Public Sub AddNewITem()
         Dim ScrCloudsDetail As New ScrCloudsDetail
         Dim grps As New ClsGroups
         ScrCloudsDetail.DefaulValues.Add("GroupID", grps.GetDefaultID)
@@ -337,7 +337,7 @@ Partial Public Class CtrlCloudsSelection
     Public Sub Delete() Handles imgDelete.MouseDown
         deleteItem()
     End Sub
-    Public Sub deleteItem() Implements Interfaces.ISelection.Delete
+    Public Sub deleteItem()
         If Not IsItemSelected() Then Exit Sub
         If Not PossibleToDo() Then Exit Sub
 
@@ -359,7 +359,7 @@ Partial Public Class CtrlCloudsSelection
     Public Sub update() Handles imgUpdate.MouseDown
         UptdateItem()
     End Sub
-    Public Sub UptdateItem() Implements Interfaces.ISelection.update
+    Public Sub UptdateItem()
 
         If Not IsItemSelected() Then Exit Sub
         If Not PossibleToDo() Then Exit Sub
@@ -462,7 +462,7 @@ Partial Public Class CtrlCloudsSelection
     Private Sub IMGCorner_MouseLeftButtonDown(ByVal sender As System.Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles IMGCorner.MouseLeftButtonDown
         Load()
     End Sub
-    Public Sub Refresh()
+    Public Sub Refresh() Implements Interfaces.ISelection.Refresh
     End Sub
     Private Sub hpLineLayout_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles hpLineLayout.Click
         ' The layout option is flipped first and then the current view is rebuilt, so the list
@@ -495,7 +495,7 @@ Partial Public Class CtrlCloudsSelection
 
     End Sub
 
-    Public Function LayoutSelectionScreen() Implements Interfaces.ISelection.LayoutSelectionScreen
+    Public Function LayoutSelectionScreen()
         LstClouds.MinHeight = 200
         LstClouds.BorderThickness = New Thickness(1)
     End Function

@@ -141,12 +141,12 @@ Public Class CtrlContactsDetail
         Select Case status
             Case Mode.Update
                 If Not Contacts.Update Then
-                    MsgBox(Contacts.ErrorMessage(), , "Update Error")
+                    MsgBox(Contacts.ErrorMessage, , "Update Error")
                     Return False
                 End If
             Case Mode.Addnew
                 If Not Contacts.AddNew Then
-                    MsgBox(Contacts.ErrorMessage(), , "Add new Error")
+                    MsgBox(Contacts.ErrorMessage, , "Add new Error")
                     Return False
                 End If
         End Select

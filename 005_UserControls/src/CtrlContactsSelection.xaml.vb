@@ -51,7 +51,7 @@ Public Class CtrlContactsSelection
 
     End Sub
     Private _connectionstring As String
-    Public Property ConnectionString()
+    Public Property ConnectionString() Implements Interfaces.ISelection.ConnectionString
         Get
             Return _connectionstring
         End Get
@@ -71,7 +71,7 @@ Public Class CtrlContactsSelection
     Private _IsLoading As Boolean
     Private dvw As DataView
 
-    Public Sub Load()
+    Public Sub Load() Implements Interfaces.ISelection.Load
         _IsLoading = True
         ' A value of 0 loads the flat alphabetic list, and any other value loads the grouped list.
         ' _IsLoading marks the time the list is being rebuilt.
@@ -122,7 +122,7 @@ Public Class CtrlContactsSelection
 
     Private _ExtraFilter As String = ""
 
-    Public Property ExtraFilter() As String
+    Public Property ExtraFilter() As String Implements Interfaces.ISelection.ExtraFilter
         Set(ByVal value As String)
             _ExtraFilter = value
         End Set
@@ -196,11 +196,11 @@ Public Class CtrlContactsSelection
     End Sub
 
     Public Event ClickItem(ByVal contactId As Guid) Implements Interfaces.ISelection.ClickItem
-    Public Event ClickItemLong(ByVal Status As Integer, ByVal contactId As Guid) Implements Interfaces.ISelection.ClickItemLong
+    Public Event ClickItemLong(ByVal ID As Guid) Implements Interfaces.ISelection.ClickItemLong
     Public Event ClickEdit() Implements Interfaces.ISelection.ClickEdit
     Public Event ClickClose() Implements Interfaces.ISelection.ClickClose
     Public Event ClickItemUrl(ByVal url As String) Implements Interfaces.ISelection.ClickItemUrl
-    Public Event ClickItemListUrl(ByVal id As Long) Implements Interfaces.ISelection.ClickItemListUrl
+    Public Event ClickItemListUrl(ByVal Urls As List(Of String)) Implements Interfaces.ISelection.ClickItemListUrl
 
     Public Function IsItemSelected() As Boolean Implements Interfaces.ISelection.IsItemSelected
         ' A SelectedIndex of -1 means no row is selected.
@@ -209,7 +209,7 @@ Public Class CtrlContactsSelection
         End If
         Return False
     End Function
-    Public Function GetContactID() As Guid Implements Interfaces.ISelection.GetContactID
+    Public Function GetContactID() As Guid
         ' When nothing is selected, this returns Guid.Empty.
         Dim contactGuid As New Guid
         If LstContacts.SelectedIndex <> -1 Then
@@ -220,7 +220,7 @@ Public Class CtrlContactsSelection
         Return contactGuid
     End Function
 
-    Public Sub OkClick() Implements Interfaces.ISelection.OkClick
+    Public Sub OkClick()
 
         If LstContacts.SelectedIndex <> -1 Then
             ' ContactID is set before ClickItem is raised, so handlers can read it. ReturnOk is
@@ -233,7 +233,7 @@ Public Class CtrlContactsSelection
     End Sub
 
     Private _ReturnOk As Boolean
-    Public Property ReturnOk() As Boolean
+    Public Property ReturnOk() As Boolean Implements Interfaces.ISelection.ReturnOk
         Set(ByVal value As Boolean)
             _ReturnOk = value
         End Set
@@ -366,7 +366,7 @@ Public Class CtrlContactsSelection
         ' Refresh reloads the list in whichever view is stored in options.
         Load()
     End Sub
-    Public Sub Refresh()
+    Public Sub Refresh() Implements Interfaces.ISelection.Refresh
     End Sub
 
     Private Sub hpLineLayout_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles hpLineLayout.Click

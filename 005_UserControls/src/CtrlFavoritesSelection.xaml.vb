@@ -35,7 +35,7 @@ Partial Public Class CtrlFavoritesSelection
     Private Sub LstFavorites_SelectionChanged(ByVal sender As Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs) Handles LstFavorites.SelectionChanged
 
     End Sub
-    Public Property ConnectionString()
+    Public Property ConnectionString() Implements Interfaces.ISelection.ConnectionString
 
         Get
             Return _connectionstring
@@ -84,7 +84,7 @@ Partial Public Class CtrlFavoritesSelection
         SetFocusText()
         _IsLoading = False
     End Sub
-    Public Sub GridEditInvisible() Implements Interfaces.ISelection.GridEditInvisible
+    Public Sub GridEditInvisible()
         SptExtendedEditFooter.Visibility = Windows.Visibility.Collapsed
         BrdExtendedEditFooter.Visibility = Windows.Visibility.Collapsed
         ' Hidden keeps the menu item's space, unlike the Collapsed items around it.
@@ -215,8 +215,8 @@ Partial Public Class CtrlFavoritesSelection
     Public Event ClickItemLong(ByVal XFavoriteID As Guid) Implements Interfaces.ISelection.ClickItemLong
     Public Event ClickEdit() Implements Interfaces.ISelection.ClickEdit
     Public Event ClickClose() Implements Interfaces.ISelection.ClickClose
-    Public Event ClickItemUrl(ByVal XFavoriteid As Guid, ByVal xurl As String, ByVal Xname As String) Implements Interfaces.ISelection.ClickItemUrl
-    Public Event ClickItemListUrl(ByVal objItem As Object, ByVal xurl() As String, ByVal xname() As String) Implements Interfaces.ISelection.ClickItemListUrl
+    Public Event ClickItemUrl(ByVal Url As String) Implements Interfaces.ISelection.ClickItemUrl
+    Public Event ClickItemListUrl(ByVal Urls As List(Of String)) Implements Interfaces.ISelection.ClickItemListUrl
     Public Function IsItemSelected() As Boolean Implements Interfaces.ISelection.IsItemSelected
         If LstFavorites.SelectedIndex <> -1 Then
             Return True
@@ -231,7 +231,7 @@ Partial Public Class CtrlFavoritesSelection
             Return A
         End If
     End Function
-    Public Sub OkClick() Implements Interfaces.ISelection.OkClick
+    Public Sub OkClick()
         If LstFavorites.SelectedIndex <> -1 Then
             FavoriteID = GetFavoriteID()
             RaiseEvent ClickItem(FavoriteID)
@@ -301,7 +301,7 @@ Partial Public Class CtrlFavoritesSelection
     Private Sub SptExtendedEdit1_MouseLeftButtonDown(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles SptExtendedEditFooter.PreviewMouseLeftButtonDown
         RaiseEvent ClickEdit()
     End Sub
-    Public Sub openSelection() Implements Interfaces.ISelection.openSelection
+    Public Sub openSelection()
 
     End Sub
 

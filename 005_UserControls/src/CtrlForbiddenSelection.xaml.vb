@@ -80,14 +80,14 @@ Public Class CtrlForbiddenSelection
         SetFocusText()
         _IsLoading = False
     End Sub
-    Public Sub GridEditInvisible() Implements Interfaces.ISelection.GridEditInvisible
+    Public Sub GridEditInvisible()
         ' The footer is Hidden, so it keeps its layout space. The menu item is Collapsed and takes
         ' none.
         SptExtendedEditFooter.Visibility = Windows.Visibility.Hidden
         BrdExtendedEditFooter.Visibility = Windows.Visibility.Hidden
         Rmatagrid.Visibility = Windows.Visibility.Collapsed
     End Sub
-    Public Sub visiblemenus(ByVal vis As Windows.Visibility) Implements Interfaces.ISelection.visiblemenus
+    Public Sub visiblemenus(ByVal vis As Windows.Visibility)
     End Sub
 
 #Region "Properties"
@@ -160,7 +160,7 @@ Public Class CtrlForbiddenSelection
     Public Event ClickEdit() Implements ISelection.ClickEdit
     Public Event ClickClose() Implements ISelection.ClickClose
     Public Event ClickItemUrl(ByVal url As String) Implements ISelection.ClickItemUrl
-    Public Event ClickItemListUrl(ByVal url As String()) Implements ISelection.ClickItemListUrl
+    Public Event ClickItemListUrl(ByVal Urls As List(Of String)) Implements ISelection.ClickItemListUrl
 
 
     Public Function IsItemSelected() As Boolean Implements Interfaces.ISelection.IsItemSelected
@@ -169,7 +169,7 @@ Public Class CtrlForbiddenSelection
             Return True
         End If
     End Function
-    Public Function GetForBiddenID() As Guid Implements Interfaces.ISelection.GetForBiddenID
+    Public Function GetForBiddenID() As Guid
         Dim row As System.Data.DataRowView
 
         ' Callers check IsItemSelected first. Without a selection no Guid is read from a row.
@@ -178,7 +178,7 @@ Public Class CtrlForbiddenSelection
             Return New Guid(Crm.ClsGuid.ToGuid(row("ForBiddenID")))
         End If
     End Function
-    Public Sub OkClick() Implements Interfaces.ISelection.OkClick
+    Public Sub OkClick()
         If LstForbidden.SelectedIndex <> -1 Then
 
 
@@ -370,7 +370,7 @@ Public Class CtrlForbiddenSelection
 
     End Sub
 
-    Public Function LayoutSelectionScreen() Implements Interfaces.ISelection.LayoutSelectionScreen
+    Public Function LayoutSelectionScreen()
         LstForbidden.MinHeight = 200
         LstForbidden.BorderThickness = New System.Windows.Thickness(1)
     End Function

@@ -46,7 +46,7 @@ Partial Public Class CtrlForbiddenWordsSelection
     ''' <summary>
     ''' The setter also pushes the value to forbiddenwords, so set it before Load.
     ''' </summary>
-    Public Property ConnectionString()
+    Public Property ConnectionString() Implements Interfaces.ISelection.ConnectionString
         Get
             Return _connectionstring
         End Get
@@ -70,7 +70,7 @@ Partial Public Class CtrlForbiddenWordsSelection
     ''' <summary>
     ''' Rebuilds the list from ExtraFilter alone, so any search text is dropped.
     ''' </summary>
-    Public Sub Load()
+    Public Sub Load() Implements Interfaces.ISelection.Load
         _IsLoading = True
 
         loadAlfabet()
@@ -85,7 +85,7 @@ Partial Public Class CtrlForbiddenWordsSelection
         BrdExtendedEditFooter.Visibility = Windows.Visibility.Hidden
         Rmatagrid.Visibility = Windows.Visibility.Collapsed
     End Sub
-    Public Sub visiblemenus(vis As Windows.Visibility) Implements Interfaces.ISelection.visiblemenus
+    Public Sub visiblemenus(vis As Windows.Visibility)
 
     End Sub
 
@@ -104,7 +104,7 @@ Partial Public Class CtrlForbiddenWordsSelection
 
     Dim _NoHidden As Boolean
 
-    Public Property Hidden As Boolean
+    Public Property Hidden As Boolean Implements Interfaces.ISelection.Hidden
         Get
             Return _NoHidden
         End Get
@@ -118,7 +118,7 @@ Partial Public Class CtrlForbiddenWordsSelection
     ''' When Hidden is True, hidden rows are excluded. For example, "GroupID = 1" becomes "GroupID =
     ''' 1 and Hidden = False", and an empty filter becomes " Hidden = False".
     ''' </summary>
-    Public Property ExtraFilter As String
+    Public Property ExtraFilter As String Implements Interfaces.ISelection.ExtraFilter
         Get
             If Hidden = True Then
                 If _ExtraFilter = "" Then
@@ -166,8 +166,8 @@ Partial Public Class CtrlForbiddenWordsSelection
     Public Event ClickItemLong(ByVal ForbiddenWordID As System.Guid) Implements Interfaces.ISelection.ClickItemLong
     Public Event ClickEdit() Implements Interfaces.ISelection.ClickEdit
     Public Event ClickClose() Implements Interfaces.ISelection.ClickClose
-    Public Event ClickItemUrl(ByVal ForbiddenWordID As System.Guid, Url As String) Implements Interfaces.ISelection.ClickItemUrl
-    Public Event ClickItemListUrl(ByVal ForbiddenWordID As System.Guid, Url As List(Of String)) Implements Interfaces.ISelection.ClickItemListUrl
+    Public Event ClickItemUrl(ByVal Url As String) Implements Interfaces.ISelection.ClickItemUrl
+    Public Event ClickItemListUrl(ByVal Urls As List(Of String)) Implements Interfaces.ISelection.ClickItemListUrl
 
     ''' <summary>
     ''' Returns False by default when nothing is selected.
@@ -185,7 +185,7 @@ Partial Public Class CtrlForbiddenWordsSelection
 
         If LstForbiddenWords.SelectedIndex <> -1 Then
 
-            Dim row As Data.DataRowView = LstForbiddenWords.SelectedItem
+            Dim row As DataRowView = LstForbiddenWords.SelectedItem
 
             Dim ForbiddenWordID As Guid = New Guid(Crm.ClsGuid.ToGuid(row("ForbiddenWordID")))
             Return ForbiddenWordID
@@ -194,7 +194,7 @@ Partial Public Class CtrlForbiddenWordsSelection
     End Function
 
 
-    Public Sub OkClick() Implements Interfaces.ISelection.OkClick
+    Public Sub OkClick()
         If LstForbiddenWords.SelectedIndex <> -1 Then
             ' The property is set before the event is raised, so ClickItem handlers can read
             ' ForbiddenWordID. ReturnOk only turns True after the handlers return.
@@ -378,7 +378,7 @@ Partial Public Class CtrlForbiddenWordsSelection
         Load()
     End Sub
 
-    Public Sub Refresh()
+    Public Sub Refresh() Implements Interfaces.ISelection.Refresh
 
     End Sub
 

@@ -147,10 +147,10 @@ Partial Public Class CtrlGroupsSelection
     Event ClickItemLong(ByVal uniqueidentifier As Guid) Implements Interfaces.ISelection.ClickItemLong
     Event ClickEdit() Implements Interfaces.ISelection.ClickEdit
     Event ClickClose() Implements Interfaces.ISelection.ClickClose
-    Event ClickItemUrl(ByVal uniqueidentifier As Guid, ByVal url As String) Implements Interfaces.ISelection.ClickItemUrl
-    Event ClickItemListUrl(ByVal uniqueidentifier As Guid, ByVal t As List(Of String)) Implements Interfaces.ISelection.ClickItemListUrl
+    Event ClickItemUrl(ByVal Url As String) Implements Interfaces.ISelection.ClickItemUrl
+    Event ClickItemListUrl(ByVal Urls As List(Of String)) Implements Interfaces.ISelection.ClickItemListUrl
 
-    Function IsItemSelected() As Boolean
+    Function IsItemSelected() As Boolean Implements Interfaces.ISelection.IsItemSelected
         If lstgroups.SelectedIndex <> -1 Then Return True
         Return False
     End Function
@@ -171,7 +171,7 @@ Partial Public Class CtrlGroupsSelection
         End If
     End Sub
     Private _ReturnOk As Boolean
-    Public Property ReturnOk() As Boolean
+    Public Property ReturnOk() As Boolean Implements Interfaces.ISelection.ReturnOk
         Get
             Return _ReturnOk
         End Get
@@ -336,7 +336,7 @@ Partial Public Class CtrlGroupsSelection
         Load()
     End Sub
 
-    Public Sub Refresh()
+    Public Sub Refresh() Implements Interfaces.ISelection.Refresh
 
     End Sub
     Public Function LayoutSelectionScreen()

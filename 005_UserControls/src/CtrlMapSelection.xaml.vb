@@ -71,7 +71,7 @@ Partial Public Class CtrlMapSelection
     ''' <summary>
     ''' _IsLoading is raised for the whole rebuild and cleared only at the end.
     ''' </summary>
-    Public Sub Load()
+    Public Sub Load() Implements Interfaces.ISelection.Load
         _IsLoading = True
         ' ViewMap 0 is the flat list; any other value loads the grouped view.
         If options.ViewMap = 0 Then
@@ -206,7 +206,7 @@ Partial Public Class CtrlMapSelection
     Public Sub SetVisibility(VisState As System.Windows.Visibility) Implements Interfaces.ISelection.SetVisibility
         Visibility = VisState
     End Sub
-    Public Sub SetFocusText()
+    Public Sub SetFocusText() Implements Interfaces.ISelection.SetFocusText
 
         SearchAlfabet.Focus()
         SearchAlfabet.setFocusText()
@@ -221,7 +221,7 @@ Partial Public Class CtrlMapSelection
     Public Event ClickItemListUrl(ByVal value As List(Of String)) Implements Interfaces.ISelection.ClickItemListUrl
 
 
-    Public Function IsItemSelected() As Boolean
+    Public Function IsItemSelected() As Boolean Implements Interfaces.ISelection.IsItemSelected
         If LstMap.SelectedIndex <> -1 Then Return True
         Return False
 
@@ -258,7 +258,7 @@ Partial Public Class CtrlMapSelection
     End Property
 
     Dim _mapid As Guid = Nothing
-    Property MapID As Guid Implements ISelection.MapID
+    Property MapID As Guid
         Get
             Return _mapid
         End Get
@@ -306,7 +306,7 @@ Partial Public Class CtrlMapSelection
         RaiseEvent ClickEdit()
     End Sub
 
-    Public Sub openSelection() Implements Interfaces.ISelection.openSelection
+    Public Sub openSelection()
     End Sub
 
 

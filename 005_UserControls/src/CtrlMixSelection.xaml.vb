@@ -29,7 +29,7 @@ Partial Public Class CtrlMixSelection : Inherits UserControl : Implements ISelec
     End Sub
     Private Sub LstMix_SelectionChanged(ByVal sender As Object, ByVal e As SelectionChangedEventArgs) Handles LstMix.SelectionChanged
     End Sub
-    Property ConnectionString()
+    Property ConnectionString() Implements Interfaces.ISelection.ConnectionString
         Get
             Return _connectionstring
         End Get
@@ -55,7 +55,7 @@ Partial Public Class CtrlMixSelection : Inherits UserControl : Implements ISelec
     ''' ViewMix 0 shows the flat list and any other value the grouped one. _IsLoading stays true
     ''' while the list is rebuilt.
     ''' </summary>
-    Sub Load()
+    Sub Load() Implements Interfaces.ISelection.Load
         _IsLoading = True
         If options.ViewMix = 0 Then
             loadAlfabet()
@@ -93,7 +93,7 @@ Partial Public Class CtrlMixSelection : Inherits UserControl : Implements ISelec
     End Property
 
     Private _NoHidden As Boolean
-    Public Property Hidden() As Boolean
+    Public Property Hidden() As Boolean Implements Interfaces.ISelection.Hidden
         Get
             Return _NoHidden
         End Get
@@ -102,7 +102,7 @@ Partial Public Class CtrlMixSelection : Inherits UserControl : Implements ISelec
         End Set
     End Property
     Private _ExtraFilter As String = ""
-    Public Property ExtraFilter() As String
+    Public Property ExtraFilter() As String Implements Interfaces.ISelection.ExtraFilter
         Get
             ' When Hidden is true, rows flagged Hidden are left out. With no base filter the
             ' clause stands alone; otherwise it is joined to it with "and".
@@ -157,12 +157,12 @@ Partial Public Class CtrlMixSelection : Inherits UserControl : Implements ISelec
         setview(viewLayout.Alfabet)
     End Function
 
-    Sub SetVisibility(ByVal VisState As Visibility)
+    Sub SetVisibility(ByVal VisState As Visibility) Implements Interfaces.ISelection.SetVisibility
         Me.Visibility = VisState
     End Sub
 
 
-    Sub SetFocusText()
+    Sub SetFocusText() Implements Interfaces.ISelection.SetFocusText
         SearchAlfabet.Focus()
         SearchAlfabet.setFocusText()
     End Sub
@@ -177,7 +177,7 @@ Partial Public Class CtrlMixSelection : Inherits UserControl : Implements ISelec
     ''' <summary>
     ''' When nothing is selected the function falls through and returns False.
     ''' </summary>
-    Public Function IsItemSelected() As Boolean
+    Public Function IsItemSelected() As Boolean Implements Interfaces.ISelection.IsItemSelected
         If LstMix.SelectedIndex <> -1 Then
             Return True
         End If
@@ -206,7 +206,7 @@ Partial Public Class CtrlMixSelection : Inherits UserControl : Implements ISelec
     End Sub
 
     Private _ReturnOk As Boolean
-    Public Property ReturnOk() As Boolean
+    Public Property ReturnOk() As Boolean Implements Interfaces.ISelection.ReturnOk
         Get
             Return _ReturnOk
         End Get
@@ -216,7 +216,7 @@ Partial Public Class CtrlMixSelection : Inherits UserControl : Implements ISelec
     End Property
 
     Private _mixid As Guid = Nothing
-    Public Property MixID() As Guid Implements ISelection.ItemID
+    Public Property MixID() As Guid
         Get
             Return _mixid
         End Get

@@ -64,7 +64,7 @@ Public Class CtrlPageSpecialSelection
         ' Voeg alle initialisaties toe na de aanroep van InitializeComponent().
 
     End Sub
-    Public Sub Load()
+    Public Sub Load() Implements Interfaces.ISelection.Load
         _IsLoading = True
 
         loadAlfabet()
@@ -133,12 +133,12 @@ Public Class CtrlPageSpecialSelection
     End Sub
 
     Public Event ClickItem(PageSpecialid As Guid) Implements ISelection.ClickItem
-    Public Event ClickItemLong(language As Byte) Implements ISelection.ClickItemLong
+    Public Event ClickItemLong(ByVal ID As Guid) Implements ISelection.ClickItemLong
 
     Public Event ClickEdit() Implements ISelection.ClickEdit
     Public Event ClickClose() Implements ISelection.ClickClose
     Public Event ClickItemUrl(url As String) Implements ISelection.ClickItemUrl
-    Public Event ClickItemListUrl(key As Guid) Implements ISelection.ClickItemListUrl
+    Public Event ClickItemListUrl(ByVal Urls As List(Of String)) Implements ISelection.ClickItemListUrl
 
 
     Public Function IsItemSelected() As Boolean Implements ISelection.IsItemSelected
@@ -169,7 +169,7 @@ Public Class CtrlPageSpecialSelection
     End Sub
 
     Private _ReturnOk As Boolean
-    Public Property ReturnOk As Boolean
+    Public Property ReturnOk As Boolean Implements Interfaces.ISelection.ReturnOk
         Get
             Return _ReturnOk
         End Get
@@ -238,7 +238,7 @@ Public Class CtrlPageSpecialSelection
         Load()
     End Sub
 
-    Public Sub Refresh()
+    Public Sub Refresh() Implements Interfaces.ISelection.Refresh
     End Sub
 
     Public Function LayoutSelectionScreen()

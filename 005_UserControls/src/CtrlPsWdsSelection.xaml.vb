@@ -65,7 +65,7 @@ Partial Public Class CtrlPsWdsSelection
         _IsLoading = False
 
     End Sub
-    Sub GridEditInvisible() Implements ISelection.GridEditInvisible
+    Sub GridEditInvisible()
         ' The footer is Hidden, so it keeps its row height. The menu item is Collapsed, so it
         ' takes no space in the menu.
         SptExtendedEditFooter.Visibility = Windows.Visibility.Hidden
@@ -120,7 +120,7 @@ Partial Public Class CtrlPsWdsSelection
     ''' Callers through ISelection get the grouped view, but Load and the refresh image use the
     ''' ungrouped loadAlfabet below.
     ''' </summary>
-    Function loadAlfabet2() As Object Implements ISelection.loadAlfabet
+    Function loadAlfabet2() As Object
         dvw = pswds.GetListPsWds(ExtraFilter)
 
         Dim GroupView = CollectionViewSource.GetDefaultView(dvw)
@@ -141,11 +141,11 @@ Partial Public Class CtrlPsWdsSelection
 
     End Function
 
-    Public Sub SetVisibility(ByVal VisState As System.Windows.Visibility)
+    Public Sub SetVisibility(ByVal VisState As System.Windows.Visibility) Implements Interfaces.ISelection.SetVisibility
         Me.Visibility = VisState
     End Sub
 
-    Public Sub SetFocusText()
+    Public Sub SetFocusText() Implements Interfaces.ISelection.SetFocusText
         SearchAlfabet.Focus()
         SearchAlfabet.setFocusText()
     End Sub
@@ -158,7 +158,7 @@ Partial Public Class CtrlPsWdsSelection
     Public Event ClickItemUrl(ByVal Url As String) Implements ISelection.ClickItemUrl
     Public Event ClickItemListUrl(ByVal vList As List(Of String)) Implements ISelection.ClickItemListUrl
 
-    Public Function IsItemSelected() As Boolean
+    Public Function IsItemSelected() As Boolean Implements Interfaces.ISelection.IsItemSelected
         If LstPsWds.SelectedIndex <> -1 Then
             Return True
         End If
@@ -173,7 +173,7 @@ Partial Public Class CtrlPsWdsSelection
 
         If LstPsWds.SelectedIndex <> -1 Then
             dvr = LstPsWds.SelectedItem
-            Return ClsGuid.ToGuid(CType(dvr("PsWdID"), Guid))
+            Return New Guid(ClsGuid.ToGuid(CType(dvr("PsWdID"), Guid)))
         End If
     End Function
 
@@ -288,7 +288,7 @@ Partial Public Class CtrlPsWdsSelection
 
         ' Fetch loads the record so the prompt can show its name and Delete acts on that record.
         pswds.Fetch(GetPsWdID)
-        If Not clsMessageBox.MessageBoxYesNo("Do you want to delete the current record " & pswds.PassWordName & "?", "Albatross Rss", Window.GetWindow(Me)) Then
+        If Not APControls.clsMessageBox.MessageBoxYesNo("Do you want to delete the current record " & pswds.PassWordName & "?", "Albatross Rss", Window.GetWindow(Me)) Then
             Return
         End If
 
@@ -379,7 +379,7 @@ Partial Public Class CtrlPsWdsSelection
 #Region "INTERFACE ISELECTION"
 
 
-    Function LayoutSelectionScreen() Implements ISelection.LayoutSelectionScreen
+    Function LayoutSelectionScreen()
         Me.LstPsWds.MinHeight = 200
         Me.LstPsWds.BorderThickness = New Thickness(1)
     End Function

@@ -130,12 +130,13 @@ Partial Public Class CtrlRssFeedRootSelection
     SearchAlfabet.Focus()
     SearchAlfabet.setFocusText()
   End Sub
-  Public Event ClickItem(ByVal Id As Long) Implements Interfaces.ISelection.ClickItem
-  Public Event ClickItemLong(ByVal Id As Long) Implements Interfaces.ISelection.ClickItemLong
+  Public Event ClickItem(ByVal Id As Guid) Implements Interfaces.ISelection.ClickItem
+  Public Event ClickItemLong(ByVal Id As Long)
+  Public Event ClickItemGuid(ByVal Id As Guid) Implements Interfaces.ISelection.ClickItemLong
   Public Event ClickEdit() Implements Interfaces.ISelection.ClickEdit
   Public Event ClickClose() Implements Interfaces.ISelection.ClickClose
   Public Event ClickItemUrl(ByVal LoadUrl As String) Implements Interfaces.ISelection.ClickItemUrl
-  Public Event ClickItemListUrl(ByVal htmllist As System.Collections.Generic.List(Of Interfaces.ISelection.klantpaginas)) Implements Interfaces.ISelection.ClickItemListUrl
+  Public Event ClickItemListUrl(ByVal Urls As List(Of String)) Implements Interfaces.ISelection.ClickItemListUrl
   Public Function IsItemSelected() As Boolean Implements Interfaces.ISelection.IsItemSelected
     ' SelectedIndex is -1 when no row is selected.
     If LstRssFeedRoot.SelectedIndex <> -1 Then
@@ -147,13 +148,13 @@ Partial Public Class CtrlRssFeedRootSelection
   ''' With no selection the function falls through and returns 0, so callers check IsItemSelected
   ''' first.
   ''' </summary>
-  Public Function GetRssFeedRootID() As Long Implements Interfaces.ISelection.GetItemID
+  Public Function GetRssFeedRootID() As Long
     If LstRssFeedRoot.SelectedIndex <> -1 Then
       Dim dv As DataRowView = LstRssFeedRoot.SelectedItem
       Return dv("RssFeedRootID")
     End If
   End Function
-  Public Sub OkClick() Implements Interfaces.ISelection.OkClick
+  Public Sub OkClick()
     ' Without a selection nothing is raised and ReturnOk is unchanged.
     If LstRssFeedRoot.SelectedIndex <> -1 Then
       ' GetRssFeedRootID returns a Long, but the property is Integer. An ID outside the Integer
@@ -318,7 +319,7 @@ Partial Public Class CtrlRssFeedRootSelection
   Private Sub IMGCorner_MouseLeftButtonDown(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles IMGCorner.MouseLeftButtonDown
     Load()
   End Sub
-  Public Sub Refresh()
+  Public Sub Refresh() Implements Interfaces.ISelection.Refresh
   End Sub
   Public Function LayoutSelectionScreen()
     LstRssFeedRoot.MinHeight = 200

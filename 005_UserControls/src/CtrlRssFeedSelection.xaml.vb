@@ -20,7 +20,7 @@ Partial Public Class CtrlRssFeedSelection
     Dim _ExtraFilter As String = ""
 
     Event ClickItem(ByVal _RssFeedID As System.Guid) Implements Interfaces.ISelection.ClickItem
-    Event ClickItemLong() Implements Interfaces.ISelection.ClickItemLong
+    Event ClickItemLong(ByVal ID As Guid) Implements Interfaces.ISelection.ClickItemLong
     Event ClickEdit() Implements Interfaces.ISelection.ClickEdit
     Event ClickClose() Implements Interfaces.ISelection.ClickClose
     Event ClickItemUrl(ByVal TagName As String) Implements Interfaces.ISelection.ClickItemUrl
@@ -30,7 +30,7 @@ Partial Public Class CtrlRssFeedSelection
     Dim _rssfeedid As Guid = Nothing
     Dim blockGuid As Guid
 
-    Public Sub Unload() Implements ISelection.Unload
+    Public Sub Unload()
         ' The new ClsRssFeed is not given the connection string here; AddNewITem sets it again
         ' before use.
         rssfeed = New ClsRssFeed
@@ -134,7 +134,7 @@ Partial Public Class CtrlRssFeedSelection
             _UniqueIdentifier = value
         End Set
     End Property
-    Public Property Hidden() As Boolean
+    Public Property Hidden() As Boolean Implements Interfaces.ISelection.Hidden
         Get
             Return _NoHidden
         End Get
@@ -149,7 +149,7 @@ Partial Public Class CtrlRssFeedSelection
     ''' example, an empty _ExtraFilter gives " Hidden = False" and "GroupID = 1" gives "GroupID = 1
     ''' and Hidden = False"; the empty case avoids a leading "and".
     ''' </summary>
-    Public Property ExtraFilter() As String
+    Public Property ExtraFilter() As String Implements Interfaces.ISelection.ExtraFilter
         Get
             If Hidden = True Then
                 If _ExtraFilter = "" Then
@@ -269,7 +269,7 @@ Partial Public Class CtrlRssFeedSelection
             _ReturnOk = value
         End Set
     End Property
-    Public Property RssFeedID() As Guid Implements ISelection.ID
+    Public Property RssFeedID() As Guid
         Get
             Return _rssfeedid
         End Get
@@ -318,7 +318,7 @@ Partial Public Class CtrlRssFeedSelection
     Private Sub SptExtendedEdit1_MouseLeftButtonDown(sender As Object, e As System.Windows.Input.MouseButtonEventArgs) Handles SptExtendedEditFooter.PreviewMouseLeftButtonDown
         RaiseEvent ClickEdit()
     End Sub
-    Public Sub openSelection() Implements ISelection.openSelection
+    Public Sub openSelection()
 
 
     End Sub

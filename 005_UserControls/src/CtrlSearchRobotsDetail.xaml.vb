@@ -268,7 +268,7 @@ Partial Public Class CtrlSearchRobotsDetail
 
         ' The dialog only appears when sound is off, but the message is spoken in both cases.
         If ErrorMessage <> "" Then
-            If Not options.Sound Then clsMessageBox.MessageBoxOK(ErrorMessage, "Input Error", Window.GetWindow(Me))
+            If Not options.Sound Then APControls.clsMessageBox.MessageBoxOK(ErrorMessage, "Input Error", Window.GetWindow(Me))
             speaker.Speak("" & ErrorMessage)
         End If
 
@@ -378,7 +378,7 @@ Partial Public Class CtrlSearchRobotsDetail
             Dim uc As New Crm.ClsGroups
             CmbGroupID.Init(uc.DvwGroups, "GroupName", "GroupID", SearchRobots.GroupID)
         Else
-            clsMessageBox.MessageBoxOK("You don't have the user rights to add new categories", "No User Rights", Window.GetWindow(Me))
+            APControls.clsMessageBox.MessageBoxOK("You don't have the user rights to add new categories", "No User Rights", Window.GetWindow(Me))
         End If
     End Sub
 #End Region

@@ -246,18 +246,18 @@ Partial Public Class CtrlSearchRobotsSelection
         Me.Visibility = VisState
     End Sub
 
-    Public Sub SetFocusText() Implements ISelection.FocusText
+    Public Sub SetFocusText() Implements Interfaces.ISelection.SetFocusText
         SearchAlfabet.Focus()
         SearchAlfabet.setFocusText()
     End Sub
 
 
     Public Event ClickItem(ByVal UniqueId As System.Guid) Implements ISelection.ClickItem
-    Public Event ClickItemLong(ByVal s As String) Implements ISelection.ClickItemLong
+    Public Event ClickItemLong(ByVal ID As Guid) Implements ISelection.ClickItemLong
     Public Event ClickEdit() Implements ISelection.ClickEdit
     Public Event ClickClose() Implements ISelection.ClickClose
-    Public Event ClickItemUrl(ByVal Url As String, ByVal firstTitle As String) Implements ISelection.ClickItemUrl
-    Public Event ClickItemListUrl(ByVal lsturls As ArrayList, ByVal firstTitle As String) Implements ISelection.ClickItemListUrl
+    Public Event ClickItemUrl(ByVal Url As String) Implements ISelection.ClickItemUrl
+    Public Event ClickItemListUrl(ByVal Urls As List(Of String)) Implements ISelection.ClickItemListUrl
 
     Public Function IsItemSelected() As Boolean Implements ISelection.IsItemSelected
         If LstSearchRobots.SelectedIndex <> -1 Then
@@ -286,7 +286,7 @@ Partial Public Class CtrlSearchRobotsSelection
     ''' ReturnOk is set after the event is raised, so ClickItem handlers still see its previous
     ''' value. With no selection, nothing is raised.
     ''' </summary>
-    Public Sub OkClick() Implements ISelection.Ok
+    Public Sub OkClick()
         If LstSearchRobots.SelectedIndex <> -1 Then
             SearchRobotsID = GetSearchRobotsID()
             RaiseEvent ClickItem(SearchRobotsID)
@@ -359,7 +359,7 @@ Partial Public Class CtrlSearchRobotsSelection
     End Sub
 
 
-    Public Sub openSelection() Implements ISelection.OpenSelection
+    Public Sub openSelection()
 
     End Sub
     Private Sub CtrlSearchRobotsSelection_Loaded(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles Me.Loaded
@@ -479,7 +479,7 @@ Partial Public Class CtrlSearchRobotsSelection
     End Sub
 
 
-    Public Sub BlockMouseEnter(ByVal Gd As Guid) Implements ISelection.BlockMouseEnter
+    Public Sub BlockMouseEnter(ByVal Gd As Guid)
 
     End Sub
 
@@ -550,7 +550,7 @@ Partial Public Class CtrlSearchRobotsSelection
         Load()
     End Sub
 
-    Public Sub Refresh()
+    Public Sub Refresh() Implements Interfaces.ISelection.Refresh
 
     End Sub
 

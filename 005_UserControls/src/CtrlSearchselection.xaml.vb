@@ -27,11 +27,11 @@ Partial Public Class CtrlSearchSelection
     'Events
 
     Public Event ClickItem(ByVal obj As Guid) Implements Interfaces.ISelection.ClickItem
-    Public Event ClickItemLong(ByVal obj As DataTable) Implements Interfaces.ISelection.ClickItemLong
+    Public Event ClickItemLong(ByVal ID As Guid) Implements Interfaces.ISelection.ClickItemLong
     Public Event ClickEdit() Implements Interfaces.ISelection.ClickEdit
     Public Event ClickClose() Implements Interfaces.ISelection.ClickClose
-    Public Event ClickItemUrl(ByVal obj As Guid, ByVal url As String) Implements Interfaces.ISelection.ClickItemUrl
-    Public Event ClickItemListUrl(ByVal dtable As DataTable) Implements Interfaces.ISelection.ClickItemListUrl
+    Public Event ClickItemUrl(ByVal Url As String) Implements Interfaces.ISelection.ClickItemUrl
+    Public Event ClickItemListUrl(ByVal Urls As List(Of String)) Implements Interfaces.ISelection.ClickItemListUrl
     Private _ReturnOk As Boolean
     Private _searchid As Guid = Nothing
 
@@ -66,7 +66,7 @@ Partial Public Class CtrlSearchSelection
     Private Sub LstSearch_SelectionChanged(ByVal sender As Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs) Handles LstSearch.SelectionChanged
 
     End Sub
-    Public Property ConnectionString()
+    Public Property ConnectionString() Implements Interfaces.ISelection.ConnectionString
         Get
             Return _connectionstring
         End Get
@@ -88,7 +88,7 @@ Partial Public Class CtrlSearchSelection
     ''' <summary>
     ''' Load reapplies ExtraFilter and rebinds the list, which clears the current selection.
     ''' </summary>
-    Public Sub Load()
+    Public Sub Load() Implements Interfaces.ISelection.Load
         _IsLoading = True
         loadAlfabet()
         LstSearch.IsTabStop = False
@@ -116,7 +116,7 @@ Partial Public Class CtrlSearchSelection
             _UniqueIdentifier = value
         End Set
     End Property
-    Public Property Hidden() As Boolean
+    Public Property Hidden() As Boolean Implements Interfaces.ISelection.Hidden
         Get
             Return _NoHidden
         End Get
@@ -160,15 +160,15 @@ Partial Public Class CtrlSearchSelection
         LstSearch.DataContext = dvw
 
     End Function
-    Public Sub SetVisibility(ByVal VisState As Visibility)
+    Public Sub SetVisibility(ByVal VisState As Visibility) Implements Interfaces.ISelection.SetVisibility
         Me.Visibility = VisState
     End Sub
-    Public Sub SetFocusText()
+    Public Sub SetFocusText() Implements Interfaces.ISelection.SetFocusText
         SearchAlfabet.Focus()
         SearchAlfabet.setFocusText()
     End Sub
 
-    Public Function IsItemSelected() As Boolean
+    Public Function IsItemSelected() As Boolean Implements Interfaces.ISelection.IsItemSelected
 
         If LstSearch.SelectedIndex <> -1 Then
             Return True
@@ -201,7 +201,7 @@ Partial Public Class CtrlSearchSelection
         End If
 
     End Sub
-    Public Property ReturnOk() As Boolean
+    Public Property ReturnOk() As Boolean Implements Interfaces.ISelection.ReturnOk
         Get
             Return _ReturnOk
         End Get

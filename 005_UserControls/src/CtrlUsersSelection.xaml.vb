@@ -47,7 +47,7 @@ Partial Public Class CtrlUsersSelection
     ''' <summary>
     ''' The value is passed straight to users, so it must be set before Load.
     ''' </summary>
-    Public Property ConnectionString()
+    Public Property ConnectionString() Implements Interfaces.ISelection.ConnectionString
         Get
             Return _connectionstring
         End Get
@@ -75,7 +75,7 @@ Partial Public Class CtrlUsersSelection
     End Property
 
 #Region "Interface Implementation"
-    Public Sub Load()
+    Public Sub Load() Implements Interfaces.ISelection.Load
         ' The list is not a tab stop, so keyboard input starts in the search box.
         _IsLoading = True
         loadAlfabet()
@@ -146,8 +146,8 @@ Partial Public Class CtrlUsersSelection
     Public Event ClickItemLong(uniqueIdentifier As System.Guid) Implements Interfaces.ISelection.ClickItemLong
     Public Event ClickEdit() Implements Interfaces.ISelection.ClickEdit
     Public Event ClickClose() Implements Interfaces.ISelection.ClickClose
-    Public Event ClickItemUrl(uniqueIdentifier As System.Guid, entityName As String) Implements Interfaces.ISelection.ClickItemUrl
-    Public Event ClickItemListUrl(uniqueIdentifier As System.Guid, entityName As String) Implements Interfaces.ISelection.ClickItemListUrl
+    Public Event ClickItemUrl(ByVal Url As String) Implements Interfaces.ISelection.ClickItemUrl
+    Public Event ClickItemListUrl(ByVal Urls As List(Of String)) Implements Interfaces.ISelection.ClickItemListUrl
 
     Public Function IsItemSelected() As Boolean Implements Interfaces.ISelection.IsItemSelected
         If LstUsers.SelectedIndex <> -1 Then
@@ -171,7 +171,7 @@ Partial Public Class CtrlUsersSelection
     ''' Without a selection nothing is raised. UserID is stored before ClickItem so handlers can
     ''' read it, and ReturnOk is set only afterwards.
     ''' </summary>
-    Public Sub OkClick() Implements Interfaces.ISelection.OkClick
+    Public Sub OkClick()
         If LstUsers.SelectedIndex <> -1 Then
             UserID = GetUserID()
             RaiseEvent ClickItem(UserID)

@@ -27,7 +27,7 @@ Partial Public Class CtrlWindowsProgramSelection
     Public Event ClickItemLong(ByVal Guid As Guid) Implements ISelection.ClickItemLong
     Public Event ClickEdit() Implements Interfaces.ISelection.ClickEdit
     Public Event ClickClose() Implements Interfaces.ISelection.ClickClose
-    Public Event ClickItemUrl(ByVal URL As String, ByVal Guid As Guid, ByVal DOCID As String, type As Integer) Implements Interfaces.ISelection.ClickItemUrl
+    Public Event ClickItemUrl(ByVal Url As String) Implements Interfaces.ISelection.ClickItemUrl
     Public Event ClickItemListUrl As Interfaces.ISelection.ClickItemListUrlEventHandler Implements ISelection.ClickItemListUrl
     Dim _ReturnOk As Boolean
     Dim _windowprogramid As New Guid
@@ -250,7 +250,7 @@ Partial Public Class CtrlWindowsProgramSelection
     ''' Returns Guid.Empty when nothing is selected, because the function then ends without a
     ''' Return.
     ''' </summary>
-    Public Function GetWindowProgramID() As System.Guid Implements ISelection.GetID_DocumentID
+    Public Function GetWindowProgramID() As System.Guid
 
         Dim programID As Guid
         Dim drw As DataRowView
@@ -511,7 +511,7 @@ Partial Public Class CtrlWindowsProgramSelection
         Load()
     End Sub
 
-    Public Sub Refresh()
+    Public Sub Refresh() Implements Interfaces.ISelection.Refresh
 
     End Sub
 
@@ -552,7 +552,7 @@ Partial Public Class CtrlWindowsProgramSelection
 
     End Sub
 
-    Public Function LayoutSelectionScreen() As Object Implements ISelection.LayoutSelectionScreen
+    Public Function LayoutSelectionScreen() As Object
         LstWindowsProgram.MinHeight = 200
         LstWindowsProgram.BorderThickness = New Thickness(1)
 

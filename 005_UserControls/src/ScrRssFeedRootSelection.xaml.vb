@@ -79,9 +79,9 @@ Public Class ScrRssFeedRootSelection
     End Sub
 
     ''' <summary>
-    ''' The Guid in the event is not used; OkClick reads the ID from the current selection.
+    ''' The ID in the event is not used; OkClick reads the ID from the current selection.
     ''' </summary>
-    Private Sub RssFeedRoot_ClickItem(ByVal RssFeedRootID As System.Guid) Handles RssFeedRoot.ClickItem
+    Private Sub RssFeedRoot_ClickItem(ByVal RssFeedRootID As Long) Handles RssFeedRoot.ClickItemLong
         OkClick()
     End Sub
 

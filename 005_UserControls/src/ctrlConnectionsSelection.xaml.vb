@@ -70,7 +70,7 @@ Partial Public Class CtrlConnectionsSelection
         _IsLoading = False
     End Sub
 
-    Public Sub GridEditInvisible() Implements ISelection.GridEditInvisible
+    Public Sub GridEditInvisible()
         ' Hidden keeps the footer's space in the layout; Collapsed takes the menu item out of the
         ' context menu completely.
         SptExtendedEditFooter.Visibility = Windows.Visibility.Hidden
@@ -78,7 +78,7 @@ Partial Public Class CtrlConnectionsSelection
         Rmatagrid.Visibility = Windows.Visibility.Collapsed
     End Sub
 
-    Public Sub visiblemenus(vis As System.Windows.Visibility) Implements ISelection.visiblemenus
+    Public Sub visiblemenus(vis As System.Windows.Visibility)
         'nothing
 
         'nothing 
@@ -149,11 +149,11 @@ Partial Public Class CtrlConnectionsSelection
     End Sub
 
     Public Event ClickItem(Key As Guid) Implements ISelection.ClickItem
-    Public Event ClickItemLong(Key As String) Implements ISelection.ClickItemLong
+    Public Event ClickItemLong(ByVal ID As Guid) Implements ISelection.ClickItemLong
     Public Event ClickEdit() Implements ISelection.ClickEdit
     Public Event ClickClose() Implements ISelection.ClickClose
-    Public Event ClickItemUrl(Url As String, vszFormType As String) Implements ISelection.ClickItemUrl
-    Public Event ClickItemListUrl(Url As String(), vszFormType As String, vszText As String()) Implements ISelection.ClickItemListUrl
+    Public Event ClickItemUrl(ByVal Url As String) Implements ISelection.ClickItemUrl
+    Public Event ClickItemListUrl(ByVal Urls As List(Of String)) Implements ISelection.ClickItemListUrl
 
 
     Function IsItemSelected() As Boolean Implements ISelection.IsItemSelected
@@ -187,7 +187,7 @@ Partial Public Class CtrlConnectionsSelection
 
         End If
     End Sub
-    Public Property ReturnOk As Boolean
+    Public Property ReturnOk As Boolean Implements Interfaces.ISelection.ReturnOk
 
     Dim _connectionid As New Guid
     Public Property ConnectionID As Guid

@@ -102,7 +102,7 @@ Partial Public Class CtrlMultipleLinkSelection
     End Property
     Private _NoHidden As Boolean
 
-    Public Property Hidden As Boolean
+    Public Property Hidden As Boolean Implements Interfaces.ISelection.Hidden
         Get
             Return _NoHidden
         End Get
@@ -111,7 +111,7 @@ Partial Public Class CtrlMultipleLinkSelection
         End Set
     End Property
     Dim _ExtraFilter As String = ""
-    Public Property ExtraFilter As String
+    Public Property ExtraFilter As String Implements Interfaces.ISelection.ExtraFilter
         Get
             ' When Hidden is True, a clause excluding hidden rows is added. With "Type = 2" the
             ' result is "Type = 2 and Hidden = False"; with an empty filter it is " Hidden =
@@ -179,11 +179,11 @@ Partial Public Class CtrlMultipleLinkSelection
     End Sub
 
     Public Event ClickItem(ByVal Gd As System.Guid) Implements ISelection.ClickItem
-    Public Event ClickItemLong(ByVal _Code As String, ByVal Northing As Double, ByVal Easting As Double) Implements ISelection.ClickItemLong
+    Public Event ClickItemLong(ByVal ID As Guid) Implements ISelection.ClickItemLong
     Public Event ClickEdit() Implements ISelection.ClickEdit
     Public Event ClickClose() Implements ISelection.ClickClose
-    Public Event ClickItemUrl(ByVal _Maintablename As String, ByVal _Code As String, ByVal _Groupstable As String, ByVal _ExtraFilter As String, ByVal _urlCall As String, ByVal _SQL As String, ByVal _ProgramHelp As String, ByVal _Location As String, ByVal _DisplayStyle As String) Implements ISelection.ClickItemUrl
-    Public Event ClickItemListUrl(ByVal _urlCall As String) Implements ISelection.ClickItemListUrl
+    Public Event ClickItemUrl(ByVal Url As String) Implements ISelection.ClickItemUrl
+    Public Event ClickItemListUrl(ByVal Urls As List(Of String)) Implements ISelection.ClickItemListUrl
 
 
     Public Function IsItemSelected() As Boolean Implements ISelection.IsItemSelected
@@ -215,7 +215,7 @@ Partial Public Class CtrlMultipleLinkSelection
     End Sub
 
     Dim _ReturnOk As Boolean
-    Public Property ReturnOk As Boolean
+    Public Property ReturnOk As Boolean Implements Interfaces.ISelection.ReturnOk
         Get
             Return _ReturnOk
         End Get
@@ -366,7 +366,7 @@ Partial Public Class CtrlMultipleLinkSelection
         Me.Load()
     End Sub
 
-    Public Sub Refresh()
+    Public Sub Refresh() Implements Interfaces.ISelection.Refresh
 
     End Sub
 

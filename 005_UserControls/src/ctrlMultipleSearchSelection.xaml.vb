@@ -27,7 +27,7 @@ Partial Public Class CtrlMultipleSearchSelection
     End Sub
     Private Sub LstMultipleSearch_SelectionChanged(ByVal sender As System.Object, ByVal e As System.Windows.Controls.SelectionChangedEventArgs) Handles LstMultipleSearch.SelectionChanged
     End Sub
-    Public Property ConnectionString() As Object
+    Public Property ConnectionString() As Object Implements Interfaces.ISelection.ConnectionString
         Get
             Return _connectionstring
         End Get
@@ -40,7 +40,7 @@ Partial Public Class CtrlMultipleSearchSelection
     Public Sub New()
         InitializeComponent()
     End Sub
-    Public Sub Load()
+    Public Sub Load() Implements Interfaces.ISelection.Load
         _IsLoading = True
         ' ViewMultipleSearch 0 means the flat alphabetical list and 1 means the grouped list; the
         ' stored choice is restored on every load.
@@ -72,7 +72,7 @@ Partial Public Class CtrlMultipleSearchSelection
 
 
     Private _NoHidden As Boolean
-    Public Property Hidden As Boolean
+    Public Property Hidden As Boolean Implements Interfaces.ISelection.Hidden
         Get
             Return _NoHidden
         End Get
@@ -82,7 +82,7 @@ Partial Public Class CtrlMultipleSearchSelection
     End Property
 
     Private _ExtraFilter As String = ""
-    Public Property ExtraFilter As String
+    Public Property ExtraFilter As String Implements Interfaces.ISelection.ExtraFilter
         Get
             ' When Hidden is set, entries marked hidden are filtered out. An empty base filter
             ' yields just "Hidden = False", with no leading "and"; a base of "A = 1" yields "A = 1
@@ -143,11 +143,11 @@ Partial Public Class CtrlMultipleSearchSelection
         SearchAlfabet.setFocusText()
     End Sub
     Public Event ClickItem(ByVal Guid As Guid) Implements Interfaces.ISelection.ClickItem
-    Public Event ClickItemLong(ByVal Guid As Guid, ByVal Name As String) Implements Interfaces.ISelection.ClickItemLong
+    Public Event ClickItemLong(ByVal ID As Guid) Implements Interfaces.ISelection.ClickItemLong
     Public Event ClickEdit() Implements Interfaces.ISelection.ClickEdit
     Public Event ClickClose() Implements Interfaces.ISelection.ClickClose
-    Public Event ClickItemUrl(ByVal pn As System.Uri) Implements Interfaces.ISelection.ClickItemUrl
-    Public Event ClickItemListUrl(ByVal Lst As ObjectModel.ObservableCollection(Of System.Uri)) Implements Interfaces.ISelection.ClickItemListUrl
+    Public Event ClickItemUrl(ByVal Url As String) Implements Interfaces.ISelection.ClickItemUrl
+    Public Event ClickItemListUrl(ByVal Urls As List(Of String)) Implements Interfaces.ISelection.ClickItemListUrl
  
     Public Function IsItemSelected() As Boolean Implements Interfaces.ISelection.IsItemSelected
         ' A SelectedIndex of -1 means no entry is selected.
@@ -165,7 +165,7 @@ Partial Public Class CtrlMultipleSearchSelection
             Return panelid
         End If
     End Function
-    Public Sub OkClick() Implements Interfaces.ISelection.OkClick
+    Public Sub OkClick()
         ' Without a selection this does nothing. ReturnOk is set only after the ClickItem handlers
         ' have returned, so it is still False inside them.
         If LstMultipleSearch.SelectedIndex <> -1 Then
@@ -177,7 +177,7 @@ Partial Public Class CtrlMultipleSearchSelection
         End If
     End Sub
     Private _ReturnOk As Boolean
-    Public Property ReturnOk() As Boolean
+    Public Property ReturnOk() As Boolean Implements Interfaces.ISelection.ReturnOk
         Get
             Return _ReturnOk
         End Get
@@ -228,7 +228,7 @@ Partial Public Class CtrlMultipleSearchSelection
     Private Sub SptExtendedEdit1_MouseLeftButtonDown(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs) Handles SptExtendedEditFooter.PreviewMouseLeftButtonDown
         RaiseEvent ClickEdit()
     End Sub
-    Public Sub openSelection() Implements Interfaces.ISelection.openSelection
+    Public Sub openSelection()
     End Sub
     ''' <summary>
     ''' Focus is requested again once the control is loaded, because Focus has no effect before the
@@ -301,7 +301,7 @@ Partial Public Class CtrlMultipleSearchSelection
         Load()
     End Sub
 
-    Public Sub Refresh()
+    Public Sub Refresh() Implements Interfaces.ISelection.Refresh
     End Sub
 
     Private Sub hpLineLayout_Click(sender As Object, e As RoutedEventArgs) Handles hpLineLayout.Click
