@@ -11,6 +11,8 @@ Public Class ClsStateItems
     Public CurrentLocation As SourceXML
     'save
     Public Function Save()
+        ' A store made with New() (one per panel of the screens' feed list) has no file and stays in memory.
+        If FileName Is Nothing Then Return Nothing
         Using MyStore As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForAssembly()
             ' FileMode.Create truncates an existing file, so every Save rewrites the whole list.
             Using MyFileStream As New IsolatedStorageFileStream(FileName, FileMode.Create, MyStore)

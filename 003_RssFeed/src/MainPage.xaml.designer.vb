@@ -81,6 +81,16 @@ Partial Public Class MainPage
     Friend WithEvents hpNext As Global.System.Windows.Controls.HyperlinkButton
 
     '''<summary>
+    '''hpFullScreen Control
+    '''</summary>
+    Friend WithEvents hpFullScreen As Global.System.Windows.Controls.HyperlinkButton
+
+    '''<summary>
+    '''hpAddToFavorites Control
+    '''</summary>
+    Friend WithEvents hpAddToFavorites As Global.System.Windows.Controls.HyperlinkButton
+
+    '''<summary>
     '''txtUnread Control
     '''</summary>
     Friend WithEvents txtUnread As Global.System.Windows.Controls.TextBlock
@@ -111,7 +121,7 @@ Partial Public Class MainPage
             Return
         End If
         _contentLoaded = True
-        Global.System.Windows.Application.LoadComponent(Me, New System.Uri("/RssFeed;component/MainPage.xaml", System.UriKind.Relative))
+        Global.System.Windows.Application.LoadComponent(Me, New System.Uri("/RssFeedPages;component/MainPage.xaml", System.UriKind.Relative))
         Me.LayoutRoot = CType(Me.FindName("LayoutRoot"), Global.System.Windows.Controls.Grid)
         Me.GrdBrush = CType(Me.FindName("GrdBrush"), Global.System.Windows.Media.LinearGradientBrush)
         Me.RowExtraFunctons = CType(Me.FindName("RowExtraFunctons"), Global.System.Windows.Controls.RowDefinition)
@@ -127,6 +137,8 @@ Partial Public Class MainPage
         Me.hpAllFull = CType(Me.FindName("hpAllFull"), Global.System.Windows.Controls.HyperlinkButton)
         Me.hpRefresh = CType(Me.FindName("hpRefresh"), Global.System.Windows.Controls.HyperlinkButton)
         Me.hpNext = CType(Me.FindName("hpNext"), Global.System.Windows.Controls.HyperlinkButton)
+        Me.hpFullScreen = CType(Me.FindName("hpFullScreen"), Global.System.Windows.Controls.HyperlinkButton)
+        Me.hpAddToFavorites = CType(Me.FindName("hpAddToFavorites"), Global.System.Windows.Controls.HyperlinkButton)
         Me.txtUnread = CType(Me.FindName("txtUnread"), Global.System.Windows.Controls.TextBlock)
         Me.Scroll = CType(Me.FindName("Scroll"), Global.System.Windows.Controls.ScrollViewer)
         Me.backgroundImageBrush = CType(Me.FindName("backgroundImageBrush"), Global.System.Windows.Media.ImageBrush)

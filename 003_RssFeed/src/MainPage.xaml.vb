@@ -310,6 +310,9 @@ Partial Public Class MainPage
             Local = False
         End If
 
+        ' Full screen among several panels, and adding a web page's feed to the user's own.
+        If FamilityCount > 1 Then hpFullScreen.Visibility = Visibility.Visible
+        If FeedWebpage Then hpAddToFavorites.Visibility = Visibility.Visible
         If SetupItem.HiddenMenu Then
 
             ' With the menu hidden nothing is written to the read history.
@@ -730,6 +733,7 @@ Partial Public Class MainPage
         Catch ex As Exception
             waitcontrol.StopAn()
         End Try
+        RaiseEvent jobDone()
 
     End Sub
 
@@ -895,10 +899,8 @@ Partial Public Class MainPage
             If target Is Nothing Then
                 Return
             End If
-            ' The host page must contain an element with id webalbatross; its src receives the
-            ' resolved link.
-            Dim el As HtmlElement = HtmlPage.Document.GetElementById("webalbatross")
-            el.SetAttribute("src", target.AbsoluteUri)
+            ' The frame is the screen that hosts the panel; it receives the resolved link.
+            RaiseEvent UrlClicked(target.AbsoluteUri)
 
         Else
             ' ChromeComp is False here, so newWindow has no effect and refTarget decides between
@@ -1989,4 +1991,31 @@ Partial Public Class MainPage
     End Property
 
     Private _ColorDescription As System.Windows.Media.SolidColorBrush
+
+    ' Set by the screen that stacks one panel per feed (CtrlRssFeedActionSelection).
+    Public Property FamilityCount As Integer
+    Public Property FeedWebpage As Boolean
+    Public Property RssFeedID As Guid
+    Public Property PreviousHeight As GridLength
+    Public Property objRowDefinition As RowDefinition
+    Public Property objRowDefinitionSplitter As RowDefinition
+    Public Property RefreshNeeded As Boolean
+    Public Property RefreshDone As Boolean
+
+    Public Event UrlClicked(ByVal url As String)
+    Public Event UrlClickedList(ByVal url As List(Of String))
+    Public Event FullScreen(ByVal index As Integer, ByVal IsFullScreen As Boolean)
+    ' Raised when a fetched feed has been handled, so the screen can refresh the next one.
+    Public Event jobDone()
+    Public Event AddToFavorites(ByVal RssFeedID As Guid)
+
+    Private InFullScreen As Boolean
+    Private Sub hpFullScreen_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles hpFullScreen.Click
+        InFullScreen = Not InFullScreen
+        RaiseEvent FullScreen(mainindex, InFullScreen)
+    End Sub
+
+    Private Sub hpAddToFavorites_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles hpAddToFavorites.Click
+        RaiseEvent AddToFavorites(RssFeedID)
+    End Sub
 End Class

@@ -17,11 +17,17 @@ Partial Public Class Waiting
     End Sub
     Public Sub Start()
         LayoutRoot.Visibility = Windows.Visibility.Visible
-        IndicatorStoryboard.Begin()
+        IndicatorStoryboard.Begin(Me, True)
     End Sub
     Public Sub [StopAn]()
         LayoutRoot.Visibility = Windows.Visibility.Collapsed
-        IndicatorStoryboard.Stop()
+        IndicatorStoryboard.Stop(Me)
     End Sub
+    ' WPF keeps a keyed resource in Resources, not in a field of its own.
+    Private ReadOnly Property IndicatorStoryboard As Storyboard
+        Get
+            Return CType(Resources("IndicatorStoryboard"), Storyboard)
+        End Get
+    End Property
 
 End Class

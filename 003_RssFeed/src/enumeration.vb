@@ -4,6 +4,9 @@
 Public Enum controlstate
     Minstate = 1
     MaxState = 2
+    ' The names the screens' feed list uses for "Close all" and "Open all".
+    Csclose = Minstate
+    CsMax = MaxState
 End Enum
 
 Public Enum encoding

@@ -52,7 +52,7 @@ Partial Public Class rssmenu
             Return
         End If
         _contentLoaded = true
-        System.Windows.Application.LoadComponent(Me, New System.Uri("/RssFeed;component/rssmenu.xaml", System.UriKind.Relative))
+        System.Windows.Application.LoadComponent(Me, New System.Uri("/RssFeedPages;component/rssmenu.xaml", System.UriKind.Relative))
         Me.LayoutRoot = CType(Me.FindName("LayoutRoot"),System.Windows.Controls.Grid)
         Me.RwFeeds = CType(Me.FindName("RwFeeds"),System.Windows.Controls.RowDefinition)
         Me.c1 = CType(Me.FindName("c1"),System.Windows.Controls.ColumnDefinition)
