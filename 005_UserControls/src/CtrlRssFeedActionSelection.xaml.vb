@@ -144,7 +144,7 @@ Partial Public Class CtrlRssFeedActionSelection
 
   Public Event ClickItemListUrl(ByVal url As List(Of String)) Implements ISelection.ClickItemListUrl
 
-  Private WithEvents ColFeeds As New List(Of MainPage)
+  Private WithEvents ColFeeds As New List(Of Global.RssFeed.MainPage)
 
   ''' <summary>
   ''' index is a position in ColFeeds. Going full screen saves every row height, hides all
@@ -294,8 +294,8 @@ Partial Public Class CtrlRssFeedActionSelection
 
     For t = 0 To dvw.Count - 1
 
-      Dim rss As New ClsStateItems
-      Dim x As New MainPage(rss)
+      Dim rss As New Global.RssFeed.ClsStateItems
+      Dim x As New Global.RssFeed.MainPage(rss)
       x.FamilityCount = dvw.Count
       AddHandler x.UrlClicked, AddressOf urlClick
       AddHandler x.UrlClickedList, AddressOf urlClickList
@@ -310,10 +310,10 @@ Partial Public Class CtrlRssFeedActionSelection
 
       x.FeedWebpage = FeedFromPage
 
-      Dim S As New ClsSetup
+      Dim S As New Global.RssFeed.ClsSetup
       Dim ro As New RowDefinition
 
-      Dim ty As New SetupItem
+      Dim ty As New Global.RssFeed.SetupItem
 
       ' Null columns get fallback text so a bad row cannot stop the grid from being built.
       If IsDBNull(dvw(t)("Url")) = False Then
@@ -551,7 +551,7 @@ Partial Public Class CtrlRssFeedActionSelection
   End Sub
 
   Private _UniqueIdentifier As Guid
-  Public Property UniqueIdentifier As Guid
+  Public Property UniqueIdentifier As Guid Implements ISelection.UniqueIdentifier
     Get
       Return _UniqueIdentifier
     End Get
@@ -564,7 +564,7 @@ Partial Public Class CtrlRssFeedActionSelection
 #Region "NoHidden"
   ' New functionality make items hidden
   Private _NoHidden As Boolean
-  Public Property Hidden As Boolean
+  Public Property Hidden As Boolean Implements ISelection.Hidden
     Get
       Return _NoHidden
     End Get
@@ -579,7 +579,7 @@ Partial Public Class CtrlRssFeedActionSelection
   ''' becomes "A = 1 and Hidden = False".
   ''' </summary>
   Private _ExtraFilter As String = ""
-  Public Property ExtraFilter As String
+  Public Property ExtraFilter As String Implements ISelection.ExtraFilter
     Get
       If Hidden = True Then
         If _ExtraFilter = "" Then
@@ -755,7 +755,7 @@ Partial Public Class CtrlRssFeedActionSelection
   ''' <summary>
   ''' The result stays Guid.Empty unless the Block view is active and a block was clicked.
   ''' </summary>
-  Function GetRssFeedID() As Guid Implements ISelection.GetRssFeedID
+  Function GetRssFeedID() As Guid
 
     Select Case SelectionView
 
@@ -776,7 +776,7 @@ Partial Public Class CtrlRssFeedActionSelection
 
 #Region "Ok Selected"
 
-  Sub OkClick() Implements ISelection.OkClick
+  Sub OkClick()
 
   End Sub
 
@@ -973,7 +973,7 @@ Partial Public Class CtrlRssFeedActionSelection
 
   End Sub
 
-  Sub Delete() Implements ISelection.Delete
+  Sub Delete()
     Me.deleteItem()
 
   End Sub
@@ -1004,7 +1004,7 @@ Partial Public Class CtrlRssFeedActionSelection
 
   End Sub
 
-  Sub update() Implements ISelection.update
+  Sub update()
     Me.UptdateItem()
 
   End Sub
@@ -1275,8 +1275,8 @@ Partial Public Class CtrlRssFeedActionSelection
   Private Sub hpClossAll_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles hpClossAll.Click
     For t As Integer = 0 To ColFeeds.Count - 1
 
-      ColFeeds(t).StateCurrent = controlstate.Csclose
-      ColFeeds(t).SetState(controlstate.Csclose, False)
+      ColFeeds(t).StateCurrent = Global.RssFeed.controlstate.Csclose
+      ColFeeds(t).SetState(Global.RssFeed.controlstate.Csclose, False)
     Next
 
   End Sub
@@ -1287,8 +1287,8 @@ Partial Public Class CtrlRssFeedActionSelection
   Private Sub hpOpenAll_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles hpOpenAll.Click
     For t As Integer = 0 To ColFeeds.Count - 1
 
-      ColFeeds(t).StateCurrent = controlstate.CsMax
-      ColFeeds(t).SetState(controlstate.CsMax, False)
+      ColFeeds(t).StateCurrent = Global.RssFeed.controlstate.CsMax
+      ColFeeds(t).SetState(Global.RssFeed.controlstate.CsMax, False)
       stpFeeds.UpdateLayout()
     Next
 
