@@ -4,12 +4,19 @@ Imports System.Threading
 Public Class FeedServiceTests
     ' MainPage.openfeed's path: a new Service1Client at its configured (localhost) endpoint and the operation
     ' of the feed's encoding; the feed itself is served here on localhost. (openfeed's CloseAsync right after
-    ' the call is left out: Mono's client aborts the pending request on close, .NET's waits for it.)
+    ' the call is left out: Mono's client aborts the pending request on close, .NET's waits for it.) The service
+    ' runs in its own process, as it would: hosted in this one, Mono's ServiceHost leaves a completed
+    ' TransactionScope on the threads it used, and later database opens there fail.
     <Fact>
     Public Sub ClientFetchesTheFeedThroughTheServiceInTheChosenEncoding()
         SynchronizationContext.SetSynchronizationContext(Nothing)
         Dim client As New RssFeed.ServiceReference1.Service1Client()
-        Dim host = FeedService.FeedHost.Start(client.Endpoint.Address.Uri)
+        Dim service As New Diagnostics.ProcessStartInfo("mono", IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "FeedService.exe"))
+        service.UseShellExecute = False
+        service.RedirectStandardInput = True
+        service.RedirectStandardOutput = True
+        Dim host = Diagnostics.Process.Start(service)
+        host.StandardOutput.ReadLine()
         Using feed As New HttpListener
             feed.Prefixes.Add("http://localhost:8734/feed/")
             feed.Start()
@@ -27,7 +34,8 @@ Public Class FeedServiceTests
                                                           End Sub
             client.GetFeedXmlUnicodeAsync("http://localhost:8734/feed/", "")
             Assert.True(done.WaitOne(20000))
-            host.Close()
+            host.StandardInput.WriteLine()
+            host.WaitForExit()
             Assert.Null(args.Error)
             Assert.Equal("Café", New RssFeed.ClsRssFeed(args.Result, RssFeed.SourceXML.XMLString).title)
         End Using

@@ -9,7 +9,7 @@ Namespace ServiceReference1
     ''' form Service1Client and its channel implement. The operation names are those the channel
     ''' passes to BeginInvoke/EndInvoke; the actions are the contract's defaults under tempuri.org.
     ''' </summary>
-    <System.ServiceModel.ServiceContractAttribute(ConfigurationName:="ServiceReference1.IService1")> _
+    <System.ServiceModel.ServiceContractAttribute(ConfigurationName:="RssFeed.ServiceReference1.IService1, RssFeed")> _
     Public Interface IService1
 
         <System.ServiceModel.OperationContractAttribute(AsyncPattern:=True, Action:="http://tempuri.org/IService1/GetData", ReplyAction:="http://tempuri.org/IService1/GetDataResponse")> _
