@@ -28,6 +28,7 @@ Class MainWindow
         Panel("Search robots", New CtrlSearchRobotsSelection, Function() New GridSearchRobots)
         Panel("Windows programs", New CtrlWindowsProgramSelection, Function() New GridWindowsProgram)
         Panel("RSS feeds", New CtrlRssFeedSelection, Function() New GridRssFeed)
+        Panel("RSS reader", New CtrlRssFeedActionSelection, Function() New GridRssFeed)
         Panel("Link groups", New CtrlMultipleLinkSelection, Function() New GridMultipleLink)
         Panel("Contacts", New CtrlContactsSelection, Function() New GridContacts)
         If options.VisibleSearchPlus Then Panel("Search plus", New CtrlMultipleSearchSelection, Function() New GridMultipleSearch)
