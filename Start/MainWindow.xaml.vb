@@ -22,12 +22,12 @@ Class MainWindow
     Sub New()
         InitializeComponent()
         If options.PanelWidth > 0 Then Side.Width = options.PanelWidth
-        Panel("Favorites", New CtrlFavoritesSelection, Function() New GridFavorites)
-        Panel("Clouds", New CtrlCloudsSelection, Function() New GridClouds)
-        Panel("Folders", New CtrlMapSelection, Function() New GridMap)
-        Panel("Search robots", New CtrlSearchRobotsSelection, Function() New GridSearchRobots)
-        Panel("Windows programs", New CtrlWindowsProgramSelection, Function() New GridWindowsProgram)
-        Panel("RSS feeds", New CtrlRssFeedSelection, Function() New GridRssFeed)
+        Panel("Favorites", New CtrlFavoritesSelection, Function() New GridFavorites, New Crm.ClsFavorites)
+        Panel("Clouds", New CtrlCloudsSelection, Function() New GridClouds, New Crm.ClsClouds)
+        Panel("Folders", New CtrlMapSelection, Function() New GridMap, New Crm.ClsMap, "Map")
+        Panel("Search robots", New CtrlSearchRobotsSelection, Function() New GridSearchRobots, New Crm.ClsSearchRobots)
+        Panel("Windows programs", New CtrlWindowsProgramSelection, Function() New GridWindowsProgram, New Crm.ClsWindowsProgram, "FileName")
+        Panel("RSS feeds", New CtrlRssFeedSelection, Function() New GridRssFeed, New Crm.ClsRssFeed)
         Panel("RSS reader", New CtrlRssFeedActionSelection, Function() New GridRssFeed)
         Panel("Link groups", New CtrlMultipleLinkSelection, Function() New GridMultipleLink)
         Panel("Contacts", New CtrlContactsSelection, Function() New GridContacts)
@@ -58,10 +58,14 @@ Class MainWindow
     End Sub
 
     ''' <summary>
-    ''' The panel's links open in the browser; its Edit shows its list in the middle, its Close
-    ''' empties the side.
+    ''' The panel's links open in the browser, and so does the address (field) of a clicked item,
+    ''' fetched through its data class; its Edit shows its list in the middle, its Close empties the
+    ''' side.
     ''' </summary>
-    Private Sub Panel(ByVal header As String, ByVal panel As ISelection, ByVal grid As Func(Of UIElement))
+    Private Sub Panel(ByVal header As String, ByVal panel As ISelection, ByVal grid As Func(Of UIElement), Optional ByVal data As Object = Nothing, Optional ByVal field As String = "Url")
+        AddHandler panel.ClickItem, Sub(id)
+                                        If data IsNot Nothing AndAlso data.Fetch(id) Then CommonFunctions.NavigateTo(CallByName(data, field, CallType.Get))
+                                    End Sub
         AddHandler panel.ClickItemUrl, AddressOf CommonFunctions.NavigateTo
         AddHandler panel.ClickItemListUrl, Sub(urls) urls.ForEach(AddressOf CommonFunctions.NavigateTo)
         AddHandler panel.ClickClose, Sub() Side.Content = Nothing
