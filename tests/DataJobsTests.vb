@@ -202,6 +202,8 @@ Public Class DataJobsTests
         Dim s2 As New ClsSearch : s2.Name = "Maps" : s2.Url = "http://maps.example/?q=" : Assert.True(s2.AddNew())
         Dim s As New ClsSearch
         Assert.Equal(2, s.GetListSearch().Count)
+        ' The search-sites grid orders the list by Sequence.
+        s.DvwSearch.Sort = "Sequence"
         Assert.True(s.Fetch(s1.SearchID))
         Assert.Equal("k", s.PassWord)
         s.Google = True : Assert.True(s.Update())

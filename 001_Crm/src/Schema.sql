@@ -415,7 +415,8 @@ CREATE TABLE Search (
     LogonHTMLFiekd TEXT COLLATE NOCASE,
     PasswordHTMLFiekd TEXT COLLATE NOCASE,
     ShowLogonScreen BIT DEFAULT 0,
-    Checked BIT DEFAULT 0
+    Checked BIT DEFAULT 0,
+    Sequence INT
 );
 CREATE TABLE SearchRobots (
     SearchRobotsID GUID PRIMARY KEY,

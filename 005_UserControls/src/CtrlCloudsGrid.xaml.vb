@@ -135,11 +135,14 @@ Public Class GridClouds
 
     Private _SelectValue As Guid
     ''' <summary>
-    ''' UpdateRecord, DeleteRecord and the file export act on this value, not on the list selection.
-    ''' Callers must keep it in step with the selected row.
+    ''' The CloudID of the selected row; with no row selected, the last ID read or set.
     ''' </summary>
     Public Property SelectValue() As Guid
         Get
+            Dim rv As DataRowView = CType(LstClouds.SelectedItem, DataRowView)
+            If Not rv Is Nothing Then
+                _SelectValue = CType(rv.Item("CloudID"), Guid)
+            End If
             Return _SelectValue
         End Get
         Set(ByVal Value As Guid)

@@ -110,6 +110,10 @@ Public Class GridContactDetail
     Dim _SelectValue As System.Guid
     Property SelectValue() As System.Guid
         Get
+            Dim RvSelected As DataRowView = LstContactDetail.SelectedItem
+            If Not RvSelected Is Nothing Then
+                _SelectValue = CType(RvSelected.Item("ContactDetailID"), System.Guid)
+            End If
             Return _SelectValue
         End Get
         Set(ByVal Value As System.Guid)
@@ -322,9 +326,7 @@ Public Class GridContactDetail
             End If
             Dim Selected As Integer
             Selected = Me.GetSelectedRows
-            ' The record opened is the last ID given through SelectValue, not the selected row.
-            ' Callers set SelectValue before calling this.
-            Dim ContactDetailID As System.Guid = _SelectValue
+            Dim ContactDetailID As System.Guid = SelectValue
             Dim screen As New ScrContactDetailDetail
             screen.ContactDetail = Me.ContactDetail
             screen.StatusUpdate(ContactDetailID)
@@ -353,8 +355,7 @@ Public Class GridContactDetail
             RaiseEvent Click_Delete(RvSelected)
             Exit Sub
         End If
-        ' As in UpdateRecord, the ID comes from SelectValue rather than from the selected row.
-        Dim ContactDetailID As System.Guid = _SelectValue
+        Dim ContactDetailID As System.Guid = SelectValue
 
 
         ' The record is fetched before asking, so its name can appear in the question.
@@ -392,7 +393,7 @@ Public Class GridContactDetail
         Dim Selected As Integer
         Selected = Me.GetSelectedRows
         Dim ContactDetailID As Guid
-        ContactDetailID = _SelectValue
+        ContactDetailID = SelectValue
         RaiseEvent SelectionChanged(ContactDetailID)
     End Sub
 

@@ -133,6 +133,10 @@ Partial Public Class GridContacts
 
     Public Property SelectValue As Guid
         Get
+            Dim ar As DataRowView = LstContacts.SelectedItem
+            If Not ar Is Nothing Then
+                _SelectValue = CType(ar.Item("ContactID"), Guid)
+            End If
             Return _SelectValue
         End Get
         Set(ByVal value As Guid)

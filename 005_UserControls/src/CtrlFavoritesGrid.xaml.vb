@@ -139,6 +139,10 @@ Partial Public Class GridFavorites
     End Property
     Public Property SelectValue() As Guid
         Get
+            Dim row As DataRowView = CType(LstFavorites.SelectedItem, DataRowView)
+            If Not row Is Nothing Then
+                _SelectValue = CType(row.Item("FavoriteID"), Guid)
+            End If
             Return _SelectValue
         End Get
         Set(ByVal Value As Guid)

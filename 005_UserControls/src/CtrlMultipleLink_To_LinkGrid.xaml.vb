@@ -127,6 +127,10 @@ Partial Public Class GridMultipleLink_To_Link
 
     Public Property SelectValue() As Guid
         Get
+            Dim Selected As DataRowView = CType(Me.LstMultipleLink_To_Link.SelectedItem, DataRowView)
+            If Selected IsNot Nothing Then
+                _SelectValue = CType(Selected.Item("MultipleToLinkID"), Guid)
+            End If
             Return _SelectValue
         End Get
         Set(ByVal value As Guid)

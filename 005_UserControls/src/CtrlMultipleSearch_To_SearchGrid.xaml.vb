@@ -120,6 +120,10 @@ Partial Public Class GridMultipleSearch_To_Search
     Private _SelectValue As Guid
     Public Property SelectValue() As Guid
         Get
+            Dim RvSelected As DataRowView = CType(LstMultipleSearch_To_Search.SelectedItem, DataRowView)
+            If RvSelected IsNot Nothing Then
+                _SelectValue = CType(RvSelected.Item("MultipleSearch_To_SearchID"), Guid)
+            End If
             Return _SelectValue
         End Get
         Set(ByVal Value As Guid)
@@ -328,8 +332,6 @@ Partial Public Class GridMultipleSearch_To_Search
                 Exit Sub
             End If
             Dim vSelectedRow As Integer = GetSelectedRows
-            ' Update, delete, export and SelectionChanged use SelectValue, not the list's selected
-            ' item.
             Dim myGuid As Guid = SelectValue
             Dim Scr As New ScrMultipleSearch_To_SearchDetail
             Scr.MultipleSearch_To_Search = MultipleSearch_To_Search

@@ -108,6 +108,10 @@ Public Class GridUserGroups
     Dim _SelectValue As Guid
     Public Property SelectValue() As Guid
         Get
+            Dim rv As DataRowView = CType(Me.LstUserGroups.SelectedItem, DataRowView)
+            If Not rv Is Nothing Then
+                _SelectValue = CType(rv.Item("UserGroupID"), Guid)
+            End If
             Return _SelectValue
         End Get
         Set(ByVal value As Guid)

@@ -117,6 +117,10 @@ Public Class GridUsers
   Private _SelectValue As Guid
   Public Property SelectValue() As Guid
     Get
+      Dim rvSelected As DataRowView = Me.LstUsers.SelectedItem
+      If Not rvSelected Is Nothing Then
+        _SelectValue = CType(rvSelected.Item("UserID"), Guid)
+      End If
       Return _SelectValue
     End Get
     Set(ByVal Value As Guid)

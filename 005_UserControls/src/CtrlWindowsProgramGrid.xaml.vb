@@ -118,6 +118,10 @@ Public Class GridWindowsProgram
     Property SelectValue() As Guid
         'Property is used to return the ID from the Class of the Grid
         Get
+            Dim Rv As DataRowView = LstWindowsProgram.SelectedItem
+            If Not Rv Is Nothing Then
+                _SelectValue = CType(Rv.Item("WindowProgramID"), Guid)
+            End If
             Return _SelectValue
         End Get
         Set(ByVal Value As Guid)

@@ -64,7 +64,7 @@ Partial Public Class GridForbidden
         End Set
     End Property
     ''' <summary>
-    ''' Only the WebSite and Count headers are wired to this handler. Clicking the sorted column
+    ''' Only the WebSite header (Tag Url) is wired to this handler. Clicking the sorted column
     ''' while ascending switches it to descending; any other click sorts ascending. WebSite goes
     ''' ASC, DESC, ASC on repeated clicks.
     ''' </summary>
@@ -106,6 +106,10 @@ Partial Public Class GridForbidden
     Dim _SelectValue As Guid
     Public Property SelectValue() As Guid
         Get
+            Dim ItemSelected As DataRowView = CType(Me.LstForbidden.SelectedItem, DataRowView)
+            If Not ItemSelected Is Nothing Then
+                _SelectValue = CType(ItemSelected.Item("ForBiddenID"), Guid)
+            End If
             Return _SelectValue
         End Get
         Set(ByVal value As Guid)
@@ -350,7 +354,7 @@ Partial Public Class GridForbidden
     Public Property IdealWidth As Integer
         Get
             ' Always recomputed from the header widths. With the XAML values that is 200 + 100 +
-            ' 100 + 100 = 500.
+            ' 100 = 400.
             Dim gridView As GridView = CType(Me.LstForbidden.View, GridView)
             Dim _IdealWidth As Integer
             Dim column As GridViewColumn
@@ -369,8 +373,8 @@ Partial Public Class GridForbidden
     Public Function GetIdealWidth() As Integer
         Dim _IdealWidth As Integer
         Dim gridView As GridView = CType(Me.LstForbidden.View, GridView)
-        ' Adds 50 / 3.6 (about 13.9) per column plus one extra. With the four XAML headers: 500 +
-        ' 5 * 13.9 = 569.4, stored as the Integer 569.
+        ' Adds 50 / 3.6 (about 13.9) per column plus one extra. With the three XAML headers: 400 +
+        ' 4 * 13.9 = 455.6, stored as the Integer 456.
         _IdealWidth = Me.IdealWidth + ((gridView.Columns.Count + 1) * (50 / 3.6))
         ' Any total below 300 is raised to 350, not to 300.
         If _IdealWidth < 300 Then

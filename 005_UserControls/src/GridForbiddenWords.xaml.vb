@@ -107,6 +107,10 @@ Partial Public Class GridForbiddenWords
     Private _SelectValue As Guid
     Public Property SelectValue() As Guid
         Get
+            Dim rowSelected As System.Data.DataRowView = CType(LstForbiddenWords.SelectedItem, DataRowView)
+            If Not rowSelected Is Nothing Then
+                _SelectValue = CType(rowSelected.Item("ForbiddenWordID"), Guid)
+            End If
             Return _SelectValue
         End Get
         Set(ByVal Value As Guid)
@@ -307,8 +311,6 @@ Partial Public Class GridForbiddenWords
             ' Remembers the index so the same position can be selected again after the dialog,
             ' whether or not the change was saved.
             Dim SelectedRows As Integer = CType(Me.GetSelectedRows, Integer)
-            ' The ID comes from SelectValue, which only callers set. Selection changes in this
-            ' control never assign it.
             Dim ID As Guid = Me.SelectValue
             Dim frmForbiddenWordsDetail As New ScrForbiddenWordsDetail
             frmForbiddenWordsDetail.ForbiddenWords = Me.ForbiddenWords

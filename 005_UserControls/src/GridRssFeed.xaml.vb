@@ -190,6 +190,10 @@ Partial Public Class GridRssFeed
 
 	Public Property SelectValue() As Guid
 		Get
+			Dim r As DataRowView = CType(Me.LstRssFeed.SelectedItem, DataRowView)
+			If Not r Is Nothing Then
+				_SelectValue = CType(r.Item("RssFeedID"), Guid)
+			End If
 			Return _SelectValue
 		End Get
 		Set(ByVal value As Guid)

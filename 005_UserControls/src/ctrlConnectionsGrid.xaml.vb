@@ -97,6 +97,10 @@ Partial Public Class GridConnections
 
     Public Property SelectValue() As Guid
         Get
+            Dim RvSelected As DataRowView = CType(LstConnections.SelectedItem, DataRowView)
+            If Not RvSelected Is Nothing Then
+                _SelectValue = CType(RvSelected.Item("ConnectionID"), Guid)
+            End If
             Return _SelectValue
         End Get
         Set(ByVal value As Guid)

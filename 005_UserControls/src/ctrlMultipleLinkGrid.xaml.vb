@@ -114,6 +114,10 @@ Partial Public Class GridMultipleLink
     Private _SelectValue As Guid
     Public Property SelectValue() As Guid
         Get
+            Dim RvSelected As DataRowView = CType(LstMultipleLink.SelectedItem, DataRowView)
+            If Not RvSelected Is Nothing Then
+                _SelectValue = CType(RvSelected.Item("MutipleLinkID"), Guid)
+            End If
             SelectValue = _SelectValue
         End Get
         Set(ByVal Value As Guid)

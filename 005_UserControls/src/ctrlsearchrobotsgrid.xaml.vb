@@ -133,6 +133,10 @@ Partial Public Class GridSearchRobots
     Public Property SelectValue() As Guid
 
         Get
+            Dim rvSelected As DataRowView = CType(LstSearchRobots.SelectedItem, DataRowView)
+            If Not rvSelected Is Nothing Then
+                _SelectValue = CType(rvSelected.Item("SearchRobotsID"), Guid)
+            End If
             Return _SelectValue
         End Get
         Set(ByVal value As Guid)
@@ -354,7 +358,7 @@ Partial Public Class GridSearchRobots
             ' The index is kept so that the same position is reselected after the list reloads,
             ' whether or not the dialog returned OK.
             Dim I As Integer = CType(GetSelectedRows, Integer)
-            Dim item As Guid = _SelectValue
+            Dim item As Guid = SelectValue
             Dim frmScreen As ScrSearchRobotsDetail
             frmScreen = New ScrSearchRobotsDetail
             frmScreen.SearchRobots = SearchRobots
@@ -375,7 +379,7 @@ Partial Public Class GridSearchRobots
             rvSelected = CType(LstSearchRobots.SelectedItem, DataRowView)
             RaiseEvent Click_Delete(rvSelected)
         Else
-            Dim item As Guid = _SelectValue
+            Dim item As Guid = SelectValue
             SearchRobots.Fetch(item)
             If APControls.clsMessageBox.MessageBoxYesNo("Do you want to delete the current record " & SearchRobots.Name & "?", "Albatross Rss", Window.GetWindow(Me)) Then
                 ' The index is taken before deleting. Afterwards the row above is selected:
@@ -408,7 +412,7 @@ Partial Public Class GridSearchRobots
         statusButton()
 
         Dim I As Integer = CType(GetSelectedRows, Integer)
-        Dim item As Guid = _SelectValue
+        Dim item As Guid = SelectValue
         RaiseEvent SelectionChanged(item)
     End Sub
     Public Sub setHeigtWidth(ByVal height As Integer, ByVal width As Integer)
@@ -813,9 +817,9 @@ Partial Public Class GridSearchRobots
             Exit Sub
         End If
 
-        ' Only the single ID held in _SelectValue is exported here, not the list's
+        ' Only the single ID in SelectValue is exported here, not the list's
         ' multi-selection.
-        Dim Item As Guid = _SelectValue
+        Dim Item As Guid = SelectValue
         Dim tbtIe As New Crm.ExportBuisiness
         tbtIe.ExportSearchRobots(Item, True)
 
