@@ -24,6 +24,7 @@ Public Class ScrBrowsersSelection
         InitializeComponent()
         Browsers.Load()
         Browsers.Rmatagrid.Visibility = Windows.Visibility.Collapsed
+        Browsers.BrdExtendedEditFooter.Visibility = Windows.Visibility.Collapsed
         Browsers.LayoutSelectionScreen()
 
     End Sub

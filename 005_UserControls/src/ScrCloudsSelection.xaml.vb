@@ -23,6 +23,7 @@ Public Class ScrCloudsSelection
         InitializeComponent()
         Clouds.Load()
         Clouds.Rmatagrid.Visibility = Windows.Visibility.Collapsed
+        Clouds.BrdExtendedEditFooter.Visibility = Windows.Visibility.Collapsed
         Clouds.RmHid.Visibility = Windows.Visibility.Collapsed
         Clouds.LayoutSelectionScreen()
 

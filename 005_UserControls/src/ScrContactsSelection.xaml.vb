@@ -31,6 +31,7 @@ Partial Public Class ScrContactsSelection
         ' Add any initialization after the InitializeComponent() call.
         Contacts.Load()
         Contacts.Rmatagrid.Visibility = System.Windows.Visibility.Collapsed
+        Contacts.BrdExtendedEditFooter.Visibility = System.Windows.Visibility.Collapsed
         Contacts.RmHid.Visibility = System.Windows.Visibility.Collapsed
         Contacts.LayoutSelectionScreen()
     End Sub

@@ -31,6 +31,7 @@ Partial Public Class ScrFavoritesSelection
         ' Add any initialization after the InitializeComponent() call.
         Favorites.Load()
         Favorites.Rmatagrid.Visibility = System.Windows.Visibility.Collapsed
+        Favorites.BrdExtendedEditFooter.Visibility = System.Windows.Visibility.Collapsed
         Favorites.RmHid.Visibility = System.Windows.Visibility.Collapsed
         Favorites.LayoutSelectionScreen()
     End Sub

@@ -24,6 +24,7 @@ Partial Public Class ScrForbiddenSelection
         InitializeComponent()
         Forbidden.Load()
         Forbidden.Rmatagrid.Visibility = Windows.Visibility.Collapsed
+        Forbidden.BrdExtendedEditFooter.Visibility = Windows.Visibility.Collapsed
         Forbidden.LayoutSelectionScreen()
 
     End Sub

@@ -24,6 +24,7 @@ Partial Public Class ScrForbiddenWordsSelection
         InitializeComponent()
         ForbiddenWords.Load()
         ForbiddenWords.Rmatagrid.Visibility = Windows.Visibility.Collapsed
+        ForbiddenWords.BrdExtendedEditFooter.Visibility = Windows.Visibility.Collapsed
         ForbiddenWords.LayoutSelectionScreen()
 
     End Sub

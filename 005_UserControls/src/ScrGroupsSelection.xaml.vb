@@ -26,6 +26,7 @@ Public Class ScrGroupsSelection
         InitializeComponent()
         Groups.Load()
         Groups.Rmatagrid.Visibility = Windows.Visibility.Collapsed
+        Groups.BrdExtendedEditFooter.Visibility = Windows.Visibility.Collapsed
         Groups.LayoutSelectionScreen()
     End Sub
     Private Sub BtnOk_Click(sender As System.Object, e As System.Windows.RoutedEventArgs) Handles BtnOk.Click

@@ -19,6 +19,7 @@ Public Class ScrMapSelection
         InitializeComponent()
         Map.Load()
         Map.Rmatagrid.Visibility = Windows.Visibility.Collapsed
+        Map.BrdExtendedEditFooter.Visibility = Windows.Visibility.Collapsed
         Map.RmHid.Visibility = Windows.Visibility.Collapsed
         Map.LayoutSelectionScreen()
     End Sub

@@ -19,6 +19,7 @@ Public Class ScrMultipleLinkSelection
         InitializeComponent()
         MultipleLink.Load()
         MultipleLink.Rmatagrid.Visibility = Windows.Visibility.Collapsed
+        MultipleLink.BrdExtendedEditFooter.Visibility = Windows.Visibility.Collapsed
         MultipleLink.RmHid.Visibility = Windows.Visibility.Collapsed
         MultipleLink.LayoutSelectionScreen()
     End Sub

@@ -27,6 +27,7 @@ Partial Public Class ScrMultipleSearchSelection
         ' Without a connection string, the list loads immediately and these two elements are
         ' removed from layout.
         MultipleSearch.Rmatagrid.Visibility = Windows.Visibility.Collapsed
+        MultipleSearch.BrdExtendedEditFooter.Visibility = Windows.Visibility.Collapsed
         MultipleSearch.RmHid.Visibility = Windows.Visibility.Collapsed
 
         MultipleSearch.LayoutSelectionScreen()

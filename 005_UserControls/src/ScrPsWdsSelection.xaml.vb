@@ -23,6 +23,7 @@ Partial Public Class ScrPsWdsSelection
 
         PsWds.Load()
         PsWds.Rmatagrid.Visibility = Windows.Visibility.Collapsed
+        PsWds.BrdExtendedEditFooter.Visibility = Windows.Visibility.Collapsed
         PsWds.LayoutSelectionScreen()
 
     End Sub

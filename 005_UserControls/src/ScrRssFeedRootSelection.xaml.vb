@@ -41,6 +41,8 @@ Public Class ScrRssFeedRootSelection
         RssFeedRoot.Load()
         ' Collapsed, so the grid takes no room in the selection layout.
         RssFeedRoot.Rmatagrid.Visibility = Windows.Visibility.Collapsed
+        RssFeedRoot.BrdExtendedEditFooter.Visibility = Windows.Visibility.Collapsed
+        RssFeedRoot.SptExtendedEditFooter.Visibility = Windows.Visibility.Collapsed
         RssFeedRoot.LayoutSelectionScreen()
         ' Add any initialization after the InitializeComponent() call.
 

@@ -30,6 +30,7 @@ Public Class ScrRssFeedSelection
         RssFeed.Load()
         ' Both parts are collapsed so they take no room in the selection layout.
         RssFeed.Rmatagrid.Visibility = Windows.Visibility.Collapsed
+        RssFeed.BrdExtendedEditFooter.Visibility = Windows.Visibility.Collapsed
         RssFeed.RmHid.Visibility = Windows.Visibility.Collapsed
         RssFeed.LayoutSelectionScreen()
         ' Add any initialization after the InitializeComponent() call.

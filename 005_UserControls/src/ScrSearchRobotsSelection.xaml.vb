@@ -29,6 +29,7 @@ Partial Public Class ScrSearchRobotsSelection
         ' Add any initialization after the InitializeComponent() call.
         SearchRobots.Load()
         SearchRobots.Rmatagrid.Visibility = Windows.Visibility.Collapsed
+        SearchRobots.BrdExtendedEditFooter.Visibility = Windows.Visibility.Collapsed
         SearchRobots.RmHid.Visibility = Visibility.Collapsed
         SearchRobots.LayoutSelectionScreen()
     End Sub

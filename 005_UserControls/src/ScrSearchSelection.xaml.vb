@@ -29,6 +29,7 @@ Partial Public Class ScrSearchSelection
         ' Add any initialization after the InitializeComponent() call.
         Search.Load()
         Search.Rmatagrid.Visibility = Windows.Visibility.Collapsed
+        Search.BrdExtendedEditFooter.Visibility = Windows.Visibility.Collapsed
 
         Search.LayoutSelectionScreen()
     End Sub

@@ -22,6 +22,7 @@ Partial Public Class ScrWindowsProgramSelection
         InitializeComponent()
         WindowsProgram.Load()
         WindowsProgram.Rmatagrid.Visibility = Windows.Visibility.Collapsed
+        WindowsProgram.BrdExtendedEditFooter.Visibility = Windows.Visibility.Collapsed
         WindowsProgram.RmHid.Visibility = Windows.Visibility.Collapsed
 
         ' Add any initialization after the InitializeComponent() call.
