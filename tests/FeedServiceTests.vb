@@ -3,10 +3,11 @@ Imports System.Threading
 
 Public Class FeedServiceTests
     ' MainPage.openfeed's path: a new Service1Client at its configured (localhost) endpoint and the operation
-    ' of the feed's encoding; the feed itself is served here on localhost. (openfeed's CloseAsync right after
-    ' the call is left out: Mono's client aborts the pending request on close, .NET's waits for it.) The service
-    ' runs in its own process, as it would: hosted in this one, Mono's ServiceHost leaves a completed
-    ' TransactionScope on the threads it used, and later database opens there fail.
+    ' of the feed's encoding; the feed itself, a file that starts with its byte-order mark, is served here on
+    ' localhost. (openfeed's CloseAsync right after the call is left out: Mono's client aborts the pending
+    ' request on close, .NET's waits for it.) The service runs in its own process, as it would: hosted in this
+    ' one, Mono's ServiceHost leaves a completed TransactionScope on the threads it used, and later database
+    ' opens there fail.
     <Fact>
     Public Sub ClientFetchesTheFeedThroughTheServiceInTheChosenEncoding()
         SynchronizationContext.SetSynchronizationContext(Nothing)
@@ -22,7 +23,7 @@ Public Class FeedServiceTests
             feed.Start()
             ThreadPool.QueueUserWorkItem(Sub()
                                              Dim ctx = feed.GetContext()
-                                             Dim bytes = Text.Encoding.Unicode.GetBytes("<rss version=""2.0""><channel><title>Café</title></channel></rss>")
+                                             Dim bytes = Text.Encoding.Unicode.GetBytes(ChrW(&HFEFF) & "<rss version=""2.0""><channel><title>Café</title></channel></rss>")
                                              ctx.Response.OutputStream.Write(bytes, 0, bytes.Length)
                                              ctx.Response.Close()
                                          End Sub)

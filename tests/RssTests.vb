@@ -126,4 +126,14 @@ Public Class RssTests
         Assert.Equal({128, 255, 128, 0}, {CInt(half.A), half.R, half.G, half.B})
         Assert.Equal(255, RssFeed.ColorName.GetColorFromHexa("336699").A)
     End Sub
+
+    ' An own feed's item writes an "=" inside a value as "#IS#" (CreateRssFeed.replaceIs); the reader
+    ' (MainPage.startJob) parses the feed and then the item's comments.
+    <Fact>
+    Public Sub ValueWithAnEqualsSignInTheCommentsComesBackWhole()
+        Dim f As New RssFeed.ClsRssFeed("<rss version=""2.0""><channel><item><title>A</title>" &
+            "<comments>Keep=True,ItemImage=img.aspx?id#IS#5,</comments></item></channel></rss>", RssFeed.SourceXML.XMLString)
+        f.ColRssFeed(0).FillinExtraField()
+        Assert.Equal("img.aspx?id=5", f.ColRssFeed(0).ItemImage)
+    End Sub
 End Class

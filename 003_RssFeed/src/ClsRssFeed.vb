@@ -249,7 +249,8 @@ Public Class ClsRssFeed
                                 Case "category"
                                     itm.i_category = A.Replace10(reader.Value)
                                 Case "comments"
-                                    itm.comments = A.Replace10(reader.Value)
+                                    ' "#IS#" stays until FillinExtraField has split the entries at "=".
+                                    itm.comments = reader.Value.Replace(vbLf, "")
                                 Case "enclosure"
                                     itm.enclosure = A.Replace10(reader.Value)
                                 Case "guid"

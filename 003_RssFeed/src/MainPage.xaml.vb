@@ -520,14 +520,16 @@ Partial Public Class MainPage
     End Function
 
     ''' <summary>
-    ''' e.Result throws when the service call failed; the exception is swallowed, so startJob does
-    ''' not run and the wait indicator is not stopped.
+    ''' e.Result throws when the service call failed; startJob then does not run, so the wait
+    ''' indicator is stopped and jobDone raised here, and the screen goes on to its next feed.
     ''' </summary>
     Public Sub DownloadComplete(ByVal sender As Object, ByVal e As RssFeed.ServiceReference1.GetFeedXmlUnicodeCompletedEventArgs)
         Try
             startJob(e.Result.ToString)
 
         Catch ex As Exception
+            waitcontrol.StopAn()
+            RaiseEvent jobDone()
         End Try
 
     End Sub
@@ -537,6 +539,8 @@ Partial Public Class MainPage
             startJob(e.Result.ToString)
 
         Catch ex As Exception
+            waitcontrol.StopAn()
+            RaiseEvent jobDone()
         End Try
 
     End Sub
@@ -547,6 +551,8 @@ Partial Public Class MainPage
             startJob(e.Result.ToString)
 
         Catch ex As Exception
+            waitcontrol.StopAn()
+            RaiseEvent jobDone()
         End Try
     End Sub
     Public Sub DownloadComplete(ByVal sender As Object, ByVal e As RssFeed.ServiceReference1.GetFeedXmlUTF7CompletedEventArgs)
@@ -555,6 +561,8 @@ Partial Public Class MainPage
             startJob(e.Result.ToString)
 
         Catch ex As Exception
+            waitcontrol.StopAn()
+            RaiseEvent jobDone()
         End Try
     End Sub
     Public Sub DownloadComplete(ByVal sender As Object, ByVal e As RssFeed.ServiceReference1.GetFeedXmlAsciiCompletedEventArgs)
@@ -563,6 +571,8 @@ Partial Public Class MainPage
             startJob(e.Result.ToString)
 
         Catch ex As Exception
+            waitcontrol.StopAn()
+            RaiseEvent jobDone()
         End Try
     End Sub
     Public Sub DownloadComplete(ByVal sender As Object, ByVal e As RssFeed.ServiceReference1.GetFeedXmlStandardCompletedEventArgs)
@@ -571,6 +581,8 @@ Partial Public Class MainPage
             startJob(e.Result.ToString)
 
         Catch ex As Exception
+            waitcontrol.StopAn()
+            RaiseEvent jobDone()
         End Try
     End Sub
     Public Sub DownloadComplete(ByVal sender As Object, ByVal e As RssFeed.ServiceReference1.GetfeedXMLCompletedEventArgs)
@@ -579,6 +591,8 @@ Partial Public Class MainPage
             startJob(e.Result.ToString)
 
         Catch ex As Exception
+            waitcontrol.StopAn()
+            RaiseEvent jobDone()
         End Try
     End Sub
 

@@ -729,7 +729,7 @@ Public Class RssFeedItem
             Dim line2 As String() = stringLines(l).Split("="c)
             If line2.Length > 1 Then
                 ' Keys are trimmed and matched without regard to case. Values are passed on as
-                ' they are.
+                ' they are, except that ItemImage and ImageSource turn "#IS#" back into "=".
                 Select Case line2(0).ToUpper.Trim
 
                     ' CBool and CDbl throw on text they cannot convert, and the exception leaves
@@ -749,13 +749,13 @@ Public Class RssFeedItem
                     Case "ItemWidth".ToUpper : ItemWidth = CDbl(line2(1))
                     Case "ItemBorder".ToUpper : ItemBorder = New Thickness(CDbl(line2(1)))
                     Case "ItemBorderColor".ToUpper : ItemBorderColor = New SolidColorBrush(ColorName.GetColorFromString(line2(1)))
-                    Case "ImageSource".ToUpper : ImageSource = line2(1)
+                    Case "ImageSource".ToUpper : ImageSource = Replace10(line2(1))
                     Case "ImageBorder".ToUpper : If ConvertToBoolaen(line2(1)) = True Then ImageBorder = Visibility.Visible Else ImageBorder = Visibility.Collapsed
                     Case "ItemFixed".ToUpper : ItemFixed = CBool(line2(1))
                     Case "Descriptionheight".ToUpper : Descriptionheight = CDbl(line2(1))
                     Case "ImageHeight".ToUpper : ImageHeight = CDbl(line2(1))
                     Case "ItemBorderBackground".ToUpper : ItemBorderBackground = New SolidColorBrush(ColorName.GetColorFromString(line2(1)))
-                    Case "ItemImage".ToUpper : ItemImage = line2(1)
+                    Case "ItemImage".ToUpper : ItemImage = Replace10(line2(1))
                     Case "ItemImageWidth".ToUpper : ItemImageWidth = CDbl(line2(1))
                     Case "ItemImageHeight".ToUpper : ItemImageHeight = CDbl(line2(1))
                     Case "ImageMargin".ToUpper : ImageMargin = CDbl(line2(1))

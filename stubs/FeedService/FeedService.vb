@@ -23,7 +23,10 @@ Public Class Service1
     Private Shared Function Fetch(ByVal url As String, ByVal enc As System.Text.Encoding) As String
         Using wc As New System.Net.WebClient
             If enc Is Nothing Then Return wc.DownloadString(url)
-            Return enc.GetString(wc.DownloadData(url))
+            ' A reader over the bytes, as a server reads a file: a byte-order mark is not part of the text.
+            Using rd As New IO.StreamReader(New IO.MemoryStream(wc.DownloadData(url)), enc)
+                Return rd.ReadToEnd()
+            End Using
         End Using
     End Function
 

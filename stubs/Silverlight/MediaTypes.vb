@@ -3,7 +3,8 @@
 ' Stretch). Silverlight does not exist here and WPF's copies cannot load under Mono, so these plain
 ' types hold the same values; nothing is drawn. Compiled into RssFeed as RssFeed.Silverlight, a
 ' namespace of its own, so that a project using WPF sees no clash with WPF's types. The conversions to and
-' from WPF's types are for MainPage (RssFeedPages), which runs on WPF; nothing under Mono calls them.
+' from WPF's types (and WpfConverter, for MainPage's item template) are for MainPage (RssFeedPages), which
+' runs on WPF; nothing under Mono calls them.
 Namespace Silverlight
     Public Structure Color
         Public Property A As Byte
@@ -17,6 +18,7 @@ Namespace Silverlight
         End Operator
     End Structure
 
+    <System.ComponentModel.TypeConverter(GetType(WpfConverter))>
     Public Class SolidColorBrush
         Public Property Color As Color
 
@@ -32,11 +34,13 @@ Namespace Silverlight
     End Class
 
     ' Silverlight's values: there is no Hidden.
+    <System.ComponentModel.TypeConverter(GetType(WpfConverter))>
     Public Enum Visibility
         Visible = 0
         Collapsed = 1
     End Enum
 
+    <System.ComponentModel.TypeConverter(GetType(WpfConverter))>
     Public Structure Thickness
         Public Property Left As Double
         Public Property Top As Double
@@ -56,6 +60,7 @@ Namespace Silverlight
     End Structure
 
     ' Only held by RssFeedItem.FontBold; the weight is a number as in Silverlight's OpenType scale.
+    <System.ComponentModel.TypeConverter(GetType(WpfConverter))>
     Public Structure FontWeight
         Public Property Weight As Integer
 
@@ -64,8 +69,36 @@ Namespace Silverlight
         End Operator
     End Structure
 
+    <System.ComponentModel.TypeConverter(GetType(WpfConverter))>
     Public Enum Stretch
         None = 0
         UniformToFill = 3
     End Enum
+
+    ' MainPage's item template (WPF) binds the items' values; a WPF binding converts them to WPF's types
+    ' with the TypeConverter their type carries.
+    Public Class WpfConverter
+        Inherits System.ComponentModel.TypeConverter
+
+        Public Overrides Function CanConvertTo(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal destinationType As Type) As Boolean
+            Return destinationType Is GetType(System.Windows.Media.Brush) Or destinationType Is GetType(System.Windows.Visibility) Or
+                destinationType Is GetType(System.Windows.Thickness) Or destinationType Is GetType(System.Windows.FontWeight) Or
+                destinationType Is GetType(System.Windows.Media.Stretch)
+        End Function
+
+        Public Overrides Function ConvertTo(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object, ByVal destinationType As Type) As Object
+            If TypeOf value Is SolidColorBrush Then Return New System.Windows.Media.SolidColorBrush(CType(value, SolidColorBrush).Color)
+            If TypeOf value Is Visibility Then
+                If CType(value, Visibility) = Visibility.Visible Then Return System.Windows.Visibility.Visible
+                Return System.Windows.Visibility.Collapsed
+            End If
+            If TypeOf value Is Thickness Then
+                Dim t As Thickness = CType(value, Thickness)
+                Return New System.Windows.Thickness(t.Left, t.Top, t.Right, t.Bottom)
+            End If
+            If TypeOf value Is FontWeight Then Return System.Windows.FontWeight.FromOpenTypeWeight(CType(value, FontWeight).Weight)
+            If TypeOf value Is Stretch Then Return CType(CInt(value), System.Windows.Media.Stretch)
+            Return MyBase.ConvertTo(context, culture, value, destinationType)
+        End Function
+    End Class
 End Namespace
