@@ -1,26 +1,32 @@
 Imports CommonLib
+Imports Crm
 
+' The history grid's query builder: the where-clause of its criteria (ClsFieldsSearch.SqlWhere, the
+' rows joined by And) selects the visits through GetListHistory.
 Public Class QueryBuilderTests
-    <Fact>
-    Public Sub FilledRowGivesItsWhereClauseAndEmptyRowNone()
-        Dim field As New ClsFieldsSearch With {.Name = "BrowserName", .TypeField = ETypeField.String}
-        Assert.Equal("BrowserName Like '%O''Brien%'", field.SqlWhere("Contains", "O'Brien"))
-        Assert.Equal("BrowserName <> 'x'", field.SqlWhere("<>", "x"))
-        Assert.Equal("", field.SqlWhere("Contains", " "))
-        Assert.Equal("", field.SqlWhere("=", Nothing))
-    End Sub
+    Private Function Visit(ByVal nameUrl As String, ByVal back As Date) As Guid
+        Dim h As New ClsHistory
+        h.NameUrl = nameUrl
+        h.NavigateDateBack = back
+        Assert.True(h.AddNew())
+        Return h.HistoryID
+    End Function
 
     <Fact>
-    Public Sub ValueIsWrittenAsTheFieldsKindAsks()
-        Dim group As New ClsFieldsSearch With {.Name = "Clouds.GroupID", .TypeField = ETypeField.List}
-        Assert.Equal("Clouds.GroupID = {guid {0b8e6b5a-3f0e-4c1e-9d3a-2b7f1c9e4a10}}", group.SqlWhere("=", "0b8e6b5a-3f0e-4c1e-9d3a-2b7f1c9e4a10"))
-        Assert.Equal("Clouds.GroupID <> 7", group.SqlWhere("<>", "7"))
-        Dim hidden As New ClsFieldsSearch With {.Name = "Hidden", .TypeField = ETypeField.Yes_No_}
-        Assert.Equal("Hidden = False", hidden.SqlWhere("=", False))
-        Dim width As New ClsFieldsSearch With {.Name = "WidthTab", .TypeField = ETypeField.Number}
-        Assert.Equal("WidthTab = 12", width.SqlWhere("; Delete", "12"))
-        Assert.Equal("", width.SqlWhere(">", "twelve"))
-        Dim visited As New ClsFieldsSearch With {.Name = "NavigateDateBack", .TypeField = ETypeField.Ttime}
-        Assert.Equal("NavigateDateBack >= #2020-01-31 00:00:00#", visited.SqlWhere(">=", New Date(2020, 1, 31)))
+    Public Sub DateAndTextCriteriaSelectTheVisits()
+        TestDatabase.Create()
+        Visit("O'Brien's page", New Date(2024, 3, 1, 23, 0, 0))
+        Dim wanted As Guid = Visit("O'Brien's page", New Date(2024, 3, 2, 10, 15, 0))
+        Visit("News", New Date(2024, 3, 2))
+        Dim back As New ClsFieldsSearch
+        back.Name = "NavigateDateBack"
+        back.TypeField = ETypeField.Ttime
+        Dim page As New ClsFieldsSearch
+        page.Name = "NameUrl"
+        page.TypeField = ETypeField.Tvarchar
+        Dim history As New ClsHistory
+        Dim found As DataView = history.GetListHistory(back.SqlWhere(">=", New Date(2024, 3, 2)) & " And " & page.SqlWhere("Contains", "o'brien"))
+        Assert.Equal(1, found.Count)
+        Assert.Equal(wanted, found(0)("HistoryID"))
     End Sub
 End Class

@@ -3,8 +3,10 @@
 ' Mono.Data.Sqlite. Only the members the code calls. A connection string names the SQLite file by its
 ' "Data Source=" (the Jet string ClsGlobal builds) or is the file path itself; the file must exist
 ' (it is made from 001_Crm/src/Schema.sql). Parameters bind by position, for "@name" and "?" alike.
-' Jet SQL that SQLite does not take is rewritten: Delete * From, Select Top N, {guid {...}} and = -1.
+' Jet SQL that SQLite does not take is rewritten: Delete * From, Select Top N, {guid {...}}, #date# and = -1.
 ' Guids are stored as lower-case text (BinaryGUID=False), so quoted Guid text compares as it does in Jet;
+' dates are stored as text "yyyy-MM-dd HH:mm:ss" (with a fraction of a second when there is one), so a
+' #date# becomes that text in quotes and compares as the stored dates do;
 ' text columns are declared COLLATE NOCASE in the schema, as Jet compares text without regard to case.
 ' The source is compiled into each project that names OleDb types (see NOTES.md).
 Imports System.Collections.Generic
@@ -250,6 +252,7 @@ Namespace Global.System.Data.OleDb
                 Else
                     Dim part As String = parts(i)
                     part = Regex.Replace(part, "\{guid\s*\{\s*([0-9A-Fa-f-]*)\s*\}\s*\}", Function(m) "'" & m.Groups(1).Value.ToLowerInvariant() & "'", RegexOptions.IgnoreCase)
+                    part = Regex.Replace(part, "#([^#]*)#", New MatchEvaluator(AddressOf JetDate))
                     part = Regex.Replace(part, "@\w+", "?")
                     part = Regex.Replace(part, "\bDelete\s+\*\s+From\b", "Delete From", RegexOptions.IgnoreCase)
                     ' Jet's True is -1; SQLite keeps booleans as 1 and 0.
@@ -258,6 +261,14 @@ Namespace Global.System.Data.OleDb
                 End If
             Next
             Return String.Join("", parts).TrimEnd() & limit
+        End Function
+
+        ' A Jet #date# (month first, as Jet reads it, or year first) as the quoted text SQLite stores
+        ' dates in; text between # that is no date is left as it is.
+        Private Shared Function JetDate(ByVal m As Match) As String
+            Dim value As DateTime
+            If Not DateTime.TryParse(m.Groups(1).Value, Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, value) Then Return m.Value
+            Return "'" & value.ToString("yyyy-MM-dd HH:mm:ss.FFFFFFF", Globalization.CultureInfo.InvariantCulture) & "'"
         End Function
     End Class
 
@@ -268,14 +279,22 @@ Namespace Global.System.Data.OleDb
             Me.SelectCommand = selectCommand
         End Sub
 
+        ' As the provider's adapter: a closed connection is opened for the fill and closed again.
         Public Function Fill(ByVal dataSet As DataSet) As Integer
-            Using command As SqliteCommand = SelectCommand.ToSqlite(), adapter As New SqliteDataAdapter(command)
-                Try
-                    Return adapter.Fill(dataSet)
-                Catch ex As SqliteException
-                    Throw New OleDbException(ex.Message, ex)
-                End Try
-            End Using
+            Dim connection As OleDbConnection = SelectCommand.Connection
+            Dim opened As Boolean = connection IsNot Nothing AndAlso connection.State = ConnectionState.Closed
+            If opened Then connection.Open()
+            Try
+                Using command As SqliteCommand = SelectCommand.ToSqlite(), adapter As New SqliteDataAdapter(command)
+                    Try
+                        Return adapter.Fill(dataSet)
+                    Catch ex As SqliteException
+                        Throw New OleDbException(ex.Message, ex)
+                    End Try
+                End Using
+            Finally
+                If opened Then connection.Close()
+            End Try
         End Function
     End Class
 
