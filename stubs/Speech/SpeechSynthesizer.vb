@@ -1,6 +1,7 @@
 ' Stand-in for System.Speech's SpeechSynthesizer, which Mono does not ship: a speech device is not
 ' rebuilt here. It keeps the texts that it was asked to speak, in order, and makes no sound.
-' Compiled into 004_part and 005_UserControls (Friend, so that a project with the real System.Speech sees no clash).
+' Compiled into 004_part and 005_UserControls where System.Speech is missing (not on Windows, where they
+' reference System.Speech); Friend, so that a project referencing both sees no clash.
 Namespace Global.System.Speech.Synthesis
     Friend Class SpeechSynthesizer
         Public ReadOnly Spoken As New Collections.Generic.List(Of String)
