@@ -34,9 +34,17 @@ Public Class AThumbControl
     End Property
 
     Public Sub New()
-        Dim caption As New TextBlock With {.TextWrapping = TextWrapping.Wrap, .TextAlignment = TextAlignment.Center, .Margin = New Thickness(4)}
+        Dim caption As New TextBlock
+        caption.TextWrapping = TextWrapping.Wrap
+        caption.TextAlignment = TextAlignment.Center
+        caption.Margin = New Thickness(4)
         caption.SetBinding(TextBlock.TextProperty, New Binding("Name"))
-        Content = New Border With {.Child = caption, .BorderBrush = Brushes.DarkGray, .BorderThickness = New Thickness(1), .CornerRadius = New CornerRadius(3)}
+        Dim frame As New Border
+        frame.Child = caption
+        frame.BorderBrush = Brushes.DarkGray
+        frame.BorderThickness = New Thickness(1)
+        frame.CornerRadius = New CornerRadius(3)
+        Content = frame
     End Sub
 
     Private Shared Sub ItemSizeChanged(ByVal d As DependencyObject, ByVal e As DependencyPropertyChangedEventArgs)

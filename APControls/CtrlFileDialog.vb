@@ -8,12 +8,16 @@ Imports System.Windows.Controls
 Public Class CtrlFileDialog
     Inherits UserControl
 
-    Private ReadOnly TxtPath As New TextBox With {.VerticalContentAlignment = VerticalAlignment.Center}
-    Private WithEvents BtnBrowse As New Button With {.Content = "...", .Width = 24, .Margin = New Thickness(2, 0, 0, 0)}
+    Private ReadOnly TxtPath As New TextBox
+    Private WithEvents BtnBrowse As New Button
 
     Public Property IsDirectory As Boolean
 
     Public Sub New()
+        TxtPath.VerticalContentAlignment = VerticalAlignment.Center
+        BtnBrowse.Content = "..."
+        BtnBrowse.Width = 24
+        BtnBrowse.Margin = New Thickness(2, 0, 0, 0)
         Dim panel As New DockPanel
         DockPanel.SetDock(BtnBrowse, Dock.Right)
         panel.Children.Add(BtnBrowse)
@@ -58,11 +62,13 @@ Public Class CtrlFileDialog
 
     Private Sub BtnBrowse_Click(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles BtnBrowse.Click
         If IsDirectory Then
-            Using dlg As New System.Windows.Forms.FolderBrowserDialog With {.SelectedPath = Text}
+            Using dlg As New System.Windows.Forms.FolderBrowserDialog
+                dlg.SelectedPath = Text
                 If dlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then Text = dlg.SelectedPath
             End Using
         Else
-            Dim dlg As New Microsoft.Win32.OpenFileDialog With {.FileName = Text}
+            Dim dlg As New Microsoft.Win32.OpenFileDialog
+            dlg.FileName = Text
             If dlg.ShowDialog(Window.GetWindow(Me)) = True Then Text = dlg.FileName
         End If
     End Sub

@@ -11,13 +11,17 @@ Public Class DropDownData
 
     Public Event ButtonClicked()
 
-    Private ReadOnly CmbData As New ComboBox With {.VerticalContentAlignment = VerticalAlignment.Center}
-    Private WithEvents BtnEdit As New Button With {.Content = "...", .Width = 24, .Margin = New Thickness(2, 0, 0, 0)}
+    Private ReadOnly CmbData As New ComboBox
+    Private WithEvents BtnEdit As New Button
 
     ''' <summary>Kept for the screens that set it; the list always shows whole rows.</summary>
     Public Property Integral As Boolean
 
     Public Sub New()
+        CmbData.VerticalContentAlignment = VerticalAlignment.Center
+        BtnEdit.Content = "..."
+        BtnEdit.Width = 24
+        BtnEdit.Margin = New Thickness(2, 0, 0, 0)
         Dim panel As New DockPanel
         DockPanel.SetDock(BtnEdit, Dock.Right)
         panel.Children.Add(BtnEdit)

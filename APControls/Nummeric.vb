@@ -8,7 +8,10 @@ Public Class Nummeric
     Inherits TextBox
 
     Protected Overrides Sub OnPreviewTextInput(ByVal e As TextCompositionEventArgs)
-        e.Handled = e.Text = "" OrElse Not e.Text.All(AddressOf Char.IsDigit)
+        e.Handled = e.Text = ""
+        For Each c As Char In e.Text
+            If Not Char.IsDigit(c) Then e.Handled = True
+        Next
         MyBase.OnPreviewTextInput(e)
     End Sub
 End Class

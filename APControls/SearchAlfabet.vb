@@ -14,11 +14,15 @@ Public Class SearchAlfabet
     Public Event AlfabeticClick()
     Public Event EnterClick(ByVal text As String)
 
-    Private WithEvents TxtSearch As New TextBox With {.VerticalContentAlignment = VerticalAlignment.Center}
-    Private WithEvents BtnAlfabet As New Button With {.Content = "A-Z", .Margin = New Thickness(2, 0, 0, 0), .ToolTip = "Alphabetical"}
+    Private WithEvents TxtSearch As New TextBox
+    Private WithEvents BtnAlfabet As New Button
     Private Clearing As Boolean
 
     Public Sub New()
+        TxtSearch.VerticalContentAlignment = VerticalAlignment.Center
+        BtnAlfabet.Content = "A-Z"
+        BtnAlfabet.Margin = New Thickness(2, 0, 0, 0)
+        BtnAlfabet.ToolTip = "Alphabetical"
         Dim panel As New DockPanel
         DockPanel.SetDock(BtnAlfabet, Dock.Right)
         panel.Children.Add(BtnAlfabet)

@@ -33,7 +33,10 @@ Public Class StButton
     Public Sub Settext(ByVal text As String)
         _ButtonText = text
         HorizontalContentAlignment = HorizontalAlignment.Stretch
-        Content = New TextBlock With {.Text = text, .TextAlignment = _ButtonTextAlignment}
+        Dim caption As New TextBlock
+        caption.Text = text
+        caption.TextAlignment = _ButtonTextAlignment
+        Content = caption
     End Sub
 
     Protected Overrides Sub OnInitialized(ByVal e As EventArgs)

@@ -13,16 +13,27 @@ Public Class options
     Public lstOptions As New List(Of ClsOptionsDialog)
     Public SelectIndex As Integer = -1
 
-    Private WithEvents LstChoices As New ListBox With {.Margin = New Thickness(4)}
-    Private WithEvents BtnOk As New Button With {.Content = "OK", .Width = 75, .Margin = New Thickness(4), .IsDefault = True}
-    Private ReadOnly BtnCancel As New Button With {.Content = "Cancel", .Width = 75, .Margin = New Thickness(4), .IsCancel = True}
+    Private WithEvents LstChoices As New ListBox
+    Private WithEvents BtnOk As New Button
+    Private ReadOnly BtnCancel As New Button
 
     Public Sub New()
         Title = "Choose"
         Width = 280
         SizeToContent = SizeToContent.Height
         WindowStartupLocation = WindowStartupLocation.CenterOwner
-        Dim buttons As New StackPanel With {.Orientation = Orientation.Horizontal, .HorizontalAlignment = HorizontalAlignment.Right}
+        LstChoices.Margin = New Thickness(4)
+        BtnOk.Content = "OK"
+        BtnOk.Width = 75
+        BtnOk.Margin = New Thickness(4)
+        BtnOk.IsDefault = True
+        BtnCancel.Content = "Cancel"
+        BtnCancel.Width = 75
+        BtnCancel.Margin = New Thickness(4)
+        BtnCancel.IsCancel = True
+        Dim buttons As New StackPanel
+        buttons.Orientation = Orientation.Horizontal
+        buttons.HorizontalAlignment = HorizontalAlignment.Right
         buttons.Children.Add(BtnOk)
         buttons.Children.Add(BtnCancel)
         Dim panel As New DockPanel
@@ -36,14 +47,21 @@ Public Class options
     Public Sub Fill()
         LstChoices.Items.Clear()
         For Each opt As ClsOptionsDialog In lstOptions
-            Dim line As New StackPanel With {.Orientation = Orientation.Horizontal}
-            Dim icon As New Image With {.Width = 24, .Height = 24, .Margin = New Thickness(0, 0, 6, 0)}
+            Dim line As New StackPanel
+            line.Orientation = Orientation.Horizontal
+            Dim icon As New Image
+            icon.Width = 24
+            icon.Height = 24
+            icon.Margin = New Thickness(0, 0, 6, 0)
             Try
                 icon.Source = New BitmapImage(New Uri("./Resources/" & opt.IconFile & ".png", UriKind.Relative))
             Catch
             End Try
             line.Children.Add(icon)
-            line.Children.Add(New TextBlock With {.Text = opt.Item, .VerticalAlignment = VerticalAlignment.Center})
+            Dim caption As New TextBlock
+            caption.Text = opt.Item
+            caption.VerticalAlignment = VerticalAlignment.Center
+            line.Children.Add(caption)
             LstChoices.Items.Add(line)
         Next
         If LstChoices.Items.Count > 0 Then LstChoices.SelectedIndex = 0

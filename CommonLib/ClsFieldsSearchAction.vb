@@ -17,18 +17,28 @@ Public Class ClsFieldsSearchAction
         [Date] = 4
     End Enum
 
-    Public ReadOnly CmbFields As New ComboBox With {.Width = 150, .IsEditable = True, .IsReadOnly = True}
-    Public ReadOnly CmbCondition As New ComboBox With {.Width = 90, .IsEditable = True, .IsReadOnly = True}
-    Public ReadOnly txtValue As New TextBox With {.Width = 160}
-    Public ReadOnly CmbValue As New ComboBox With {.Width = 160, .IsEditable = True, .IsReadOnly = True}
-    Public ReadOnly DateValue As New ControlLibrary.DateControls.DatePicker With {.Width = 160}
-    Public ReadOnly CmbConditionAfter As New ComboBox With {.Width = 70, .IsEditable = True, .IsReadOnly = True}
+    Public ReadOnly CmbFields As New ComboBox
+    Public ReadOnly CmbCondition As New ComboBox
+    Public ReadOnly txtValue As New TextBox
+    Public ReadOnly CmbValue As New ComboBox
+    Public ReadOnly DateValue As New ControlLibrary.DateControls.DatePicker
+    Public ReadOnly CmbConditionAfter As New ComboBox
 
     Private _Field As ClsFieldsSearch
     Private _TypeSearch As ETypeSearch
 
     Public Sub New()
         Orientation = Orientation.Horizontal
+        CmbFields.Width = 150
+        CmbCondition.Width = 90
+        txtValue.Width = 160
+        CmbValue.Width = 160
+        DateValue.Width = 160
+        CmbConditionAfter.Width = 70
+        For Each cmb As ComboBox In New ComboBox() {CmbFields, CmbCondition, CmbValue, CmbConditionAfter}
+            cmb.IsEditable = True
+            cmb.IsReadOnly = True
+        Next
         For Each c As Control In New Control() {CmbFields, CmbCondition, txtValue, CmbValue, DateValue, CmbConditionAfter}
             c.Margin = New Thickness(2)
             Children.Add(c)

@@ -18,28 +18,55 @@ Public Class ClsFieldsSearchActionCollection
     Public Property AllFields As New ClsFieldsSearchCollection
 
     Private Screen As Grid
-    Private ReadOnly Bar As New StackPanel With {.Orientation = Orientation.Horizontal}
-    Private ReadOnly BtnSave As Button
-    Private ReadOnly BtnDelete As Button
+    Private ReadOnly Bar As New StackPanel
+    Private WithEvents BtnSearch As New Button
+    Private WithEvents BtnAdd As New Button
+    Private WithEvents BtnSave As New Button
+    Private WithEvents BtnSaveAs As New Button
+    Private WithEvents BtnDelete As New Button
+    Private WithEvents BtnHide As New Button
 
     Public Sub New()
-        AddButton("Search", Sub() RaiseEvent SearchClick())
-        AddButton("Add criterion", Sub()
-                                       AddCriteria()
-                                       BuildScreen()
-                                   End Sub)
-        BtnSave = AddButton("Save", Sub() RaiseEvent ViewSaveClick())
-        AddButton("Save as", Sub() RaiseEvent ViewSaveAsClick())
-        BtnDelete = AddButton("Delete", Sub() RaiseEvent ViewDeleteClick())
-        AddButton("Hide", Sub() RaiseEvent HideClick())
+        Bar.Orientation = Orientation.Horizontal
+        AddButton(BtnSearch, "Search")
+        AddButton(BtnAdd, "Add criterion")
+        AddButton(BtnSave, "Save")
+        AddButton(BtnSaveAs, "Save as")
+        AddButton(BtnDelete, "Delete")
+        AddButton(BtnHide, "Hide")
     End Sub
 
-    Private Function AddButton(ByVal text As String, ByVal onClick As Action) As Button
-        Dim btn As New Button With {.Content = text, .Margin = New Thickness(2), .Padding = New Thickness(6, 1, 6, 1)}
-        AddHandler btn.Click, Sub(sender, e) onClick()
+    Private Sub AddButton(ByVal btn As Button, ByVal text As String)
+        btn.Content = text
+        btn.Margin = New Thickness(2)
+        btn.Padding = New Thickness(6, 1, 6, 1)
         Bar.Children.Add(btn)
-        Return btn
-    End Function
+    End Sub
+
+    Private Sub BtnSearch_Click(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles BtnSearch.Click
+        RaiseEvent SearchClick()
+    End Sub
+
+    Private Sub BtnAdd_Click(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles BtnAdd.Click
+        AddCriteria()
+        BuildScreen()
+    End Sub
+
+    Private Sub BtnSave_Click(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles BtnSave.Click
+        RaiseEvent ViewSaveClick()
+    End Sub
+
+    Private Sub BtnSaveAs_Click(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles BtnSaveAs.Click
+        RaiseEvent ViewSaveAsClick()
+    End Sub
+
+    Private Sub BtnDelete_Click(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles BtnDelete.Click
+        RaiseEvent ViewDeleteClick()
+    End Sub
+
+    Private Sub BtnHide_Click(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles BtnHide.Click
+        RaiseEvent HideClick()
+    End Sub
 
     Default Public ReadOnly Property Item(ByVal index As Integer) As ClsFieldsSearchAction
         Get
@@ -89,7 +116,9 @@ Public Class ClsFieldsSearchActionCollection
     Private Sub Place(ByVal element As FrameworkElement, ByVal row As Integer)
         Dim parent As Panel = TryCast(element.Parent, Panel)
         If parent IsNot Nothing Then parent.Children.Remove(element)
-        Screen.RowDefinitions.Add(New RowDefinition With {.Height = GridLength.Auto})
+        Dim line As New RowDefinition
+        line.Height = GridLength.Auto
+        Screen.RowDefinitions.Add(line)
         Grid.SetRow(element, row)
         Screen.Children.Add(element)
     End Sub

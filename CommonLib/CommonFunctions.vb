@@ -58,6 +58,8 @@ Public Class CommonFunctions
     ''' Opens the address in the system's browser (or the program the system gives it).
     ''' </summary>
     Public Shared Sub NavigateTo(ByVal url As String)
-        Process.Start(New ProcessStartInfo(url) With {.UseShellExecute = True})
+        Dim info As New ProcessStartInfo(url)
+        info.UseShellExecute = True
+        Process.Start(info)
     End Sub
 End Class

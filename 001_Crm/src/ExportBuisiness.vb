@@ -9,12 +9,20 @@ Imports System.Data
 Public Class ExportBuisiness
        Dim export As New Export
 
+       ''' <summary>
+       ''' Adds only the link row of a bundle, without the bundle or the item it points at. Any
+       ''' exception returns False.
+       ''' </summary>
        Public Function ExportMultipleLink_To_Link(ByVal CloudID As Guid, ByVal write As Boolean)
-           export.ExportMultipleLink_To_Link(CloudID)
-           If write Then
-               export.writeToFile()
-           End If
-           Return True
+           Try
+               export.ExportMultipleLink_To_Link(CloudID)
+               If write Then
+                   export.writeToFile()
+               End If
+               ExportMultipleLink_To_Link = True
+           Catch ex As Exception
+               ExportMultipleLink_To_Link = False
+           End Try
        End Function
        ''' <summary>
        ''' Adds the cloud row, then its group row. Any exception returns False, and tables added
@@ -50,12 +58,20 @@ Public Class ExportBuisiness
                ExportFavorites = False
            End Try
        End Function
+       ''' <summary>
+       ''' Adds only the search row of a multi-search, without the multi-search or the favourite it
+       ''' points at. Any exception returns False.
+       ''' </summary>
        Public Function ExportMultipleSearch_To_Search(ByVal MultipSearchId As Guid, ByVal write As Boolean) As Boolean
-           export.ExportMultipleSearch_To_Search(MultipSearchId)
-           If write Then
-               export.writeToFile()
-           End If
-           Return True
+           Try
+               export.ExportMultipleSearch_To_Search(MultipSearchId)
+               If write Then
+                   export.writeToFile()
+               End If
+               ExportMultipleSearch_To_Search = True
+           Catch ex As Exception
+               ExportMultipleSearch_To_Search = False
+           End Try
        End Function
        ''' <summary>
        ''' Adds only the search row. Unlike the other kinds, no group row goes with it.

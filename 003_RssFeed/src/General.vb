@@ -34,7 +34,7 @@ Module A
         If UCase(txt) = "1" Or txt = "-1" Then Return True
         Return False
     End Function
-    ' A file packaged with the program (in Silverlight, one in the xap) is one beside it.
+    ' Opens a file that ships with the program, by its name in the program's folder.
     Function GetResourceStream(ByVal FileName As String) As IO.Stream
         Return IO.File.OpenRead(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, FileName))
     End Function

@@ -23,7 +23,7 @@ Partial Public Class Waiting
         LayoutRoot.Visibility = Windows.Visibility.Collapsed
         IndicatorStoryboard.Stop(Me)
     End Sub
-    ' WPF keeps a keyed resource in Resources, not in a field of its own.
+    ' The indicator's animation: the control's resource keyed IndicatorStoryboard.
     Private ReadOnly Property IndicatorStoryboard As Storyboard
         Get
             Return CType(Resources("IndicatorStoryboard"), Storyboard)

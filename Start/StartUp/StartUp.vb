@@ -2,7 +2,7 @@ Imports Crm
 
 ''' <summary>
 ''' What the program does before its window: settings, database and the session of the user who
-''' logged on. It touches no WPF type, so it also runs under Mono.
+''' logged on. It touches no WPF type.
 ''' </summary>
 Public Module StartUp
     ''' <summary>
