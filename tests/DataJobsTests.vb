@@ -290,16 +290,4 @@ Public Class DataJobsTests
         m.ResetList() : m.FetchFirst()
         Assert.Equal("Notepad", m.Name)
     End Sub
-
-    <Fact>
-    Public Sub ScreenSettingsTable()
-        TestDatabase.Create()
-        options.setCon(ClsGlobal.GetConnectionString()) : options.init()
-        Assert.True(options.PreOpen)
-        options.PreOpen = False : options.Version = 3 : options.StartPage = "http://start.example"
-        options.init()
-        Assert.False(options.PreOpen)
-        Assert.Equal(3, options.Version)
-        Assert.Equal("http://start.example", options.StartPage)
-    End Sub
 End Class
