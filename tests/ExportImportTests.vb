@@ -1,56 +1,87 @@
 Imports System.IO
-Imports System.Reflection
 Imports Crm
 
 ' Export to an XML file and Import back, DeleteFullGroup, the copy into a second database, and the
 ' web-cloud document read into a contact.
 Public Class ExportImportTests
-    ' What an ExportBuisiness collected, written as Export.writeToFile writes it once the save dialog named a file.
-    Private Function Written(ByVal business As ExportBuisiness) As String
-        Dim collected As Export = GetType(ExportBuisiness).GetField("export", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(business)
-        Dim file As String = Path.GetTempFileName()
-        collected.DatasetExport.WriteXml(file)
-        Return file
-    End Function
-
-    Private Function Item(ByVal kind As String) As Object
-        Return Activator.CreateInstance(GetType(Export).Assembly.GetType("Crm.Cls" & kind, True, True))
-    End Function
-
-    Private Function IdName(ByVal kind As String) As String
+    ' A record of the kind, in the group, added through its class; its password is its name.
+    Private Function Make(ByVal kind As String, ByVal name As String, ByVal group As Guid) As Guid
         Select Case kind
-            Case "Clouds" : Return "CloudID"
-            Case "Favorites" : Return "FavoriteID"
-            Case "MultipleLink" : Return "MutipleLinkID"
-            Case "MultipleSearch" : Return "MultipeSearchID"
-            Case "WindowsProgram" : Return "WindowProgramID"
-            Case Else : Return kind & "ID"
+            Case "Clouds"
+                Dim o As New ClsClouds : o.Name = name : o.PassWord = name : o.GroupID = group : Assert.True(o.AddNew()) : Return o.CloudID
+            Case "Favorites"
+                Dim o As New ClsFavorites : o.Name = name : o.PassWord = name : o.GroupID = group : Assert.True(o.AddNew()) : Return o.FavoriteID
+            Case "Search"
+                Dim o As New ClsSearch : o.Name = name : o.PassWord = name : Assert.True(o.AddNew()) : Return o.SearchID
+            Case "Map"
+                Dim o As New ClsMap : o.Name = name : o.GroupID = group : Assert.True(o.AddNew()) : Return o.MapID
+            Case "RssFeed"
+                Dim o As New ClsRssFeed : o.Name = name : o.GroupID = group : Assert.True(o.AddNew()) : Return o.RssFeedID
+            Case "SearchRobots"
+                Dim o As New ClsSearchRobots : o.Name = name : o.GroupID = group : Assert.True(o.AddNew()) : Return o.SearchRobotsID
+            Case "WindowsProgram"
+                Dim o As New ClsWindowsProgram : o.Name = name : o.GroupID = group : Assert.True(o.AddNew()) : Return o.WindowProgramID
+            Case "MultipleLink"
+                Dim o As New ClsMultipleLink : o.Name = name : o.GroupID = group : Assert.True(o.AddNew()) : Return o.MutipleLinkID
+            Case "MultipleSearch"
+                Dim o As New ClsMultipleSearch : o.Name = name : o.GroupID = group : Assert.True(o.AddNew()) : Return o.MultipeSearchID
         End Select
     End Function
 
-    Private Function HasPassword(ByVal kind As String) As Boolean
-        Return kind = "Clouds" OrElse kind = "Favorites" OrElse kind = "Search"
-    End Function
-
-    ' A record of the kind, in the group, added through its class; its password is its name.
-    Private Function Make(ByVal kind As String, ByVal name As String, ByVal group As Guid) As Guid
-        Dim o As Object = Item(kind)
-        o.Name = name
-        If HasPassword(kind) Then o.PassWord = name
-        If kind <> "Search" Then o.GroupID = group
-        Assert.True(o.AddNew())
-        Return CallByName(o, IdName(kind), CallType.Get)
+    ' The record's name, and its password where the kind has one, as its class fetches them; Nothing
+    ' when the class finds no record.
+    Private Function Fetched(ByVal kind As String, ByVal id As Guid) As String()
+        Select Case kind
+            Case "Clouds"
+                Dim o As New ClsClouds : If o.Fetch(id) Then Return {o.Name, o.PassWord}
+            Case "Favorites"
+                Dim o As New ClsFavorites : If o.Fetch(id) Then Return {o.Name, o.PassWord}
+            Case "Search"
+                Dim o As New ClsSearch : If o.Fetch(id) Then Return {o.Name, o.PassWord}
+            Case "Map"
+                Dim o As New ClsMap : If o.Fetch(id) Then Return {o.Name}
+            Case "RssFeed"
+                Dim o As New ClsRssFeed : If o.Fetch(id) Then Return {o.Name}
+            Case "SearchRobots"
+                Dim o As New ClsSearchRobots : If o.Fetch(id) Then Return {o.Name}
+            Case "WindowsProgram"
+                Dim o As New ClsWindowsProgram : If o.Fetch(id) Then Return {o.Name}
+            Case "MultipleLink"
+                Dim o As New ClsMultipleLink : If o.Fetch(id) Then Return {o.Name}
+            Case "MultipleSearch"
+                Dim o As New ClsMultipleSearch : If o.Fetch(id) Then Return {o.Name}
+        End Select
+        Return Nothing
     End Function
 
     Private Sub Found(ByVal kind As String, ByVal id As Guid, ByVal name As String)
-        Dim o As Object = Item(kind)
-        Assert.True(o.Fetch(id), kind & " " & name)
-        Assert.Equal(name, o.Name)
-        If HasPassword(kind) Then Assert.Equal(name, o.PassWord)
+        Dim values() As String = Fetched(kind, id)
+        Assert.True(values IsNot Nothing, kind & " " & name)
+        For Each value As String In values
+            Assert.Equal(name, value)
+        Next
     End Sub
 
-    ' Two records of a kind exported through one ExportBuisiness, a fresh database, Import: the
-    ' records come back with their groups (Groups: a group's items; a bundle: its link rows and the
+    ' The export of one record of the kind, as the kind's screen asks ExportBuisiness for it.
+    Private Function ExportOne(ByVal business As ExportBuisiness, ByVal kind As String, ByVal id As Guid, ByVal write As Boolean) As Boolean
+        Select Case kind
+            Case "Clouds" : Return business.ExportClouds(id, write)
+            Case "Favorites" : Return business.ExportFavorites(id, write)
+            Case "Map" : Return business.ExportMap(id, write)
+            Case "RssFeed" : Return business.ExportRssFeed(id, write)
+            Case "Search" : Return business.ExportSearch(id, write)
+            Case "SearchRobots" : Return business.ExportSearchRobots(id, write)
+            Case "WindowsProgram" : Return business.ExportWindowsProgram(id, write)
+            Case "Groups" : Return business.ExportGroups(id, write)
+            Case "MultipleLink" : Return business.ExportMultipleLink(id, write)
+            Case "MultipleSearch" : Return business.ExportMultipleSearch(id, write)
+            Case "MultipleLink_To_Link" : Return business.ExportMultipleLink_To_Link(id, write)
+            Case "MultipleSearch_To_Search" : Return business.ExportMultipleSearch_To_Search(id, write)
+        End Select
+    End Function
+
+    ' Two records of a kind exported through one ExportBuisiness, the second export writing the file
+    ' the save dialog is answered with; a fresh database, Import: the records come back with their groups (Groups: a group's items; a bundle: its link rows and the
     ' favourites they point at; a link row exported alone: that row).
     <Theory>
     <InlineData("Clouds")> <InlineData("Favorites")> <InlineData("Map")> <InlineData("RssFeed")>
@@ -59,6 +90,8 @@ Public Class ExportImportTests
     Public Sub ExportedRecordsComeBackThroughImport(ByVal kind As String)
         TestDatabase.Create()
         Dim business As New ExportBuisiness
+        Dim file As String = Path.GetTempFileName()
+        CommonLib.Dialog.Answer = file
         Dim records As String = If(kind = "Groups", "Favorites", kind.Split("_"c)(0))
         Dim rowsAlone As Boolean = kind.Contains("_")
         Dim ids As New List(Of Guid), groups As New List(Of Guid), links As New List(Of Guid), favorites As New List(Of Guid)
@@ -74,9 +107,8 @@ Public Class ExportImportTests
                 Dim l As New ClsMultipleSearch_To_Search : l.MultipeSearchID = ids(i) : l.FavoriteID = favorites(i) : Assert.True(l.AddNew())
                 links.Add(l.MultipleSearch_To_SearchID)
             End If
-            Assert.True(CallByName(business, "Export" & kind, CallType.Method, If(kind = "Groups", g.GroupID, If(rowsAlone, links.Last, ids(i))), False))
+            Assert.True(ExportOne(business, kind, If(kind = "Groups", g.GroupID, If(rowsAlone, links(i), ids(i))), i = 1))
         Next
-        Dim file As String = Written(business)
         TestDatabase.Create()
         Assert.True(New Import().Import(file))
         For i As Integer = 0 To 1
@@ -104,7 +136,7 @@ Public Class ExportImportTests
         Dim kept As Guid = Make("Favorites", "Kept", other.GroupID)
         Call New ExportBuisiness().DeleteFullGroup(g.GroupID)
         For i As Integer = 0 To kinds.Length - 1
-            Assert.False(Item(kinds(i)).Fetch(ids(i)), kinds(i))
+            Assert.True(Fetched(kinds(i), ids(i)) Is Nothing, kinds(i))
         Next
         Found("Favorites", kept, "Kept")
         Assert.True(New ClsGroups().Fetch(g.GroupID))
@@ -156,10 +188,10 @@ Public Class ExportImportTests
     <Fact>
     Public Sub ImportAddsOnlyWhatIsMissing()
         TestDatabase.Create()
-        Dim business As New ExportBuisiness
+        Dim file As String = Path.GetTempFileName()
+        CommonLib.Dialog.Answer = file
         Dim id As Guid = Make("Favorites", "Before", Guid.Empty)
-        Assert.True(business.ExportFavorites(id, False))
-        Dim file As String = Written(business)
+        Assert.True(New ExportBuisiness().ExportFavorites(id, True))
         Dim f As New ClsFavorites : Assert.True(f.Fetch(id)) : f.Name = "After" : f.PassWord = "After" : Assert.True(f.Update())
         Assert.True(New Import().Import(file))
         Found("Favorites", id, "After")

@@ -36,10 +36,12 @@ Public Class RssTests
         options.RssMaxDescription = 200
         Assert.Equal("Café & bar © 2024", item.Description2)
         ' A tracking image narrower than 5 is dropped; text with no "<" is only trimmed.
-        Dim pixel As New RssFeed.RssFeedItem With {.i_description = "x<img src=""http://t/p.gif"" width=""1"">"}
+        Dim pixel As New RssFeed.RssFeedItem
+        pixel.i_description = "x<img src=""http://t/p.gif"" width=""1"">"
         Assert.Equal("x", pixel.Description2)
         Assert.Equal("", pixel.ImageSource)
-        Dim plain As New RssFeed.RssFeedItem With {.i_description = vbCr & " Plain "}
+        Dim plain As New RssFeed.RssFeedItem
+        plain.i_description = vbCr & " Plain "
         Assert.Equal("Plain", plain.Description2)
         options.RssMaxDescription = 0
         Assert.Equal("", plain.Description2)
@@ -48,8 +50,8 @@ Public Class RssTests
 
     <Fact>
     Public Sub FillinExtraFieldReadsDisplaySettingsFromComments()
-        Dim item As New RssFeed.RssFeedItem With {
-            .comments = "FontColor=Red, descriptionvisible =yes,ItemBorder=2,ImageSource=http://example.org/b.png,Keep=True,Unknown=1,NoValue"}
+        Dim item As New RssFeed.RssFeedItem
+        item.comments = "FontColor=Red, descriptionvisible =yes,ItemBorder=2,ImageSource=http://example.org/b.png,Keep=True,Unknown=1,NoValue"
         item.FillinExtraField()
         Assert.Equal(255, item.FontColor.Color.R)
         Assert.Equal(0, item.FontColor.Color.G)
@@ -59,8 +61,9 @@ Public Class RssTests
         Assert.True(item.Keep)
 
         ' A value that does not convert stops the parse: earlier entries stay, later ones are skipped.
-        Dim bad As New RssFeed.RssFeedItem With {.comments = "Keep=True,FontSizeText=big,ItemWidth=5"}
-        Assert.Throws(Of InvalidCastException)(Sub() bad.FillinExtraField())
+        Dim bad As New RssFeed.RssFeedItem
+        bad.comments = "Keep=True,FontSizeText=big,ItemWidth=5"
+        Assert.Throws(Of InvalidCastException)(AddressOf bad.FillinExtraField)
         Assert.True(bad.Keep)
         Assert.Equal(0.0, bad.ItemWidth)
     End Sub
@@ -94,9 +97,15 @@ Public Class RssTests
 
     <Fact>
     Public Sub StateItemsLoadBackWhatWasSaved()
-        Dim st As New RssFeed.ClsStateItems With {.FileName = "RssTests.State.xml"}
-        st.ColStateItems.Add(New RssFeed.StateItemsItem With {.FeedUrl = "http://a/rss", .MinState = True})
-        st.ColStateItems.Add(New RssFeed.StateItemsItem With {.FeedUrl = "http://b/rss"})
+        Dim st As New RssFeed.ClsStateItems
+        st.FileName = "RssTests.State.xml"
+        Dim a As New RssFeed.StateItemsItem
+        a.FeedUrl = "http://a/rss"
+        a.MinState = True
+        st.ColStateItems.Add(a)
+        Dim b As New RssFeed.StateItemsItem
+        b.FeedUrl = "http://b/rss"
+        st.ColStateItems.Add(b)
         st.Save()
         Dim back As New RssFeed.ClsStateItems("RssTests.State.xml", RssFeed.SourceXML.localFile)
         Assert.Equal(2, back.ColStateItems.Count)
@@ -106,9 +115,14 @@ Public Class RssTests
 
     <Fact>
     Public Sub FeedHistoryLoadsBackWhatWasSavedInOrder()
-        Dim h As New RssFeed.ClsFeedHistory With {.FileName = "RssTests.History.xml"}
-        h.ColFeedHistory.Add(New RssFeed.FeedHistoryItem With {.Guid = "g1"})
-        h.ColFeedHistory.Add(New RssFeed.FeedHistoryItem With {.Guid = "g2"})
+        Dim h As New RssFeed.ClsFeedHistory
+        h.FileName = "RssTests.History.xml"
+        Dim g1 As New RssFeed.FeedHistoryItem
+        g1.Guid = "g1"
+        h.ColFeedHistory.Add(g1)
+        Dim g2 As New RssFeed.FeedHistoryItem
+        g2.Guid = "g2"
+        h.ColFeedHistory.Add(g2)
         h.Save()
         Dim back As New RssFeed.ClsFeedHistory("RssTests.History.xml", RssFeed.SourceXML.localFile)
         Assert.Equal({"g1", "g2"}, {back.ColFeedHistory(0).Guid, back.ColFeedHistory(1).Guid})

@@ -57,7 +57,7 @@ Public Class SettingsTests
     <Fact>
     Public Sub SpeakSpeaksOnlyWhenSoundIsOn()
         StartWithFreshDatabase()
-        Dim spoken As IEnumerable(Of String) = GetType(speaker).GetField("foo", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing).Spoken
+        Dim spoken As IEnumerable(Of String) = System.Speech.Synthesis.SpeechSynthesizer.Spoken
         speaker.Speak("sound off")
         options.Sound = True
         speaker.Speak("sound on")

@@ -248,10 +248,10 @@ Namespace Global.System.Data.OleDb
             Dim parts() As String = Regex.Split(sql, "('(?:[^']|'')*')")
             For i As Integer = 0 To parts.Length - 1
                 If parts(i).StartsWith("'") Then
-                    parts(i) = Regex.Replace(parts(i), "^'\{?([0-9A-Fa-f]{8}(-[0-9A-Fa-f]{4}){3}-[0-9A-Fa-f]{12})\}?'$", Function(m) "'" & m.Groups(1).Value.ToLowerInvariant() & "'")
+                    parts(i) = Regex.Replace(parts(i), "^'\{?([0-9A-Fa-f]{8}(-[0-9A-Fa-f]{4}){3}-[0-9A-Fa-f]{12})\}?'$", New MatchEvaluator(AddressOf QuotedGuid))
                 Else
                     Dim part As String = parts(i)
-                    part = Regex.Replace(part, "\{guid\s*\{\s*([0-9A-Fa-f-]*)\s*\}\s*\}", Function(m) "'" & m.Groups(1).Value.ToLowerInvariant() & "'", RegexOptions.IgnoreCase)
+                    part = Regex.Replace(part, "\{guid\s*\{\s*([0-9A-Fa-f-]*)\s*\}\s*\}", New MatchEvaluator(AddressOf QuotedGuid), RegexOptions.IgnoreCase)
                     part = Regex.Replace(part, "#([^#]*)#", New MatchEvaluator(AddressOf JetDate))
                     part = Regex.Replace(part, "@\w+", "?")
                     part = Regex.Replace(part, "\bDelete\s+\*\s+From\b", "Delete From", RegexOptions.IgnoreCase)
@@ -261,6 +261,11 @@ Namespace Global.System.Data.OleDb
                 End If
             Next
             Return String.Join("", parts).TrimEnd() & limit
+        End Function
+
+        ' The Guid a match caught, quoted and in lower case, the form the Guids are stored in.
+        Private Shared Function QuotedGuid(ByVal m As Match) As String
+            Return "'" & m.Groups(1).Value.ToLowerInvariant() & "'"
         End Function
 
         ' A Jet #date# (month first, as Jet reads it, or year first) as the quoted text SQLite stores

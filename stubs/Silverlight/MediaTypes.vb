@@ -29,7 +29,12 @@ Namespace Silverlight
         ' MainPage (WPF) sets the feed items' brushes, border and weight from its WPF values.
         Public Shared Widening Operator CType(ByVal b As System.Windows.Media.SolidColorBrush) As SolidColorBrush
             If b Is Nothing Then Return Nothing
-            Return New SolidColorBrush(New Color With {.A = b.Color.A, .R = b.Color.R, .G = b.Color.G, .B = b.Color.B})
+            Dim c As New Color
+            c.A = b.Color.A
+            c.R = b.Color.R
+            c.G = b.Color.G
+            c.B = b.Color.B
+            Return New SolidColorBrush(c)
         End Operator
     End Class
 
@@ -55,7 +60,12 @@ Namespace Silverlight
         End Sub
 
         Public Shared Widening Operator CType(ByVal t As System.Windows.Thickness) As Thickness
-            Return New Thickness With {.Left = t.Left, .Top = t.Top, .Right = t.Right, .Bottom = t.Bottom}
+            Dim thickness As New Thickness
+            thickness.Left = t.Left
+            thickness.Top = t.Top
+            thickness.Right = t.Right
+            thickness.Bottom = t.Bottom
+            Return thickness
         End Operator
     End Structure
 
@@ -65,7 +75,9 @@ Namespace Silverlight
         Public Property Weight As Integer
 
         Public Shared Widening Operator CType(ByVal w As System.Windows.FontWeight) As FontWeight
-            Return New FontWeight With {.Weight = w.ToOpenTypeWeight()}
+            Dim weight As New FontWeight
+            weight.Weight = w.ToOpenTypeWeight()
+            Return weight
         End Operator
     End Structure
 
