@@ -292,7 +292,21 @@ Class MainWindow
     End Sub
 
     Private Sub MnuPageSpecialSelection_Click() Handles MnuPageSpecialSelection.Click
-        Dialog(New ScrPageSpecialSelection)
+        Dim picker As New ScrPageSpecialSelection
+        Dialog(picker)
+        If picker.ReturnOk Then
+            Dim detail As New ScrPageSpecialDetail
+            detail.PageSpecial = New ClsPageSpecial
+            detail.StatusUpdate(picker.PageSpecialID)
+            Dialog(detail)
+        End If
+    End Sub
+
+    Private Sub MnuPageSpecialNew_Click() Handles MnuPageSpecialNew.Click
+        Dim detail As New ScrPageSpecialDetail
+        detail.PageSpecial = New ClsPageSpecial
+        detail.StatusAddNew()
+        Dialog(detail)
     End Sub
 
     Private Sub MnuPsWdsSelection_Click() Handles MnuPsWdsSelection.Click

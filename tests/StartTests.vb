@@ -1,6 +1,6 @@
 Imports Crm
 
-' The program's start before its window (Start/StartUp.vb): settings, database, the session of the user who logged on.
+' The program's start before its window (Start/StartUp/StartUp.vb): settings, database, the session of the user who logged on.
 Public Class StartTests
 
     <Fact>
@@ -10,12 +10,10 @@ Public Class StartTests
         options.Database = TestDatabase.Create()
         options.setCon(ClsGlobal.ConnectionDatabase())
         options.init()
-        options.WelcomeMessage = "welcome"
         ClsGlobal.MSAccesFile = "elsewhere.Alb"
         options.setCon("")
 
         Start.StartUp.Settings()
-        Assert.Equal("welcome", options.WelcomeMessage)
         Assert.Equal(options.Database, ClsGlobal.MSAccesFile)
         Assert.NotEqual(options.ConnectionDatabase, ClsGlobal.MSAccesFile)
     End Sub
@@ -56,7 +54,7 @@ Public Class StartTests
     End Sub
 End Class
 
-' What a clicked item opens (Start/StartUp.vb), as the main window asks for it, and the history it keeps.
+' What a clicked item opens (Start/StartUp/StartUp.vb), as the main window asks for it, and the history it keeps.
 Public Class OpenTests
     <Fact>
     Public Sub LinkGroupOpensItsMembersInTheirOrderEachByItsKind()

@@ -81,7 +81,7 @@ Public Class CtrlPageSpecialDetail
         TxtSequence.Text = PageSpecial.Sequence
         TxtCode.Text = PageSpecial.Code
         TxtIcon.Text = PageSpecial.Icon
-        ChkRights.IsChecked = PageSpecial.Rights
+        ChkRights.IsChecked = (PageSpecial.Rights = "True")
         TxtDescription.Text = PageSpecial.Description
     End Sub
     Public Function save() As Boolean

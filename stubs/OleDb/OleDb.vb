@@ -8,7 +8,7 @@
 ' dates are stored as text "yyyy-MM-dd HH:mm:ss" (with a fraction of a second when there is one), so a
 ' #date# becomes that text in quotes and compares as the stored dates do;
 ' text columns are declared COLLATE NOCASE in the schema, as Jet compares text without regard to case.
-' The source is compiled into each project that names OleDb types (see NOTES.md).
+' The source is compiled into each project that names OleDb types (see the README).
 Imports System.Collections.Generic
 Imports System.Text.RegularExpressions
 Imports Mono.Data.Sqlite
