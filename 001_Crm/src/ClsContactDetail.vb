@@ -803,13 +803,13 @@ Public Class ClsContactDetail
     Public Function FetchFirst() As Boolean
         If DvwContactDetail.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
 
         Else
 
             ' Row 0 is in query order, unless GetNewSequence last sorted the cached view by
             ' Sequence.
-            Fetch(New Guid(DvwContactDetail(0).Item("ContactDetailID").ToString()))
+            FetchFirst = Fetch(New Guid(DvwContactDetail(0).Item("ContactDetailID").ToString()))
         End If
 
     End Function
