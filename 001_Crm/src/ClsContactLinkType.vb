@@ -82,6 +82,7 @@ Public Class ClsContactLinkType
 
             Closeconnection()
         Catch
+            Closeconnection()
             Return False
         End Try
 
@@ -297,9 +298,13 @@ Public Class ClsContactLinkType
         Try
             tempDbCommand.ExecuteNonQuery()
             AddNew = True
-            ' The new ID is read back as the highest ID in the table, so this relies on new rows
-            ' getting the largest ID. If that read fails, the ID comes back as 0.
-            ContactLinkTypeID = GetNewId()
+            ' The new ID is read back as the last identity value created on this connection. If
+            ' that read fails, the ID comes back as 0.
+            Try
+                ContactLinkTypeID = Convert.ToInt64(New OleDbCommand("Select @@IDENTITY", SqlConnection).ExecuteScalar())
+            Catch
+                ContactLinkTypeID = 0
+            End Try
         Catch sqlE As OleDbException
             Dim msg As String
             msg = sqlE.Message
@@ -443,7 +448,7 @@ Public Class ClsContactLinkType
 
             Dim strSqlCommand As String
             ' Removes every row with no condition.
-            strSqlCommand = "Delete * From ContactLinkType "
+            strSqlCommand = "Delete From ContactLinkType "
 
             Dim tempDbCommand As OleDbCommand = _
                 New OleDbCommand(strSqlCommand, SqlConnection)
@@ -535,11 +540,11 @@ Public Class ClsContactLinkType
         If DvwContactLinkType.Count = 0 Then
             GetDefaulValues()
 
-            AddNew()
+            FetchFirst = AddNew()
 
 
         Else
-            Fetch(CInt(DvwContactLinkType(0)("ContactLinkTypeID")))
+            FetchFirst = Fetch(CInt(DvwContactLinkType(0)("ContactLinkTypeID")))
         End If
     End Function
 

@@ -3,7 +3,8 @@
 ' Mono.Data.Sqlite. Only the members the code calls. A connection string names the SQLite file by its
 ' "Data Source=" (the Jet string ClsGlobal builds) or is the file path itself; the file must exist
 ' (it is made from 001_Crm/src/Schema.sql). Parameters bind by position, for "@name" and "?" alike.
-' Jet SQL that SQLite does not take is rewritten: Delete * From, Select Top N, {guid {...}}, #date# and = -1.
+' Jet SQL that SQLite does not take is rewritten: Delete * From, Select Top N, {guid {...}}, #date#, = -1
+' and @@IDENTITY.
 ' Guids are stored as lower-case text (BinaryGUID=False), so quoted Guid text compares as it does in Jet;
 ' dates are stored as text "yyyy-MM-dd HH:mm:ss" (with a fraction of a second when there is one), so a
 ' #date# becomes that text in quotes and compares as the stored dates do;
@@ -253,6 +254,7 @@ Namespace Global.System.Data.OleDb
                     Dim part As String = parts(i)
                     part = Regex.Replace(part, "\{guid\s*\{\s*([0-9A-Fa-f-]*)\s*\}\s*\}", New MatchEvaluator(AddressOf QuotedGuid), RegexOptions.IgnoreCase)
                     part = Regex.Replace(part, "#([^#]*)#", New MatchEvaluator(AddressOf JetDate))
+                    part = Regex.Replace(part, "@@IDENTITY\b", "last_insert_rowid()", RegexOptions.IgnoreCase)
                     part = Regex.Replace(part, "@\w+", "?")
                     part = Regex.Replace(part, "\bDelete\s+\*\s+From\b", "Delete From", RegexOptions.IgnoreCase)
                     ' Jet's True is -1; SQLite keeps booleans as 1 and 0.
