@@ -54,9 +54,10 @@ Public Function HasItems() As Boolean
                 Return False
             End If
         End If
-        Closeconnection()
     Catch
         Return False
+    Finally
+        Closeconnection()
     End Try
 End Function
 Private _SqlSpecial As String = ""
@@ -70,6 +71,7 @@ Public Property SqlSpecial() As String
 End Property
 Function GetListContactView(Optional ByVal Criteria As String = "") As DataView
     OpenConnection()
+    Try
     Dim SqlCommand As New OleDbCommand()
     Dim MyDV As DataView = Nothing
     Dim sqlstring As String
@@ -102,7 +104,9 @@ Function GetListContactView(Optional ByVal Criteria As String = "") As DataView
     ' The result is cached in GlDataView, which is also what DvwContactView returns.
     GlDataView = MyDV
     GetListContactView = MyDV
-    Closeconnection()
+    Finally
+        Closeconnection()
+    End Try
 End Function
 ''' <summary>
 ''' This only closes the connection when the private-connection flag is set, so shared connections
@@ -291,7 +295,7 @@ Public Function Fetch(ByVal Number As Long) As Boolean
     Catch ex As OleDbException
         Dim oleExp As OleDbException = ex
         ErrorMessage = oleExp.Message
-        Return False
+        Fetch = False
     End Try
     Closeconnection()
 End Function
@@ -352,7 +356,7 @@ Public Function DeleteAll() As Boolean
     Try
         OpenConnection()
         Dim sqlstring As String
-        sqlstring = "Delete * From ContactView "
+        sqlstring = "Delete From ContactView "
         Dim SqlCommand As OleDbCommand = New OleDbCommand(sqlstring, SqlConnection)
         SqlCommand.ExecuteNonQuery()
         DeleteAll = True
@@ -417,9 +421,9 @@ Public Function FetchFirst() As Boolean
     ' inserts a row with Number 0 and the current title and default flag.
     If DvwContactView.Count = 0 Then
         GetDefaulValues()
-        AddNew()
+        FetchFirst = AddNew()
     Else
-        Fetch(CInt(DvwContactView.Item(0).Item("Number")))
+        FetchFirst = Fetch(CInt(DvwContactView.Item(0).Item("Number")))
     End If
 End Function
 Public Sub GetDefaulValues()
@@ -495,12 +499,13 @@ Public Function GetDefaultID() As Long
         If myDataSet.Tables.Count > 0 Then
             Dim myDV As DataView = myDataSet.Tables(0).DefaultView
             If myDV.Count > 0 Then
-                Return myDV.Item(0).Item("Number")
+                GetDefaultID = myDV.Item(0).Item("Number")
             Else
-                Return 0
+                GetDefaultID = 0
             End If
         End If
-    Catch
+    Catch ex As Exception
+        ErrorMessage = ex.Message
     End Try
     Closeconnection()
 
