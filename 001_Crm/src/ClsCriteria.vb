@@ -56,6 +56,7 @@ Public Class ClsCriteria
         End Get
         Set(ByVal Value As String)
             _Basicsql = Value
+            Analyze()
         End Set
     End Property
 
@@ -145,19 +146,15 @@ Public Class ClsCriteria
     'Check Where and Order, Point Positions
     Public Sub Analyze()
         PositionOrder = HasSqlWord("Order")
-        If PositionOrder <> -1 Then
-            HasOrder = True
-        End If
+        HasOrder = (PositionOrder <> -1)
 
         PositionWhere = HasSqlWord("Where")
-        If PositionWhere <> -1 Then
-            HasWhere = True
-        End If
+        HasWhere = (PositionWhere <> -1)
     End Sub
 
     ''' <summary>
-    ''' Returns the 1-based position of the first match, or -1 when there is no match or the match
-    ''' lies inside quotes.
+    ''' Returns the 1-based position of the first whole-word match outside quotes, or -1 when there
+    ''' is none.
     ''' </summary>
     Private Function HasSqlWord(ByVal Word As String) As Integer
         Dim i As Integer = 1
@@ -165,16 +162,32 @@ Public Class ClsCriteria
         Dim Pos As Integer
         Dim Ok As Boolean
 
-        Pos = InStr(i, SqlBasic.ToUpper, Word.ToUpper, CompareMethod.Text)
-        If Pos <> 0 Then
-            Ok = BetweenBrack(Pos)
-            If Ok = False Then
-                Position = Pos
+        Do
+            Pos = InStr(i, SqlBasic.ToUpper, Word.ToUpper, CompareMethod.Text)
+            If Pos = 0 Then
+                Exit Do
             End If
-            i = i + 1
-        End If
+            Ok = BetweenBrack(Pos)
+            If Ok = False AndAlso IsWholeWord(Pos, Word.Length) Then
+                Position = Pos
+                Exit Do
+            End If
+            i = Pos + 1
+        Loop
 
         Return Position
+    End Function
+
+    Private Function IsWholeWord(ByVal Position As Integer, ByVal Length As Integer) As Boolean
+        Dim Before As Integer = Position - 2
+        Dim After As Integer = Position - 1 + Length
+        If Before >= 0 AndAlso (Char.IsLetterOrDigit(SqlBasic(Before)) OrElse SqlBasic(Before) = "_"c) Then
+            Return False
+        End If
+        If After < SqlBasic.Length AndAlso (Char.IsLetterOrDigit(SqlBasic(After)) OrElse SqlBasic(After) = "_"c) Then
+            Return False
+        End If
+        Return True
     End Function
 
     'Check if It's between Brack
