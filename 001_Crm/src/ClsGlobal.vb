@@ -35,6 +35,7 @@ Public Class ClsGlobal
                     End If
                 End Try
             End While
+            l_connection.Dispose()
             Return True
         Catch ex As Exception
             Return False
@@ -70,7 +71,7 @@ Public Class ClsGlobal
             End If
         Else
             If IsSqlServer(connection) Then
-                Return AdaptSql(Sql)
+                Return ToSqlServer(Sql)
             End If
         End If
         Return Sql
@@ -177,7 +178,10 @@ Public Class ClsGlobal
             End If
         Catch ex As Exception
             MsgBox("Error opening the database connection. Check the connection. It's possible too many connections are open.", MsgBoxStyle.Information, "Connection Error")
-            System.Diagnostics.Debugger.Break()
+            If System.Diagnostics.Debugger.IsAttached Then
+                System.Diagnostics.Debugger.Break()
+            End If
+            Throw
         End Try
     End Function
 
@@ -252,9 +256,12 @@ Public Class ClsGlobal
 
         Catch ex As Exception
             MsgBox(ex.Message() + " Connection Problem Albatross")
+            If IsSqlServer() Then
+                Throw
+            End If
         End Try
 
-        ' After an error the shared Jet connection is returned whatever its state.
+        ' After an error on the Jet database the shared Jet connection is returned whatever its state.
         Return GlConnection
     End Function
 
@@ -282,7 +289,7 @@ Public Class ClsGlobal
             If GlConnectionSqlServer.State = System.Data.ConnectionState.Open Then
                 GlConnectionSqlServer.Close()
                 GlConnectionSqlServer.Dispose()
-                GlConnection = New OleDbConnection
+                GlConnectionSqlServer = New OleDbConnection
             End If
         Catch ex As Exception
 
@@ -301,7 +308,7 @@ Public Class ClsGlobal
             dataview = Nothing
             command.Connection = SqlConnection
             command.CommandType = System.Data.CommandType.Text
-            command.CommandText = AdaptSql(LsSql)
+            command.CommandText = AdaptSql(LsSql, ConnectionString)
             command.ExecuteNonQuery()
             Return True
         Catch ex As Exception
