@@ -58,6 +58,7 @@ Public Function HasItems() As Boolean
 		Dim GroupToWindowsProgramDataSet As New DataSet
 		GroupToWindowsProgramDataAdapter.Fill(GroupToWindowsProgramDataSet)
 		Dim GroupToWindowsProgramDataView As DataView
+		Closeconnection()
 		If GroupToWindowsProgramDataSet.Tables.Count > 0 Then
 			GroupToWindowsProgramDataView = GroupToWindowsProgramDataSet.Tables(0).DefaultView
 			If GroupToWindowsProgramDataView.Count > 0 Then
@@ -280,6 +281,7 @@ Public Function Fetch(ByVal WindowsProgramToGroupID As System.Guid) As Boolean
 		Dim GroupToWindowsProgramDataSet As New DataSet
 		GroupToWindowsProgramDataAdapter.Fill(GroupToWindowsProgramDataSet)
 		Dim GroupToWindowsProgramDataView As DataView
+		Closeconnection()
 		If GroupToWindowsProgramDataSet.Tables.Count > 0 Then
 			GroupToWindowsProgramDataView = GroupToWindowsProgramDataSet.Tables(0).DefaultView
 			' True only for exactly one matching row. A DBNull column keeps its Guid.Empty from
@@ -348,7 +350,7 @@ Public Function DeleteAll() As Boolean
 	Try
 		OpenConnection()
 		Dim DelStr As String
-		DelStr = "Delete * From GroupToWindowsProgram "
+		DelStr = "Delete From GroupToWindowsProgram "
 		Dim DelStr1 As String
 		DelStr1 = DelStr
 		Dim cmd As New OleDbCommand(DelStr1, SqlConnection)
@@ -416,9 +418,9 @@ Public Function FetchFirst() As Boolean
 	' reading one.
 	If DvwGroupToWindowsProgram.Count = 0 Then
 		GetDefaulValues()
-		AddNew()
+		FetchFirst = AddNew()
 	Else
-		Fetch(New Guid(DvwGroupToWindowsProgram.Item(0).Item("WindowsProgramToGroupID").ToString()))
+		FetchFirst = Fetch(New Guid(DvwGroupToWindowsProgram.Item(0).Item("WindowsProgramToGroupID").ToString()))
 	End If
 End Function
 Public Sub GetDefaulValues()
