@@ -104,6 +104,7 @@ Public Class ClsHistory
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
 
     End Function
@@ -155,7 +156,12 @@ Public Class ClsHistory
 
         Dim Ad As New OleDbDataAdapter(cmdToExecute)
         Dim DsPages As New DataSet()
-        Ad.Fill(DsPages)
+        Try
+            Ad.Fill(DsPages)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
 
         If DsPages.Tables.Count > 0 Then
             GetListHistory = DsPages.Tables(0).DefaultView
@@ -266,17 +272,17 @@ Public Class ClsHistory
             Dim cmdToExecute As OleDbCommand = New OleDbCommand(stSql, SqlConnection)
 
             cmdToExecute.Parameters.Add(New OleDbParameter("NavigateDate", OleDbType.Date, 8, "NavigateDate"))
-            ' An unset date (the zero Date, as left by Clear) is sent as Nothing here, whereas
+            ' An unset date (the zero Date, as left by Clear) is sent as NULL here, whereas
             ' AddNew sends Date.MinValue.
             If NavigateDate = #12:00:00 AM# Then
-                cmdToExecute.Parameters("NavigateDate").Value = Nothing
+                cmdToExecute.Parameters("NavigateDate").Value = DBNull.Value
             Else
                 cmdToExecute.Parameters("NavigateDate").Value = NavigateDate
             End If
 
             cmdToExecute.Parameters.Add(New OleDbParameter("NavigateDateBack", OleDbType.Date, 8, "NavigateDateBack"))
             If NavigateDateBack = #12:00:00 AM# Then
-                cmdToExecute.Parameters("NavigateDateBack").Value = Nothing
+                cmdToExecute.Parameters("NavigateDateBack").Value = DBNull.Value
             Else
                 cmdToExecute.Parameters("NavigateDateBack").Value = NavigateDateBack
             End If
