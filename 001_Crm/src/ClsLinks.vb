@@ -154,7 +154,9 @@ Public Class ClsLinks
 		Try 'Rules to Insert
 			comm.ExecuteNonQuery()
 			AddNew = True
-            LinkID = GetNewId()
+            comm.Parameters.Clear()
+            comm.CommandText = "Select @@IDENTITY"
+            LinkID = Convert.ToInt64(comm.ExecuteScalar())
 
 		Catch Ex As OleDbException
 
@@ -203,6 +205,8 @@ Public Class ClsLinks
                 dView = ds.Tables(0).DefaultView
 
                 If dView.Count = 1 Then
+                    Clear()
+                    _LinkID = LinkID
                     If Not IsDBNull(dView(0)("LinkID")) Then
                         LinkID = Convert.ToInt32(dView(0)("LinkID"))
                     End If
@@ -411,9 +415,9 @@ Public Class ClsLinks
     Public Function FetchFirst() As Boolean
         If DvwLinks.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(CInt(DvwLinks(0)("LinkID")))
+            FetchFirst = Fetch(CInt(DvwLinks(0)("LinkID")))
         End If
     End Function
 

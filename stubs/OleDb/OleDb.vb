@@ -166,6 +166,10 @@ Namespace Global.System.Data.OleDb
             Return Add(New OleDbParameter(parameterName, value))
         End Function
 
+        Public Sub Clear()
+            List.Clear()
+        End Sub
+
         Public ReadOnly Property Count() As Integer
             Get
                 Return List.Count
