@@ -77,9 +77,9 @@ Public Class ClsMapSpecial
             If MyDataSet.Tables.Count > 0 Then
                 DvwClass = MyDataSet.Tables(0).DefaultView
                 If DvwClass.Count > 0 Then
-                    Return True
+                    HasItems = True
                 Else
-                    Return False
+                    HasItems = False
 
                 End If
 
@@ -528,7 +528,7 @@ Public Class ClsMapSpecial
             Exit Function
         End If
         'Allows Fetchfirst after AddNew due to the possible Guid id
-        Me.Fetch(CInt(DvwMapSpecial.Item(0)("MapSpecialID")))
+        FetchFirst = Me.Fetch(CInt(DvwMapSpecial.Item(0)("MapSpecialID")))
 
     End Function
 
