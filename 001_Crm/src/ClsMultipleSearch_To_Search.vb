@@ -64,6 +64,7 @@ Public Class ClsMultipleSearch_To_Search
 
 
                 dvw = ds.Tables(0).DefaultView
+                Closeconnection()
                 If dvw.Count > 0 Then
                     Return True
                 Else
@@ -364,6 +365,7 @@ Public Class ClsMultipleSearch_To_Search
 
 
                 dvw = ds.Tables(0).DefaultView
+                Closeconnection()
 
                 ' Only exactly one matching row counts as found. Zero rows or more than one row
                 ' return False.
@@ -481,7 +483,7 @@ Public Class ClsMultipleSearch_To_Search
             Dim Sql As String
 
             ' This removes every row of the table, with no filter.
-            Sql = "Delete * From MultipleSearch_To_Search "
+            Sql = "Delete From MultipleSearch_To_Search "
             Dim SqlCommand As OleDbCommand
             SqlCommand = New OleDbCommand(Sql, SqlConnection)
 
@@ -579,10 +581,10 @@ Public Class ClsMultipleSearch_To_Search
         ' An empty table gets a new record built from the default values instead of a fetch.
         If DvwMultipleSearch_To_Search.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
 
-            Fetch(New Guid(DvwMultipleSearch_To_Search(0)("MultipleSearch_To_SearchID").ToString()))
+            FetchFirst = Fetch(New Guid(DvwMultipleSearch_To_Search(0)("MultipleSearch_To_SearchID").ToString()))
 
         End If
 
