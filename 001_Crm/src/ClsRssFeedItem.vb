@@ -1337,7 +1337,7 @@ Public Class ClsRssFeedItem
         Dim strsql As String
         Try
             OpenConnection()
-            strsql = "Delete * From RssFeedItem "
+            strsql = "Delete From RssFeedItem "
             Dim sqlcmd As New OleDbCommand(strsql, SqlConnection)
             sqlcmd.ExecuteNonQuery()
             DeleteAll = True
@@ -1415,9 +1415,10 @@ Public Class ClsRssFeedItem
     Public Function FetchFirst() As Boolean
         If DvwRssFeedItem.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
+            ResetList()
         Else
-            Fetch(CInt(DvwRssFeedItem(0)("RssFeedItemID")))
+            FetchFirst = Fetch(CInt(DvwRssFeedItem(0)("RssFeedItemID")))
         End If
     End Function
 
