@@ -102,6 +102,8 @@ Public Class ClsRssFeedRoot
             Closeconnection()
         Catch
             Return False
+        Finally
+            Closeconnection()
         End Try
     End Function
 
@@ -783,6 +785,8 @@ Public Class ClsRssFeedRoot
             ErrorMessage = SqlError.Message
             Fetch = False
             Exit Function
+        Finally
+            Closeconnection()
         End Try
         Closeconnection()
     End Function
@@ -1198,7 +1202,7 @@ Public Class ClsRssFeedRoot
         Try
             OpenConnection()
             Dim Stmt As String
-            Stmt = "Delete * From RssFeedRoot "
+            Stmt = "Delete From RssFeedRoot "
             Dim SqlInsert As New OleDb.OleDbCommand(Stmt, SqlConnection)
             SqlInsert.ExecuteNonQuery()
             DeleteAll = True
@@ -1277,11 +1281,11 @@ Public Class ClsRssFeedRoot
     Public Function FetchFirst() As Boolean
         If DvwRssFeedRoot.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
             ' The ID is narrowed to Integer before being widened back to Long for Fetch. IDs
             ' beyond the Int32 range would fail here.
-            Fetch(CType(DvwRssFeedRoot.Item(0).Item("RssFeedRootID"), Integer))
+            FetchFirst = Fetch(CType(DvwRssFeedRoot.Item(0).Item("RssFeedRootID"), Integer))
         End If
     End Function
 
