@@ -75,6 +75,7 @@ Public Class ClsTypeLink
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
     End Function
     
@@ -119,7 +120,12 @@ Public Class ClsTypeLink
         End If
         Dim ad As New OleDbDataAdapter(SqlCmd)
         Dim ds As New DataSet
-        ad.Fill(ds)
+        Try
+            ad.Fill(ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If ds.Tables.Count > 0 Then
             RetDataView = ds.Tables(0).DefaultView
         End If
@@ -403,7 +409,7 @@ Public Class ClsTypeLink
         Try
             OpenConnection()
             Dim SqlString As String
-            SqlString = "Delete * From TypeLink "
+            SqlString = "Delete From TypeLink "
             Dim cmd As New OleDbCommand(SqlString, Me.SqlConnection)
             cmd.ExecuteNonQuery()
             DeleteAll = True
@@ -481,9 +487,9 @@ Public Class ClsTypeLink
         ' set, because GetDefaulValues resets only the id.
         If DvwTypeLink.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(CInt(DvwTypeLink(0)("TypeLinkId")))
+            FetchFirst = Fetch(CInt(DvwTypeLink(0)("TypeLinkId")))
             
         End If
     End Function
