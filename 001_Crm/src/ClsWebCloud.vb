@@ -138,9 +138,6 @@ Public Class ClsWebCloud
                 ' False here means "do not create a new contact". The existing one was updated
                 ' instead, and its ContactID is used for the details.
                 overwrite = False
-                ' The old details are deleted even if the user then declines to import details,
-                ' which leaves the overwritten contact with none.
-                QueryNoView("Delete * from ContactDetail where ContactID = '" & contact.ContactID.ToString & "'", ConnectionDatabase)
             Else
                 ' This tries " 1" to " 100" and takes the first free name. For example, if "Links"
                 ' and "Links 1" exist, the title becomes "Links 2". If all 100 are taken, Title is
@@ -168,6 +165,8 @@ Public Class ClsWebCloud
         ' Only rows visible through DvwWebCloud's current RowFilter are imported, so a filter left
         ' by GetListWebCloud limits which details are saved.
         If clsMessageBox.MessageBoxYesNo("Do you want to import also the details.", "Import Details") Then
+            ' The old details of an overwritten contact are replaced only when details are imported.
+            If Not overwrite Then QueryNoView("Delete * from ContactDetail where ContactID = '" & contact.ContactID.ToString & "'", ConnectionDatabase)
             For rowIndex = 0 To DvwWebCloud.Count - 1
                 Dim cdetails As New ClsContactDetail
                 cdetails.ContactID = contact.ContactID
