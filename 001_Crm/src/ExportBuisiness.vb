@@ -149,7 +149,7 @@ Public Class ExportBuisiness
        ''' <summary>
        ''' Removes the items of each kind that reference the group, but not the group row itself.
        ''' Each delete runs on its own. If one fails, the earlier deletes stay done, the refresh is
-       ''' skipped, and the error is dropped.
+       ''' skipped, and False is returned.
        ''' </summary>
        Function DeleteFullGroup(ByVal GroupID As Guid)
            Try
@@ -162,8 +162,9 @@ Public Class ExportBuisiness
                ClsGlobal.QueryNoView("Delete from MultipleSearch where GroupID = {guid {" & GroupID.ToString & "}}", "")
                ' Reached only when every delete returned without an exception.
                Refresh.AllRefresh()
+               DeleteFullGroup = True
            Catch ex As Exception
-
+               DeleteFullGroup = False
            End Try
        End Function
        Public Function ExportMap(ByVal MapID As Guid, ByVal write As Boolean) As Boolean
