@@ -195,6 +195,7 @@ Public Class ExportBuisinessDataBase
         Try
             For i = 0 To LstMultipleLink.Count - 1
                 oViewToLink = New ClsMultipleLink_To_Link
+                oViewToLink.ConnectionStringDatabase = connectionfrom
                 ' The Guid is compared as quoted text.
                 rdlinks = oViewToLink.GetListMultipleLink_To_Link("MultipleLinkID = '" & LstMultipleLink(i).ToString & "'")
                 For j = 0 To rdlinks.Count - 1
@@ -202,7 +203,7 @@ Public Class ExportBuisinessDataBase
                     Dim Reference As Guid
 
                     ' Convert.ToString turns DBNull into an empty string, and New Guid then throws
-                    ' FormatException, which the Catch below absorbs.
+                    ' FormatException, which the Catch below passes on to the caller.
                     MultiplelinkTo = New Guid(Convert.ToString(rdlinks(j)("MultipleToLinkID")))
                     ' The link row is copied before the record it references.
                     ExportMultipleLink_To_Link(Liston(MultiplelinkTo), connectionfrom, ConnectionTo)
@@ -226,7 +227,7 @@ Public Class ExportBuisinessDataBase
                 Next j
             Next i
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
