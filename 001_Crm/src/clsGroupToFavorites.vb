@@ -66,9 +66,10 @@ Public Class ClsGroupToFavorites
                         HasItems = False
                     End If
                 End If
-                Closeconnection()
             Catch
                 HasItems = False
+            Finally
+                Closeconnection()
             End try
         End Function
         Property SqlSpecial() As String
@@ -107,14 +108,17 @@ Public Class ClsGroupToFavorites
             End If
             Dim AdapterSql As OleDbDataAdapter = New OleDbDataAdapter(CommandSql)
             Dim DatasetSql As New DataSet
-            AdapterSql.Fill(DatasetSql)
-            If DatasetSql.Tables.Count > 0 Then
-                DataViewSql = DatasetSql.Tables(0).DefaultView
-            End If
-            ' Every list query replaces the cached view that DvwGroupToFavorites returns.
-            GlDataView = DataViewSql
-            GetListGroupToFavorites = DataViewSql
-            Closeconnection()
+            Try
+                AdapterSql.Fill(DatasetSql)
+                If DatasetSql.Tables.Count > 0 Then
+                    DataViewSql = DatasetSql.Tables(0).DefaultView
+                End If
+                ' Every list query replaces the cached view that DvwGroupToFavorites returns.
+                GlDataView = DataViewSql
+                GetListGroupToFavorites = DataViewSql
+            Finally
+                Closeconnection()
+            End Try
         End Function
         Function Closeconnection()
             ' Only a connection this instance opened itself is closed here. A connection obtained
@@ -388,7 +392,7 @@ Public Class ClsGroupToFavorites
                 OpenConnection()
                 Dim Ssql As String
                 Dim SqlString As String
-                SqlString = "Delete * From GroupToFavorites "
+                SqlString = "Delete From GroupToFavorites "
 
                 Ssql = SqlString
                 Dim myCommand As New OleDbCommand(Ssql, SqlConnection)
@@ -461,9 +465,9 @@ Public Class ClsGroupToFavorites
             ' list is not reloaded afterwards, so it still reports zero rows.
             If DvwGroupToFavorites.Count = 0 Then
                 GetDefaulValues()
-                AddNew()
+                FetchFirst = AddNew()
             Else
-                Fetch(New Guid(DvwGroupToFavorites(0)("FavoriteToGroupID").ToString))
+                FetchFirst = Fetch(New Guid(DvwGroupToFavorites(0)("FavoriteToGroupID").ToString))
 
             End If
         End Function
