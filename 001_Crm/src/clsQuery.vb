@@ -78,6 +78,7 @@ Public Class ClsQuery
             Closeconnection()
         Catch ex As Exception
             HasItems = False
+            Closeconnection()
         End Try
     End Function
 
@@ -129,7 +130,12 @@ Public Class ClsQuery
 
         dapDataAdapter = New OleDbDataAdapter(sqlTempCommand)
         dstDataSet = New DataSet()
-        dapDataAdapter.Fill(dstDataSet)
+        Try
+            dapDataAdapter.Fill(dstDataSet)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If dstDataSet.Tables.Count > 0 Then
             objDw = dstDataSet.Tables(0).DefaultView
         End If
@@ -439,7 +445,7 @@ Public Class ClsQuery
             OpenConnection()
             Dim sSql As String
             ' This has no Where clause and removes every row in the table.
-            sSql = "Delete * From Query "
+            sSql = "Delete From Query "
 
             Dim oleDbCommand As OleDbCommand
             oleDbCommand = New OleDbCommand(sSql, SqlConnection)
@@ -526,9 +532,9 @@ Public Class ClsQuery
         ' hold a list filtered by earlier criteria.
         If DvwQuery.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(CInt(DvwQuery(0)("QueryID")))
+            FetchFirst = Fetch(CInt(DvwQuery(0)("QueryID")))
         End If
 
     End Function
