@@ -33,6 +33,7 @@ Public Class ClsFeedHistory
 
         Select Case source
             Case SourceXML.EmbeddedFile
+                reader = System.Xml.XmlReader.Create(XmlFileName)
                 CurrentLocation = SourceXML.EmbeddedFile
             Case SourceXML.XMLString
                 reader = System.Xml.XmlReader.Create(New System.IO.StringReader(XmlFileName))
@@ -41,6 +42,9 @@ Public Class ClsFeedHistory
                 FileName = XmlFileName
                 ' A missing file leaves ColFeedHistory empty.
                 If fileExist(XmlFileName) = False Then Exit Sub
+                Dim xmlIn As New XmlReaderSettings()
+                xmlIn.CloseInput = True
+                reader = System.Xml.XmlReader.Create(IsolatedStorageFile.GetUserStoreForApplication().OpenFile(XmlFileName, FileMode.Open, FileAccess.Read), xmlIn)
         End Select
 
         Dim index As Integer
