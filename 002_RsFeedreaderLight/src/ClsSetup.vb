@@ -33,6 +33,13 @@ Public Class ClsSetup
             Using writer As XmlWriter = XmlWriter.Create(
                                         myIsolatedStorageStream, xmlOut)
                 writer.WriteStartElement("RootSetup")
+                writer.WriteElementString("Width", Width)
+                writer.WriteElementString("FitToPage", FitToPage)
+                writer.WriteElementString("FrameLayout", FrameLayout)
+                writer.WriteElementString("TargetFrame", TargetFrame)
+                writer.WriteElementString("MinimumHeightItem", MinimumHeightItem)
+                writer.WriteElementString("FrameBackground", FrameBackground)
+                writer.WriteElementString("StartPage", StartPage)
                 writer.WriteStartElement("items")
                 For i = 0 To ColSetup.Count - 1
                     ' Boolean and Long properties are converted implicitly to text here, so a flag
@@ -98,6 +105,11 @@ Public Class ClsSetup
                 If IsoStorage.fileExist(XmlFileName) = False Then
                     Exit Sub
                 End If
+                Dim xmlIn As New XmlReaderSettings()
+                xmlIn.CloseInput = True
+                xmlR = Xml.XmlReader.Create(New IsolatedStorageFileStream(XmlFileName, IO.FileMode.Open,
+                                            IsolatedStorageFile.GetUserStoreForApplication()), xmlIn)
+                CurrentLocation = SourceXML.localFile
         End Select
         Dim indexItems As Integer
         Dim currentElement As String
@@ -112,9 +124,9 @@ Public Class ClsSetup
 
                     Case XmlNodeType.Element
                         currentElement = xmlR.Name
-                        ' Only elements named "item" start a new entry. Index counts them from 0
-                        ' in document order, so the third item read gets Index 2.
-                        If currentElement = "item" Then
+                        ' Only elements named "item" or "Setup" start a new entry. Index counts them
+                        ' from 0 in document order, so the third item read gets Index 2.
+                        If currentElement = "item" OrElse currentElement = "Setup" Then
                             isItem = True
                             item = New SetupItem
                             item.Index = indexItems
@@ -186,7 +198,7 @@ Public Class ClsSetup
                             End Select
                         End If
                     Case Xml.XmlNodeType.EndElement
-                        If xmlR.Name = "item" Then
+                        If xmlR.Name = "item" OrElse xmlR.Name = "Setup" Then
                             ' An entry joins ColSetup only at its closing tag. Fields it lacks,
                             ' and empty elements (which have no text node), keep the SetupItem
                             ' defaults.
