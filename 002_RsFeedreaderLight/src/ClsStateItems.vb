@@ -34,6 +34,8 @@ Public Class ClsStateItems
 
         Select Case source
             Case SourceXML.EmbeddedFile
+                reader = System.Xml.XmlReader.Create(XmlFileName)
+                CurrentLocation = SourceXML.EmbeddedFile
 
             Case SourceXML.XMLString
                 reader = System.Xml.XmlReader.Create(New System.IO.StringReader(XmlFileName))
@@ -44,6 +46,10 @@ Public Class ClsStateItems
                 If fileExist(XmlFileName) = False Then Exit Sub
 
                 Dim store As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForApplication()
+                Dim xmlIn As New XmlReaderSettings()
+                xmlIn.CloseInput = True
+                reader = System.Xml.XmlReader.Create(store.OpenFile(XmlFileName, FileMode.Open, FileAccess.Read), xmlIn)
+                CurrentLocation = SourceXML.localFile
         End Select
 
         Dim index As Integer
