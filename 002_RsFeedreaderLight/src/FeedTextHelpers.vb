@@ -22,7 +22,7 @@ Module FeedTextHelpers
         Dim Historyfile As String = ""
         For i As Integer = Len(FeedUrl) To 1 Step -1
             'Äöü? bei Umbrüchen
-            If AscW(UCase(Mid(FeedUrl, i, 1))) >= 65 And AscW(UCase(Mid(FeedUrl, i, 1))) < 90 Then
+            If AscW(UCase(Mid(FeedUrl, i, 1))) >= 65 And AscW(UCase(Mid(FeedUrl, i, 1))) <= 90 Then
                 l = l + 1 'ordnet die Dateinamen sinnvoll
                 Historyfile = Historyfile & UCase(Mid(FeedUrl, i, 1))
                 ' Returns as soon as the sixteenth letter is added.
