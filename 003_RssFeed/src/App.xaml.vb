@@ -24,7 +24,7 @@ Partial Public Class App
     Sub DownloadCompleted(sender As Object, e As System.Net.DownloadStringCompletedEventArgs)
         Try
             Me.ClsState = New ClsStateItems("State", SourceXML.localFile)
-            ' If the download failed, reading e.Result throws and no page is shown.
+            ' If the download failed, reading e.Result throws and the empty page is shown with the error.
             Dim s As New ClsSetup(e.Result, SourceXML.XMLString)
             If Not s.FrameLayout Then
                 Me.RootVisual = New MainPage(s, Me.ClsState)
@@ -32,6 +32,8 @@ Partial Public Class App
                 Me.RootVisual = New rssmenu(s, Me.ClsState, TheDownloadFile)
             End If
         Catch ex As Exception
+            Me.RootVisual = New blanco
+            MessageBox.Show(ex.Message)
 
         End Try
     End Sub
