@@ -140,6 +140,7 @@ Public Class ClsRssFeed
             Dim CurrentElement As String = ""
 
             Dim readingChannels As Boolean
+            Dim readingImage As Boolean
             Dim itm As RssFeedItem
             Dim idxItm As Integer
 
@@ -153,8 +154,9 @@ Public Class ClsRssFeed
                         ' tag, even after that tag has closed. Names are compared with their
                         ' prefix and case, so "dc:creator" or "Title" match no case below.
                         CurrentElement = reader.Name
+                        If CurrentElement = "image" Then readingImage = Not reader.IsEmptyElement
                         'si on rencontre un Item additionnal deviens TRUE
-                        If CurrentElement = "item" Then
+                        If CurrentElement = "item" OrElse CurrentElement = "RssFeed" Then
                             ' Once set, this flag is never cleared. Channel fields therefore come
                             ' only from elements before the first item, and any later text is
                             ' stored on the current item.
@@ -183,9 +185,17 @@ Public Class ClsRssFeed
                         If Not readingChannels Then
                             Select Case CurrentElement
                                 Case "title"
-                                    Me.title = A.Replace10(reader.Value)
+                                    If readingImage Then
+                                        Me.image_title = A.Replace10(reader.Value)
+                                    Else
+                                        Me.title = A.Replace10(reader.Value)
+                                    End If
                                 Case "link"
-                                    Me.link = A.Replace10(reader.Value)
+                                    If readingImage Then
+                                        Me.image_link = A.Replace10(reader.Value)
+                                    Else
+                                        Me.link = A.Replace10(reader.Value)
+                                    End If
                                 Case "description"
                                     Me.description = A.Replace10(reader.Value)
                                 Case "language"
@@ -238,15 +248,15 @@ Public Class ClsRssFeed
                                 ' only when the input carries them.
                                 Case "Read"
                                     itm.Read = A.Replace10(reader.Value)
-                                Case "title"
+                                Case "title", "i_title"
                                     itm.i_title = A.Replace10(reader.Value)
-                                Case "link"
+                                Case "link", "i_link"
                                     itm.i_link = A.Replace10(reader.Value)
-                                Case "description"
+                                Case "description", "i_description"
                                     itm.i_description = A.Replace10(reader.Value)
                                 Case "author"
                                     itm.author = A.Replace10(reader.Value)
-                                Case "category"
+                                Case "category", "i_category"
                                     itm.i_category = A.Replace10(reader.Value)
                                 Case "comments"
                                     ' "#IS#" stays until FillinExtraField has split the entries at "=".
@@ -255,7 +265,7 @@ Public Class ClsRssFeed
                                     itm.enclosure = A.Replace10(reader.Value)
                                 Case "guid"
                                     itm.guid = A.Replace10(reader.Value)
-                                Case "pubDate"
+                                Case "pubDate", "i_pubDate"
                                     itm.i_pubDate = A.Replace10(reader.Value)
                                 Case "source"
                                     itm.source = A.Replace10(reader.Value)
@@ -267,7 +277,8 @@ Public Class ClsRssFeed
 
 
                     Case XmlNodeType.EndElement
-                        If reader.Name = "item" Then
+                        If reader.Name = "image" Then readingImage = False
+                        If reader.Name = "item" OrElse reader.Name = "RssFeed" Then
                             ' An item joins the list only when its closing tag is read, so the
                             ' list follows document order.
                             Me.ColRssFeed.Add(itm)
