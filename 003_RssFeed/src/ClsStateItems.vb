@@ -63,7 +63,9 @@ Public Class ClsStateItems
         Select Case source
             Case RssFeed.SourceXML.EmbeddedFile
                 Dim s = A.GetResourceStream(XmlFileName)
-                rd = Xml.XmlReader.Create(s)
+                Dim xmlIn As New XmlReaderSettings()
+                xmlIn.CloseInput = True
+                rd = Xml.XmlReader.Create(s, xmlIn)
                 CurrentLocation = SourceXML.EmbeddedFile
             Case RssFeed.SourceXML.XMLString
                 Dim sw As New StringReader(XmlFileName)
@@ -80,6 +82,7 @@ Public Class ClsStateItems
                 Dim file = New System.IO.StreamReader(st.OpenFile(XmlFileName, FileMode.Open, FileAccess.Read))
                 Dim data = file.ReadToEnd()
                 file.Close()
+                st.Dispose()
                 Dim sw As New StringReader(data)
 
                 rd = Xml.XmlReader.Create(sw)
