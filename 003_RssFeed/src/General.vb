@@ -13,7 +13,7 @@ Module A
         Dim gr As String = ""
         Dim v1 As Integer = Len(FeedUrl)
         Do Until v1 < 1
-            If AscW(UCase(Mid(FeedUrl, v1, 1))) >= 65 And AscW(UCase(Mid(FeedUrl, v1, 1))) < 90 Then
+            If AscW(UCase(Mid(FeedUrl, v1, 1))) >= 65 And AscW(UCase(Mid(FeedUrl, v1, 1))) <= 90 Then
                 ii = ii + 1
                 gr = gr + UCase(Mid(FeedUrl, v1, 1))
                 If ii > 15 Then Return gr
