@@ -6,8 +6,9 @@ Public Class IsoSettings
     ''' Checks the site store, which is separate from the application store used by IsoStorage.
     ''' </summary>
     Public Shared Function fileExist(ByVal File As String)
-        Dim storage As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForSite
-        If storage.FileExists(File) = True Then Return True Else Return False
+        Using storage As IsolatedStorageFile = IsolatedStorageFile.GetUserStoreForSite
+            If storage.FileExists(File) = True Then Return True Else Return False
+        End Using
     End Function
 
     Public Shared Function SettingExists(name As String) As Boolean
@@ -34,5 +35,6 @@ Public Class IsoSettings
         Else
             System.IO.IsolatedStorage.IsolatedStorageSettings.SiteSettings.Add(name, value)
         End If
+        Return True
     End Function
 End Class
