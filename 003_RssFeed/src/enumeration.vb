@@ -21,7 +21,7 @@ Public Enum EmStatusEdit
     AddNew = 1
     Update = 2
     Delete = 3
-    NoEdit = 3
+    NoEdit = 4
 End Enum
 ''' <summary>
 ''' Numbers don't follow declaration order.
