@@ -254,7 +254,7 @@ Partial Public Class rssmenu
             ' The panel's width follows the width attribute of the page element "host". Any
             ' failure is ignored.
             theElement.SetAttribute("width", (width).ToString())
-            Me.Width = Me.Width
+            Me.Width = width
         Catch ex As Exception
 
         End Try
@@ -321,6 +321,7 @@ Partial Public Class rssmenu
         resizecontrolonthefly()
     End Sub
     Public Sub resizecontrolonthefly()
+        setWidthControl(currentwidht)
         For i As Integer = 0 To setupFile.ColSetup.Count - 1
             ' Feed width follows the control's current width, while setwidth2 gets the stored
             ' width.
@@ -328,7 +329,6 @@ Partial Public Class rssmenu
             lstMain(i).setwidth2(currentwidht)
 
         Next
-        setWidthControl(currentwidht)
     End Sub
 
     Private Normalstate As Boolean = True
