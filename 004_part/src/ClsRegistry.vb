@@ -36,7 +36,11 @@ Public Class ClsRegistry
             End If
             ' A String value is stored as REG_SZ and an Integer as REG_DWORD, so the caller's
             ' argument type decides the registry type.
-            Key.SetValue(ValueName, Value)
+            Try
+                Key.SetValue(ValueName, Value)
+            Finally
+                Key.Close()
+            End Try
             Return True
         Catch ex As Exception
             Return False
@@ -78,6 +82,7 @@ Public Class ClsRegistry
         Catch ex As Exception
             ErrInfo = ex.Message
         Finally
+            If Not RegKey Is Nothing Then RegKey.Close()
             ' Runs on every path. With no exception and an empty or missing value, ErrInfo gets
             ' this message while the function still returns Nothing.
             If ErrInfo = "" And Value = "" Then _
