@@ -53,9 +53,9 @@ Line1:
                         Catch
                             Count = Count + 1
                             If Count < 10 Then
-                                Exit Property
-                            Else
                                 GoTo Line1
+                            Else
+                                Exit Property
                             End If
                         End Try
 
@@ -131,8 +131,8 @@ Line1:
                             cm.Parameters.AddWithValue("@Value", Val(value))
                         Case ETypeValue.TBoolean
                             ' Only the exact text "True" or "False" sets a command. Other text
-                            ' leaves CommandText empty, the execute fails silently, and nothing is
-                            ' written.
+                            ' leaves CommandText empty, the execute fails with an error, and nothing
+                            ' is written.
                             Select Case value
                                 Case "True"
                                     cm.CommandText = "Update " & Table & " set " & Name & " = 1 where ID = 1"
@@ -143,11 +143,13 @@ Line1:
                     Try
                         cm.ExecuteNonQuery()
                     Catch ex As Exception
+                        acon.Close()
+                        Throw
                     End Try
                     acon.Close()
 
             End Select
-            ' The cached value is replaced even when the write above failed.
+            ' The cached value is replaced even when the registry write above failed.
             _Value = value
         End Set
     End Property
