@@ -146,8 +146,9 @@ Public Class RssTests
     <Fact>
     Public Sub ValueWithAnEqualsSignInTheCommentsComesBackWhole()
         Dim f As New RssFeed.ClsRssFeed("<rss version=""2.0""><channel><item><title>A</title>" &
-            "<comments>Keep=True,ItemImage=img.aspx?id#IS#5,</comments></item></channel></rss>", RssFeed.SourceXML.XMLString)
+            "<comments>Keep=True,ItemImage=img.aspx?id#IS#5,TargetLink=page.aspx?f#IS#1,</comments></item></channel></rss>", RssFeed.SourceXML.XMLString)
         f.ColRssFeed(0).FillinExtraField()
         Assert.Equal("img.aspx?id=5", f.ColRssFeed(0).ItemImage)
+        Assert.Equal("page.aspx?f=1", f.ColRssFeed(0).TargetLink)
     End Sub
 End Class

@@ -729,7 +729,7 @@ Public Class RssFeedItem
             Dim line2 As String() = stringLines(l).Split("="c)
             If line2.Length > 1 Then
                 ' Keys are trimmed and matched without regard to case. Values are passed on as
-                ' they are, except that ItemImage and ImageSource turn "#IS#" back into "=".
+                ' they are, except that ItemImage, ImageSource and TargetLink turn "#IS#" back into "=".
                 Select Case line2(0).ToUpper.Trim
 
                     ' CBool and CDbl throw on text they cannot convert, and the exception leaves
@@ -763,7 +763,7 @@ Public Class RssFeedItem
                     Case "ColorDate".ToUpper : ColorDate = New SolidColorBrush(ColorName.GetColorFromString(line2(1)))
                     Case "ColorAutor".ToUpper : ColorAutor = New SolidColorBrush(ColorName.GetColorFromString(line2(1)))
                     Case "ColorDescription".ToUpper : ColorDescription = New SolidColorBrush(ColorName.GetColorFromString(line2(1)))
-                    Case "TargetLink".ToUpper : TargetLink = line2(1)
+                    Case "TargetLink".ToUpper : TargetLink = Replace10(line2(1))
                     Case "FontBold".ToUpper
                 End Select
             End If

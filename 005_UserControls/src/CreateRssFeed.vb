@@ -73,6 +73,7 @@ Public Class CreateRssFeed
             Using writer As XmlWriter = XmlWriter.Create(filename, settings)
 
                 writer.WriteStartElement("rss") 'BEGIN RSS
+                writer.WriteAttributeString("version", "2.0")
 
                 'The authors of RSS recommend a specific order for the elements in the Channel element
                 writer.WriteStartElement("channel")
@@ -216,7 +217,7 @@ Public Class CreateRssFeed
 
 
                         If rssItemsData.TargetLink <> "" Then
-                            temp += "TargetLink=" + rssItemsData.TargetLink.ToString + ","
+                            temp += "TargetLink=" + replaceIs(rssItemsData.TargetLink.ToString) + ","
                         End If
                         If rssItemsData.ImageSource <> "" Then
                             temp += "ImageSource=" + replaceIs(rssItemsData.ImageSource.ToString) + ","
