@@ -141,7 +141,7 @@ Partial Public Class CtrlBrowsersDetail
         If MultipeAdd = False Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(Browsers.BrowserID)
+            RaiseEvent HideScreenOk(_LastSavedBrowserID)
         End If
 
     End Sub
@@ -169,6 +169,7 @@ Partial Public Class CtrlBrowsersDetail
     End Function
 
     Private _MultipeAdd As Boolean
+    Private _LastSavedBrowserID As System.Guid
     Private Property MultipeAdd() As Boolean
         Get
             Return _MultipeAdd
@@ -185,6 +186,7 @@ Partial Public Class CtrlBrowsersDetail
 
         ' Set only after a successful save, so Cancel switches to reporting OK from here on.
         Me.MultipeAdd = True
+        _LastSavedBrowserID = Browsers.BrowserID
         Me.ShowForAddNew()
     End Sub
 
