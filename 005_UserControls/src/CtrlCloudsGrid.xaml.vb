@@ -99,12 +99,15 @@ Public Class GridClouds
         ' Up and Down swap a row with its neighbour in the current view order, which matches the
         ' stored Sequence only when the list is sorted by Sequence. They are disabled under any
         ' other sort.
-        BtnUp.IsEnabled = False
-        BtnDown.IsEnabled = False
+        BtnUp.IsEnabled = (field = "Sequence" And Direction = "ASC")
+        BtnDown.IsEnabled = (field = "Sequence" And Direction = "ASC")
 
-
-        BtnDown.Opacity = 0.5
-        BtnUp.Opacity = 0.5
+        If BtnUp.IsEnabled Then
+            statusButton()
+        Else
+            BtnDown.Opacity = 0.5
+            BtnUp.Opacity = 0.5
+        End If
 
     End Sub
 
@@ -227,16 +230,25 @@ Public Class GridClouds
         ' This resets any header sort to Sequence. The next click on the Sequence header then
         ' sorts it DESC.
         CurrentSortField = "Sequence"
+        CurrentSortDirection = "ASC"
         Clouds.DvwClouds.Sort = "Sequence"
         DvwClouds = Clouds.DvwClouds
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
+        statusButton()
 
     End Function
 
     Public Function BindDataFilter(ByVal Filter As String) As Boolean
         _Filter = Filter
+        CurrentSortField = "Sequence"
+        CurrentSortDirection = "ASC"
         Clouds.DvwClouds.RowFilter = Filter
         Clouds.DvwClouds.Sort = "Sequence"
         DvwClouds = Clouds.DvwClouds
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
+        statusButton()
 
     End Function
 
@@ -808,6 +820,7 @@ Public Class GridClouds
                     Dim C As ClsClouds
 
                     C = New ClsClouds
+                    C.ConnectionStringDatabase = Clouds.ConnectionStringDatabase
 
                     ' This uses a separate ClsClouds, and only the two affected records are
                     ' written.
@@ -877,6 +890,7 @@ Public Class GridClouds
                     Dim C As ClsClouds
 
                     C = New ClsClouds
+                    C.ConnectionStringDatabase = Clouds.ConnectionStringDatabase
 
                     C.Fetch(CloudCurrentID)
                     C.Sequence = TagBefore
