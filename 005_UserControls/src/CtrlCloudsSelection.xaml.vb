@@ -292,7 +292,7 @@ Partial Public Class CtrlCloudsSelection
         _IsLoading = True
         options.ViewClouds = 0
         Connection.handlesHpGroup(hpGroupStyle, 0)
-        dvw = clouds.GetListClouds("")
+        dvw = clouds.GetListClouds(ExtraFilter)
         dvw.Sort = "Name"
         LstClouds.DataContext = dvw
         _IsLoading = False
@@ -385,7 +385,7 @@ Partial Public Class CtrlCloudsSelection
         If e.KeyboardDevice.Modifiers = ModifierKeys.Control And e.Key = Key.U Then
             UptdateItem()
         End If
-        If e.KeyboardDevice.Modifiers = ModifierKeys.Control And e.Key = Key.A Then
+        If e.KeyboardDevice.Modifiers = ModifierKeys.Control And e.Key = Key.A And (user.Administrator Or user.CanAddFavorites) Then
             AddNewITem()
         End If
         If e.KeyboardDevice.Modifiers = ModifierKeys.Control And e.Key = Key.D Then
