@@ -150,7 +150,7 @@ Partial Public Class CtrlContactDetailDetail
         If MultipeAdd = False Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(ContactDetail.ContactDetailID)
+            RaiseEvent HideScreenOk(_LastSavedID)
         End If
     End Sub
 
@@ -190,6 +190,7 @@ Partial Public Class CtrlContactDetailDetail
     End Function
 
     Private _MultipeAdd As Boolean
+    Private _LastSavedID As Guid
     Private Property MultipeAdd() As Boolean
         Get
             Return _MultipeAdd
@@ -205,6 +206,7 @@ Partial Public Class CtrlContactDetailDetail
         ' record.
         If Not save() Then Exit Sub
         MultipeAdd = True
+        _LastSavedID = ContactDetail.ContactDetailID
         ShowForAddNew()
     End Sub
 
