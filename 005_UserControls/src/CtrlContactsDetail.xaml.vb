@@ -166,7 +166,7 @@ Public Class CtrlContactsDetail
         If MultipeAdd = False Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(Contacts.ContactID)
+            RaiseEvent HideScreenOk(_ContactID)
         End If
     End Sub
 
@@ -207,6 +207,7 @@ Public Class CtrlContactsDetail
         ' Saves, then reopens the form empty for another record. This is what switches Cancel
         ' into its reporting mode.
         MultipeAdd = True
+        _ContactID = Contacts.ContactID
         ShowForAddNew()
     End Sub
 
