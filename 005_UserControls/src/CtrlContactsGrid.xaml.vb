@@ -178,17 +178,19 @@ Partial Public Class GridContacts
     Public Sub New()
 
         InitializeComponent()
-        ' OpenQueries must run first, because statusSearchButton reads CmbQueries.SelectedItem. If
-        ' the combo has no selected item, ar.Editable throws.
+        ' OpenQueries runs first because statusSearchButton reads CmbQueries.SelectedItem; with no
+        ' item selected the search buttons are left as they are.
         OpenQueries()
         statusSearchButton()
         statusButton()
     End Sub
 
     Public Sub statusSearchButton()
-        ' This requires a selected query item, because a Nothing item throws on Editable.
+        ' The search buttons are only updated when a query item is selected.
         Dim ar As QueryItem = CmbQueries.SelectedItem
-        ColActionFields.statusSearchButton(ar.Editable)
+        If ar IsNot Nothing Then
+            ColActionFields.statusSearchButton(ar.Editable)
+        End If
     End Sub
 
     Private _DvwContacts As DataView
@@ -222,6 +224,8 @@ Partial Public Class GridContacts
         CurrentSortField = "Sequence"
         Contacts.DvwContacts.Sort = "Sequence"
         DvwContacts = Contacts.DvwContacts
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
 
     End Function
 
@@ -508,11 +512,11 @@ Partial Public Class GridContacts
 
         Try
 
-            ' The search result replaces the bound view. If it fails, the exception is swallowed
+            ' The search result replaces the bound view. If it fails, the error message is shown
             ' and the previous view stays shown.
             DvwContacts = Contacts.GetListContacts(ColActionFields.SQL)
-        Catch
-
+        Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
 
 
