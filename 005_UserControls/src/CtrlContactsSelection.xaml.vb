@@ -277,9 +277,9 @@ Public Class CtrlContactsSelection
         _IsLoading = True
         options.ViewContacts = 0
         Connection.handlesHpGroup(hpGroupStyle, 0)
-        ' The empty filter shows every contact, so neither ExtraFilter nor the hidden-contact rule
-        ' applies after an alphabet click.
-        dvw = contacts.GetListContacts("")
+        ' ExtraFilter is read through its getter, so the extra filter and the hidden-contact rule
+        ' still apply after an alphabet click.
+        dvw = contacts.GetListContacts(ExtraFilter)
         dvw.Sort = "Name"
         LstContacts.DataContext = dvw
         _IsLoading = False
