@@ -20,6 +20,7 @@ Partial Public Class CtrlFavoritesDetail
     Public WordObject As String = "Links"
     Private _Favorites As Crm.ClsFavorites
     Private _FavoriteID As Guid
+    Private _LastSavedID As Guid
     ''' <summary>
     ''' Keys are Favorites property names; the values are applied only when a new record is started.
     ''' </summary>
@@ -182,9 +183,9 @@ Partial Public Class CtrlFavoritesDetail
         Favorites.ExcludeCloudWeb = ChkExcludeCloudWeb.IsChecked
         Favorites.ImageBlock = TxtImageBlock.Text
         Favorites.CloudNewWindow = ChkCloudNewWindow.IsChecked
-        ' An empty width is written back to the screen as "0" before assignment, so the field
-        ' shows the value that was stored.
-        If TxtWidthTab.Text = "" Then TxtWidthTab.Text = "0"
+        ' An empty or non-numeric width is written back to the screen as "0" before assignment,
+        ' so the field shows the value that was stored.
+        If Not IsNumeric(TxtWidthTab.Text) Then TxtWidthTab.Text = "0"
         Favorites.WidthTab = TxtWidthTab.Text
         Favorites.Hidden = ChkHidden.IsChecked
         Favorites.SearchInSite = TxtSearchInSite.Text
@@ -224,7 +225,7 @@ Partial Public Class CtrlFavoritesDetail
             ' Once "Save and add new" has saved at least one record, Cancel still reports OK so
             ' the caller treats the session as having saved data; only the unsaved entry on screen
             ' is dropped.
-            RaiseEvent HideScreenOk(Favorites.FavoriteID)
+            RaiseEvent HideScreenOk(_LastSavedID)
         End If
     End Sub
 
@@ -274,6 +275,7 @@ Partial Public Class CtrlFavoritesDetail
         ' Nothing in this class sets this back to False, so it stays True for the rest of the
         ' control's life.
         MultipeAdd = True
+        _LastSavedID = Favorites.FavoriteID
         ShowForAddNew()
     End Sub
 
@@ -406,16 +408,16 @@ Partial Public Class CtrlFavoritesDetail
     Public Sub CmbGroupIDButtonClick() Handles CmbGroupID.ButtonClicked
         If user.Administrator Then
             Dim mWindow As New ScrGroupsGrid2()
-            Dim mGroupID As Guid
+            Dim mGroupID As Guid = Favorites.GroupID
             If CmbGroupID.SelectedValue <> "" Then mGroupID = New Guid(CmbGroupID.SelectedValue)
             mWindow.Owner = Window.GetWindow(Me)
             ' The dialog is modal, so the reload below runs only after it closes and picks up any
             ' groups added in it.
             mWindow.ShowDialog()
             Dim mgrGroups As New Crm.ClsGroups
-            ' The list reselects Favorites.GroupID, not the entry chosen on screen before the
-            ' dialog opened.
-            CmbGroupID.Init(mgrGroups.DvwGroups, "GroupName", "GroupID", Favorites.GroupID)
+            ' The list reselects the entry chosen on screen before the dialog opened, or
+            ' Favorites.GroupID when none was chosen.
+            CmbGroupID.Init(mgrGroups.DvwGroups, "GroupName", "GroupID", mGroupID)
         Else
             APControls.clsMessageBox.MessageBoxOK("You don't have the user rights to add new categories", "No User Rights", Window.GetWindow(Me))
         End If
