@@ -281,9 +281,8 @@ Partial Public Class CtrlFavoritesSelection
         _IsLoading = True
         options.ViewFavorites = 0
         handlesHpGroup(hpGroupStyle, 0)
-        ' This path uses an empty filter, so neither ExtraFilter nor the hidden rule is applied to
-        ' this list.
-        dvw = favorites.GetListFavorites("")
+        ' This path uses ExtraFilter, so the hidden rule is applied to this list as well.
+        dvw = favorites.GetListFavorites(ExtraFilter)
         dvw.Sort = "Name"
 
         LstFavorites.DataContext = dvw
@@ -379,7 +378,7 @@ Partial Public Class CtrlFavoritesSelection
         If e.KeyboardDevice.Modifiers = Input.ModifierKeys.Control And e.Key = Input.Key.U Then
             UptdateItem()
         End If
-        If e.KeyboardDevice.Modifiers = Input.ModifierKeys.Control And e.Key = Input.Key.A Then
+        If e.KeyboardDevice.Modifiers = Input.ModifierKeys.Control And e.Key = Input.Key.A And (user.Administrator Or user.CanAddFavorites) Then
             AddNewITem()
         End If
         If e.KeyboardDevice.Modifiers = Input.ModifierKeys.Control And e.Key = Input.Key.D Then
