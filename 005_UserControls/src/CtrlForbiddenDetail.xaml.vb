@@ -76,6 +76,7 @@ Partial Public Class CtrlForbiddenDetail
     Public Sub ShowForAddNew()
 
         status = Mode.Addnew
+        MultipeAdd = False
         Forbidden.Clear()
         ' Defaults are applied after Clear so they are not wiped, and before the screen is filled
         ' so they show.
@@ -86,6 +87,7 @@ Partial Public Class CtrlForbiddenDetail
 
     Public Sub ShowForUpdate(ForBiddenID As Guid)
         status = Mode.Update
+        MultipeAdd = False
         _ForBiddenID = ForBiddenID
         Forbidden.Fetch(ForBiddenID)
         txtTitleForm.Text = "Update " & WordObject & " " & Forbidden.Name
@@ -152,7 +154,7 @@ Partial Public Class CtrlForbiddenDetail
         If MultipeAdd = False Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(Forbidden.ForBiddenID)
+            RaiseEvent HideScreenOk(_ForBiddenID)
         End If
 
     End Sub
@@ -213,8 +215,9 @@ Partial Public Class CtrlForbiddenDetail
 
     Private Sub BtnNew_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If save() = False Then Exit Sub
-        MultipeAdd = True
+        _ForBiddenID = Forbidden.ForBiddenID
         ShowForAddNew()
+        MultipeAdd = True
     End Sub
 #End Region
 
