@@ -22,9 +22,10 @@ Public Class CtrlForbiddenSelection
     End Enum
     Public SelectionView As viewLayout
     Public Sub Unload()
-        ' Replaces the shared Forbidden object. A connection string set earlier went only to the
-        ' old instance.
+        ' Replaces the shared Forbidden object. The connection string set earlier is carried over
+        ' to the new instance.
         Forbidden = New Crm.ClsForbidden
+        Forbidden.ConnectionStringDatabase = _connectionstring
     End Sub
     Public Sub itemMouseOver(ByVal sender As Object, ByVal e As System.Windows.Input.MouseEventArgs)
     End Sub
@@ -229,9 +230,9 @@ Public Class CtrlForbiddenSelection
 
     Private Sub SearchAlfabet_AlfabeticClick() Handles SearchAlfabet.AlfabeticClick
         _IsLoading = True
-        ' The empty filter skips ExtraFilter, so this list also shows rows the Hidden clause would
-        ' remove.
-        dvw = Forbidden.GetListForbidden("")
+        ' ExtraFilter is applied, so rows removed by the caller filter or the Hidden clause stay
+        ' out of this list.
+        dvw = Forbidden.GetListForbidden(ExtraFilter)
         dvw.Sort = "Name"
         LstForbidden.DataContext = dvw
         _IsLoading = False
