@@ -123,6 +123,7 @@ Public Class CtrlForbiddenWordsDetail
 
         If Not save() Then Exit Sub
         RaiseEvent HideScreenOk(ForbiddenWords.ForbiddenWordID)
+        MultipeAdd = False
 
     End Sub
     Private Sub BtnCancel_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnCancel.Click
@@ -131,8 +132,9 @@ Public Class CtrlForbiddenWordsDetail
         If MultipeAdd = False Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(ForbiddenWords.ForbiddenWordID)
+            RaiseEvent HideScreenOk(_ForbiddenWordID)
         End If
+        MultipeAdd = False
     End Sub
     Public Function CheckInput() As Boolean
         'Check the input on the screen
@@ -145,9 +147,8 @@ Public Class CtrlForbiddenWordsDetail
         End If
         Dim returnstring As String
 
-        ' Duplicates are checked only when adding, so an update is never checked against
-        ' existing words.
-        If status = Mode.Addnew Then
+        ' Duplicates are checked when adding, and on update when the word was changed.
+        If status = Mode.Addnew OrElse Not String.Equals(TxtWord.Text, ForbiddenWords.Word, StringComparison.OrdinalIgnoreCase) Then
             If ForbiddenWords.ExistsWord(TxtWord.Text) = True Then
                 returnstring &= "A record with the Word " & Me.TxtWord.Text & " already exists " & Linechange
                 Me.TxtWord.Focus()
@@ -178,8 +179,8 @@ Public Class CtrlForbiddenWordsDetail
 
     Private Sub BtnNew_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If Not save() Then Exit Sub
-        ' This stays True for the life of the control; nothing in this class sets it back to
-        ' False.
+        _ForbiddenWordID = ForbiddenWords.ForbiddenWordID
+        ' This stays True until OK or Cancel closes the screen.
         MultipeAdd = True
         ShowForAddNew()
     End Sub
