@@ -150,7 +150,7 @@ Partial Public Class CtrlGroupsDetail
         If Not MultipeAdd Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(Groups.GroupID)
+            RaiseEvent HideScreenOk(_LastSavedGroupID)
         End If
     End Sub
 
@@ -197,6 +197,7 @@ Partial Public Class CtrlGroupsDetail
 
 #Region "Add New"
     Private Property MultipeAdd() As Boolean
+    Private _LastSavedGroupID As Guid
 
 #End Region
    
@@ -204,6 +205,7 @@ Partial Public Class CtrlGroupsDetail
         ' Saves before clearing the form so failed input stays on screen.
         If Not save() Then Exit Sub
         MultipeAdd = True
+        _LastSavedGroupID = Groups.GroupID
         ShowForAddNew()
     End Sub
 
