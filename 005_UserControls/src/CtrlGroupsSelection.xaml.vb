@@ -11,9 +11,9 @@ Partial Public Class CtrlGroupsSelection
     Implements Interfaces.ISelection
     Public SelectionView As viewLayout
     Public Sub Unload()
-        ' The new instance does not get _connectionstring here. Setting ConnectionString again, or
-        ' adding a group, passes it on.
+        ' The new instance gets _connectionstring here, so it keeps querying the same database.
         groups = New ClsGroups
+        groups.ConnectionStringDatabase = _connectionstring
     End Sub
 
     Sub itemMouseOver(ByVal sender As Object, ByVal e As MouseEventArgs)
@@ -206,9 +206,8 @@ Partial Public Class CtrlGroupsSelection
 
     Private Sub SearchAlfabet_AlfabeticClick() Handles SearchAlfabet.AlfabeticClick
         _IsLoading = True
-        ' An empty filter is passed here, so neither ExtraFilter nor the Hidden clause applies to
-        ' this list.
-        dvw = groups.GetListGroups("")
+        ' ExtraFilter is passed here, so both it and the Hidden clause apply to this list.
+        dvw = groups.GetListGroups(ExtraFilter)
         dvw.Sort = "GroupName"
         LstGroups.DataContext = dvw
 
