@@ -289,9 +289,9 @@ Partial Public Class CtrlMapSelection
         options.ViewMap = 0
         Connection.handlesHpGroup(hpGroupStyle, 0)
 
-        ' An empty filter is passed, so ExtraFilter, including the Hidden rule, is not applied
+        ' ExtraFilter, including the Hidden rule, is applied
         ' here.
-        dvw = map.GetListMap("")
+        dvw = map.GetListMap(ExtraFilter)
         dvw.Sort = "Name"
         LstMap.DataContext = dvw
         _IsLoading = False
@@ -388,7 +388,7 @@ Partial Public Class CtrlMapSelection
         If e.KeyboardDevice.Modifiers = ModifierKeys.Control And e.Key = Key.U Then
             UptdateItem()
         End If
-        If e.KeyboardDevice.Modifiers = ModifierKeys.Control And e.Key = Key.A Then
+        If e.KeyboardDevice.Modifiers = ModifierKeys.Control And e.Key = Key.A And (user.Administrator Or user.CanAddFavorites) Then
             AddNewITem()
         End If
         If e.KeyboardDevice.Modifiers = ModifierKeys.Control And e.Key = Key.D Then
