@@ -259,7 +259,7 @@ Partial Public Class CtrlMultipleLinkDetail
     Public Sub CmbGroupIDButtonClick() Handles CmbGroupID.ButtonClicked
         If User.Administrator Then
             Dim scr As New ScrGroupsGrid2
-            Dim GroupID As Guid
+            Dim GroupID As Guid = MultipleLink.GroupID
             If CmbGroupID.SelectedValue <> "" Then
                 GroupID = New Guid(CmbGroupID.SelectedValue)
             End If
@@ -267,8 +267,8 @@ Partial Public Class CtrlMultipleLinkDetail
             scr.ShowDialog()
             Dim grp As New ClsGroups
             ' Reloads the list so groups edited in the dialog appear. The selection comes from
-            ' MultipleLink.GroupID.
-            CmbGroupID.Init(grp.DvwGroups, "GroupName", "GroupID", MultipleLink.GroupID)
+            ' the combo's value before the dialog opened, or MultipleLink.GroupID if none.
+            CmbGroupID.Init(grp.DvwGroups, "GroupName", "GroupID", GroupID)
         Else
             clsMessageBox.MessageBoxOK("You don't have the user rights to add new categories", "No User Rights", Window.GetWindow(Me))
         End If
