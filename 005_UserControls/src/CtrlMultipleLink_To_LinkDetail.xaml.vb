@@ -109,7 +109,17 @@ Public Class CtrlMultipleLink_To_LinkDetail
             MultipleLink_To_Link.Fetch(_MultipleToLinkID)
         End If
         ' The text must convert to Long, e.g. "12" gives 12.
-        MultipleLink_To_Link.Sequence = CLng(TxtSequence.Text)
+        Try
+            MultipleLink_To_Link.Sequence = CLng(TxtSequence.Text)
+        Catch ex As InvalidCastException
+            MsgBox("Sequence must be a number.", , "Input Error")
+            save = False
+            Exit Function
+        Catch ex As OverflowException
+            MsgBox("Sequence must be a number.", , "Input Error")
+            save = False
+            Exit Function
+        End Try
 
         ' With no selection, the TypeLinkId from the fetch or the defaults is kept.
         If CmbTypeLinkId.SelectedValue.ToString <> "" Then
@@ -150,7 +160,7 @@ Public Class CtrlMultipleLink_To_LinkDetail
         If MultipeAdd = False Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(MultipleLink_To_Link.MultipleToLinkID)
+            RaiseEvent HideScreenOk(_LastSavedID)
         End If
     End Sub
 
@@ -176,6 +186,7 @@ Public Class CtrlMultipleLink_To_LinkDetail
         End If
     End Function
     Private _MultipeAdd As Boolean
+    Private _LastSavedID As Guid
     Private Property MultipeAdd() As Boolean
         Get
             Return _MultipeAdd
@@ -190,6 +201,7 @@ Public Class CtrlMultipleLink_To_LinkDetail
         End If
         ' Set only after a successful save and never reset in this class.
         MultipeAdd = True
+        _LastSavedID = MultipleLink_To_Link.MultipleToLinkID
         ShowForAddNew()
     End Sub
 
