@@ -275,17 +275,17 @@ Partial Public Class CtrlMultipleSearchDetail
     
     ''' <summary>
     ''' Only administrators may open the group editor. Afterward the list is reloaded so new groups
-    ''' appear, reselecting the stored GroupID rather than the on-screen choice.
+    ''' appear, reselecting the on-screen choice, or the stored GroupID when none was chosen.
     ''' </summary>
     Public Sub CmbGroupIDButtonClick() Handles CmbGroupID.ButtonClicked
         If user.Administrator Then
             Dim scrd As New ScrGroupsGrid2
-            Dim selectedgroup As Guid
+            Dim selectedgroup As Guid = MultipleSearch.GroupID
             If CmbGroupID.SelectedValue <> "" Then selectedgroup = New Guid(CmbGroupID.SelectedValue)
             scrd.Owner = Window.GetWindow(Me)
             scrd.ShowDialog()
             Dim Groups As New Crm.ClsGroups()
-            CmbGroupID.Init(Groups.DvwGroups, "GroupName", "GroupID", MultipleSearch.GroupID)
+            CmbGroupID.Init(Groups.DvwGroups, "GroupName", "GroupID", selectedgroup)
         Else
             MessageBoxOK("You don't have the user rights to add new categories", "No User Rights", Window.GetWindow(Me))
         End If
