@@ -171,7 +171,8 @@ Partial Public Class GridMultipleSearch_To_Search
     Public Sub statusSearchButton()
 
         Dim Query As QueryItem = CmbQueries.SelectedItem
-        ' Uses Editable from the selected query, so CmbQueries must have a selected item.
+        ' Uses Editable from the selected query; without a selected item nothing is changed.
+        If Query Is Nothing Then Exit Sub
         ColActionFields.statusSearchButton(Query.Editable)
 
     End Sub
@@ -461,7 +462,8 @@ Partial Public Class GridMultipleSearch_To_Search
         Try
             ' Replaces the view with the query result. Filter is not applied to it.
             DvwMultipleSearch_To_Search = MultipleSearch_To_Search.GetListMultipleSearch_To_Search(ColActionFields.SQL)
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -588,6 +590,7 @@ Partial Public Class GridMultipleSearch_To_Search
         Try
             Dim RvSelected As DataRowView = CType(LstMultipleSearch_To_Search.SelectedItem, DataRowView)
             Dim RvSelectedIndex As Integer = LstMultipleSearch_To_Search.SelectedIndex
+            If RvSelected Is Nothing Then Exit Sub
             Dim I As Integer
             'Refresh
             Refresh.Refresh_MultipleSearch_To_Search = True
@@ -611,11 +614,11 @@ Partial Public Class GridMultipleSearch_To_Search
                     'Exchange the sequence
                     setstage.Fetch(Selectedid)
                     setstage.Sequence = SelectedSequenceToSwitch
-                    setstage.Update()
+                    If Not setstage.Update() Then MsgBox(setstage.ErrorMessage) : Exit Sub
 
                     setstage.Fetch(SelectedIdToSwitch)
                     setstage.Sequence = SelectedSequence
-                    setstage.Update()
+                    If Not setstage.Update() Then MsgBox(setstage.ErrorMessage) : Exit Sub
 
                     ' Reload, reapply the filter and re-sort by Sequence, then follow the moved
                     ' row to its new index.
@@ -630,7 +633,7 @@ Partial Public Class GridMultipleSearch_To_Search
             Next
             statusButton()
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
 
     End Sub
@@ -640,6 +643,7 @@ Partial Public Class GridMultipleSearch_To_Search
         Try
             Dim RvSelected As DataRowView = CType(LstMultipleSearch_To_Search.SelectedItem, DataRowView)
             Dim RvSelectedIndex As Integer = LstMultipleSearch_To_Search.SelectedIndex
+            If RvSelected Is Nothing Then Exit Sub
             Dim I As Integer
             'Refresh
             Refresh.Refresh_MultipleSearch_To_Search = True
@@ -661,11 +665,11 @@ Partial Public Class GridMultipleSearch_To_Search
                     'Exchange the sequence
                     setstage.Fetch(Selectedid)
                     setstage.Sequence = SelectedSequenceToSwitch
-                    setstage.Update()
+                    If Not setstage.Update() Then MsgBox(setstage.ErrorMessage) : Exit Sub
 
                     setstage.Fetch(SelectedIdToSwitch)
                     setstage.Sequence = SelectedSequence
-                    setstage.Update()
+                    If Not setstage.Update() Then MsgBox(setstage.ErrorMessage) : Exit Sub
 
                     MultipleSearch_To_Search.ResetList()
                     MultipleSearch_To_Search.DvwMultipleSearch_To_Search.RowFilter = Filter
@@ -677,7 +681,7 @@ Partial Public Class GridMultipleSearch_To_Search
             Next
             statusButton()
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
     End Sub
 
