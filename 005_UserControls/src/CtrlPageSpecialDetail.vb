@@ -60,6 +60,7 @@ Public Class CtrlPageSpecialDetail
     End Sub
     Public Sub ShowForAddNew()
         status = Mode.Addnew
+        MultipeAdd = False
         PageSpecial.Clear()
         ' Defaults must be applied after Clear; in the reverse order Clear would wipe them.
         Correction()
@@ -68,6 +69,7 @@ Public Class CtrlPageSpecialDetail
     End Sub
     Public Sub ShowForUpdate(ByVal PageSpecialID As Guid)
         status = Mode.Update
+        MultipeAdd = False
         ' Kept so save can reload the same record.
         _PageSpecialID = PageSpecialID
         PageSpecial.Fetch(PageSpecialID)
@@ -154,10 +156,10 @@ Public Class CtrlPageSpecialDetail
 
     Private Sub BtnNew_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If Not save() Then Exit Sub
-        ' Set only after a successful save and never reset here, so it stays True for the life of
-        ' the control.
-        MultipeAdd = True
+        ' Set only after a successful save; ShowForAddNew and ShowForUpdate reset it, so it is set
+        ' again after the screen is cleared.
         ShowForAddNew()
+        MultipeAdd = True
     End Sub
 #Region "Close popup"
     Private Sub TxtPageSpecialID_GotFocus(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles TxtPageSpecialID.GotFocus
