@@ -74,6 +74,7 @@ Partial Public Class CtrlPsWdsDetail
 
     Public Sub ShowForAddNew()
         status = Mode.Addnew
+        MultipeAdd = False
 
         PsWds.Clear()
         Correction()
@@ -83,6 +84,7 @@ Partial Public Class CtrlPsWdsDetail
     End Sub
     Public Sub ShowForUpdate(ByVal PsWdID As Guid)
         status = Mode.Update
+        MultipeAdd = False
         _PsWdID = PsWdID
         ' Fetch before setting the title so the title shows the stored name.
         PsWds.Fetch(PsWdID)
@@ -199,9 +201,9 @@ Partial Public Class CtrlPsWdsDetail
         If save() = False Then
             Exit Sub
         End If
-        MultipeAdd = True
 
         ShowForAddNew()
+        MultipeAdd = True
     End Sub
 
     Private _connectionstring As String
