@@ -79,11 +79,15 @@ Partial Public Class CtrlRssFeedActionSelection
   End Property
 
   ''' <summary>
-  ''' Each call creates a new timer with its own Tick handler. The 2-second delay lets the first
+  ''' Each call stops the previous timer and creates a new one with its own Tick handler. The 2-second delay lets the first
   ''' loadFeeds finish, since that load skips the refresh chain.
   ''' </summary>
   Sub startTimer()
 
+    If TmrStart IsNot Nothing Then
+      TmrStart.Stop()
+      RemoveHandler TmrStart.Tick, AddressOf RefrechByOpenStart
+    End If
     TmrStart = New DispatcherTimer
     AddHandler TmrStart.Tick, AddressOf RefrechByOpenStart
     TmrStart.Interval = TimeSpan.FromMilliseconds(2000) ' wait for 2 seconds
@@ -1314,6 +1318,7 @@ Partial Public Class CtrlRssFeedActionSelection
 
     If options.RssStopRefresh = False Then
       options.RssStopRefresh = True
+      TmrStart.Stop()
 
       For t As Integer = 0 To ColFeeds.Count - 1
 
