@@ -153,6 +153,7 @@ Partial Public Class CtrlRssFeedItemDetail
 	''' </summary>
 	Public Sub ShowForAddNew()
 		status = Mode.Addnew
+		MultipeAdd = False
 		RssFeedItem.Clear()
 		Correction()
 		PutInformationOnTheSreen()
@@ -161,6 +162,7 @@ Partial Public Class CtrlRssFeedItemDetail
 
 	Public Sub ShowForUpdate(ByVal RssFeedItemID As Long)
 		status = Mode.Update
+		MultipeAdd = False
 		_RssFeedItemID = RssFeedItemID
 		' The fetch must come before the header text, which shows the fetched title.
 		RssFeedItem.Fetch(RssFeedItemID)
@@ -268,11 +270,12 @@ Partial Public Class CtrlRssFeedItemDetail
 
 	Private Sub BtnCancel_Click(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles BtnCancel.Click
 		' Once BtnNew has saved at least one item, Cancel reports OK with the last saved item's
-		' id, so the caller still sees the new rows. Only BtnNew sets MultipeAdd.
+		' id, so the caller still sees the new rows. Only BtnNew sets MultipeAdd; ShowForAddNew and
+		' ShowForUpdate clear it.
 		If Not MultipeAdd Then
 			RaiseEvent HideScreenCancel()
 		Else
-			RaiseEvent HideScreenOk(RssFeedItem.RssFeedItemID)
+			RaiseEvent HideScreenOk(_LastSavedID)
 		End If
 	End Sub
 	Public Function CheckInput() As Boolean
@@ -310,6 +313,7 @@ Partial Public Class CtrlRssFeedItemDetail
 	End Function
 
 	Private Property MultipeAdd() As Boolean
+	Private _LastSavedID As Long
 	''' <summary>
 	''' Saves the current entry, then clears the form for another; a failed save keeps the entered
 	''' data on screen.
@@ -318,8 +322,9 @@ Partial Public Class CtrlRssFeedItemDetail
 		If save() = False Then
 			Exit Sub
 		End If
-		MultipeAdd = True
+		_LastSavedID = RssFeedItem.RssFeedItemID
 		ShowForAddNew()
+		MultipeAdd = True
 	End Sub
 
 	Private Sub Txttitle_GotFocus(ByVal sender As Object, ByVal e As RoutedEventArgs) Handles Txttitle.GotFocus
