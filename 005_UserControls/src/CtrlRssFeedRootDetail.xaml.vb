@@ -260,13 +260,13 @@ Partial Public Class CtrlRssFeedRootDetail
 
     ''' <summary>
     ''' After a "Save and new", records have already been saved, so Cancel reports OK to the host
-    ''' instead of a plain cancel. The ID sent is read from the record as ShowForAddNew left it.
+    ''' instead of a plain cancel. The ID sent is that of the last record saved with "Save and new".
     ''' </summary>
     Private Sub BtnCancel_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnCancel.Click
         If Not MultipeAdd Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(RssFeedRoot.RssFeedRootID)
+            RaiseEvent HideScreenOk(_LastSavedID)
         End If
     End Sub
 
@@ -304,6 +304,7 @@ Partial Public Class CtrlRssFeedRootDetail
     ''' life of the control.
     ''' </summary>
     Private _MultipeAdd As Boolean
+    Private _LastSavedID As Long
 
     Private Property MultipeAdd() As Boolean
         Get
@@ -320,6 +321,7 @@ Partial Public Class CtrlRssFeedRootDetail
     Private Sub BtnNew_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If Not save() Then Exit Sub
         MultipeAdd = True
+        _LastSavedID = RssFeedRoot.RssFeedRootID
         ShowForAddNew()
     End Sub
 
