@@ -197,7 +197,7 @@ Partial Public Class CtrlRssFeedRootSelection
   End Sub
   Private Sub SearchAlfabet_AlfabeticClick() Handles SearchAlfabet.AlfabeticClick
     _IsLoading = True
-    dvw = rssfeedroot.GetListRssFeedRoot("")
+    dvw = rssfeedroot.GetListRssFeedRoot(ExtraFilter)
     dvw.Sort = "title"
     LstRssFeedRoot.DataContext = dvw
     _IsLoading = False
