@@ -300,9 +300,9 @@ Partial Public Class CtrlRssFeedSelection
         _IsLoading = True
         options.ViewRssFeed = 0
         Connection.handlesHpGroup(hpGroupStyle, 0)
-        ' An empty filter is passed here, so neither ExtraFilter nor the Hidden rule limits this
+        ' ExtraFilter is passed here, so the caller's filter and the Hidden rule still limit this
         ' list.
-        dvw = rssfeed.GetListRssFeed("")
+        dvw = rssfeed.GetListRssFeed(ExtraFilter)
         dvw.Sort = "Name"
         LstRssFeed.DataContext = dvw
         _IsLoading = False
