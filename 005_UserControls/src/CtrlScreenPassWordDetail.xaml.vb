@@ -17,7 +17,7 @@ Public Class CtrlScreenPassWordDetail
         Dim tbUser As DataView = cUser.GetListUsers("Logon ='" & TxtLogon.Text.Trim.Replace("'", "''") & "'")
         If tbUser.Count > 0 Then
             cUser.Fetch(tbUser.Item(0)("UserID"))
-            If cUser.PassWord.ToUpper = TxtPassWord.Password.ToUpper Then
+            If String.Equals(cUser.PassWord, TxtPassWord.Password, System.StringComparison.Ordinal) Then
                 options.LastUser = cUser.UserID.ToString
                 RaiseEvent HideScreenOk(cUser.UserID)
             Else
