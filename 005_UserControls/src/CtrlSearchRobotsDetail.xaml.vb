@@ -26,6 +26,7 @@ Partial Public Class CtrlSearchRobotsDetail
     Public DefaulValues As New Collections.Hashtable
 
     Private _MultipeAdd As Boolean
+    Private _LastSavedID As Guid
 
     Private _connectionstring As String
 
@@ -189,7 +190,7 @@ Partial Public Class CtrlSearchRobotsDetail
         SearchRobots.ImageBlock = TxtImageBlock.Text
         SearchRobots.DefaultValue = CBool(ChkDefaultValue.IsChecked)
         ' An empty width is written back into the box as "0" before conversion. Any other text
-        ' that is not numeric makes CLng throw.
+        ' has already been checked by CheckInput.
         If TxtWidthTab.Text = "" Then TxtWidthTab.Text = "0"
         SearchRobots.WidthTab = CLng(TxtWidthTab.Text)
         SearchRobots.Hidden = CBool(ChkHidden.IsChecked)
@@ -229,7 +230,7 @@ Partial Public Class CtrlSearchRobotsDetail
         If Not MultipeAdd Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(SearchRobots.SearchRobotsID)
+            RaiseEvent HideScreenOk(_LastSavedID)
         End If
     End Sub
 
@@ -265,6 +266,17 @@ Partial Public Class CtrlSearchRobotsDetail
             TxtUrl.Tag = "2"
             CheckInput = False
         End If
+        If TxtWidthTab.Text <> "" Then
+            Try
+                Dim WidthValue As Long = CLng(TxtWidthTab.Text)
+            Catch ex As Exception
+                ErrorMessage &= "Width must be a number. " & CrLf
+                TxtWidthTab.Focus()
+                TxtWidthTab.Tag = "1"
+                TxtWidthTab.Tag = "2"
+                CheckInput = False
+            End Try
+        End If
 
         ' The dialog only appears when sound is off, but the message is spoken in both cases.
         If ErrorMessage <> "" Then
@@ -289,6 +301,7 @@ Partial Public Class CtrlSearchRobotsDetail
     ''' </summary>
     Private Sub BtnNew_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If Not save() Then Exit Sub
+        _LastSavedID = SearchRobots.SearchRobotsID
         MultipeAdd = True
         ShowForAddNew()
     End Sub
