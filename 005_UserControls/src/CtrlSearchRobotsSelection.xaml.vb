@@ -339,9 +339,9 @@ Partial Public Class CtrlSearchRobotsSelection
         _IsLoading = True
         options.ViewSearchRobots = EnuViewType.Alfabet
         handlesHpGroup(hpGroupStyle, EnuViewType.Alfabet)
-        ' This view loads with an empty filter, so neither ExtraFilter nor the Hidden clause
-        ' applies here.
-        dvw = searchrobots.GetListSearchRobots("")
+        ' ExtraFilter already includes the Hidden clause, so this view respects both the caller
+        ' filter and hidden rows.
+        dvw = searchrobots.GetListSearchRobots(ExtraFilter)
         dvw.Sort = "Name"
         LstSearchRobots.DataContext = dvw
         _IsLoading = False
