@@ -167,7 +167,7 @@ Partial Public Class CtrlUserGroupsDetail
     If Not MultipeAdd Then
       RaiseEvent HideScreenCancel()
     Else
-      RaiseEvent HideScreenOk(UserGroups.UserGroupID)
+      RaiseEvent HideScreenOk(_LastSavedUserGroupID)
     End If
   End Sub
   Public Function CheckInput() As Boolean
@@ -198,6 +198,7 @@ Partial Public Class CtrlUserGroupsDetail
   End Function
 
   Private _MultipeAdd As Boolean
+  Private _LastSavedUserGroupID As Guid
   Private Property MultipeAdd() As Boolean
     Get
       Return _MultipeAdd
@@ -211,6 +212,7 @@ Partial Public Class CtrlUserGroupsDetail
      If Not save() Then Return
      ' MultipeAdd is only ever set to True here and is never cleared in this control.
      MultipeAdd = True
+     _LastSavedUserGroupID = UserGroups.UserGroupID
      ShowForAddNew()
   End Sub
 #End Region
