@@ -325,7 +325,7 @@ Public Class CtrlUsersDetail
             RaiseEvent HideScreenCancel()
         Else
             ' IF can add more f.exampel in kalender
-            RaiseEvent HideScreenOk(Users.UserID)
+            RaiseEvent HideScreenOk(_UserID)
         End If
     End Sub
 
@@ -393,6 +393,7 @@ Public Class CtrlUsersDetail
             Exit Sub
         End If
         MultipeAdd = True 'so event wil not raise
+        _UserID = Users.UserID
         ShowForAddNew()
     End Sub
 
