@@ -442,9 +442,10 @@ Public Class GridUsers
   End Sub
   Public Sub searchSQl()
     Try
-      ' Errors are swallowed, so a failed search leaves the current list in place.
+      ' A failed search shows its error and leaves the current list in place.
       Me.DvwUsers = Me.Users.GetListUsers(Me.ColActionFields.SQL)
-    Catch
+    Catch ex As Exception
+      MsgBox(ex.Message, MsgBoxStyle.Exclamation)
     End Try
 
 
