@@ -213,9 +213,8 @@ Partial Public Class CtrlUsersSelection
     End Sub
     Private Sub SearchAlfabet_AlfabeticClick() Handles SearchAlfabet.AlfabeticClick
         _IsLoading = True
-        ' Unlike the search, this reloads with an empty filter, so ExtraFilter and the hidden-user
-        ' rule do not apply here.
-        dvw = users.GetListUsers("")
+        ' Like the search, this reloads with ExtraFilter, so the hidden-user rule applies here too.
+        dvw = users.GetListUsers(ExtraFilter)
         dvw.Sort = "Name"
         LstUsers.DataContext = dvw
         _IsLoading = False
