@@ -259,13 +259,14 @@ Partial Public Class CtrlWindowsProgramDetail
         If user.Administrator Then
             Dim ScrGroupsGrid As New ScrGroupsGrid2
             Dim gro As ClsGroups
-            If CmbGroupID.SelectedValue <> "" Then Dim id As New Guid(CmbGroupID.SelectedValue)
+            Dim id As Guid = WindowsProgram.GroupID
+            If CmbGroupID.SelectedValue <> "" Then id = New Guid(CmbGroupID.SelectedValue)
             ScrGroupsGrid.Owner = Window.GetWindow(Me)
             ScrGroupsGrid.ShowDialog()
             gro = New ClsGroups
             ' The categories are reloaded after the dialog so added ones appear. The selection is
-            ' reset to the record's GroupID, not to the choice made on screen.
-            CmbGroupID.Init(gro.DvwGroups, "GroupName", "GroupID", WindowsProgram.GroupID)
+            ' kept as chosen on screen, or the record's GroupID when nothing was chosen.
+            CmbGroupID.Init(gro.DvwGroups, "GroupName", "GroupID", id)
 
         Else
             APControls.clsMessageBox.MessageBoxOK("You don't have the user rights to add new categories", "No User Rights", Window.GetWindow(Me))
