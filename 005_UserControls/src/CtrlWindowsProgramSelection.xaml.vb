@@ -310,8 +310,8 @@ Partial Public Class CtrlWindowsProgramSelection
         _IsLoading = True
         options.ViewWindowsProgram = 0
         Connection.handlesHpGroup(hpGroupStyle, 0)
-        ' Passes an empty filter, so ExtraFilter and the Hidden rule are not applied to this list.
-        dvw = windowsprogram.GetListWindowsProgram("")
+        ' Passes ExtraFilter, so the Hidden rule is applied to this list as well.
+        dvw = windowsprogram.GetListWindowsProgram(ExtraFilter)
         dvw.Sort = "Name"
         LstWindowsProgram.DataContext = dvw
         _IsLoading = False
@@ -416,7 +416,7 @@ Partial Public Class CtrlWindowsProgramSelection
         If e.KeyboardDevice.Modifiers = ModifierKeys.Control And e.Key = Key.U Then
             UptdateItem()
         End If
-        If e.KeyboardDevice.Modifiers = ModifierKeys.Control And e.Key = Key.A Then
+        If e.KeyboardDevice.Modifiers = ModifierKeys.Control And e.Key = Key.A And (user.Administrator OrElse user.CanAddFavorites) Then
             AddNewITem()
         End If
         If e.KeyboardDevice.Modifiers = ModifierKeys.Control And e.Key = Key.D Then
