@@ -27,7 +27,7 @@ Public Module GlobalMod
         Dim _domainNameClean As String
         _domainNameClean = url
         Dim s As String = GetPictureFromUrlTag(_domainNameClean)
-        If s <> "" Then Return s
+        If s <> "./Resources/link.png" Then Return s
         If Len(_domainNameClean) > 8 Then
 
             Dim pos As Integer
