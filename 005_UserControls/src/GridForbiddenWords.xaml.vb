@@ -425,9 +425,10 @@ Partial Public Class GridForbiddenWords
     Public Sub searchSQl()
         Try
             ' Replaces the view with the result of the SQL built from the search criteria. On an
-            ' exception the previous view stays.
+            ' exception the error is shown and the previous view stays.
             Me.DvwForbiddenWords = Me.ForbiddenWords.GetListForbiddenWords(Me.ColActionFields.SQL)
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
     End Sub
 
