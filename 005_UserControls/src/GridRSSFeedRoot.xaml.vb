@@ -162,6 +162,8 @@ Public Class GridRssFeedRoot
         ' No header carries the field name Sequence, so after a rebind the next header click
         ' always starts ascending.
         CurrentSortField = "Sequence"
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
 
         RssFeedRoot.DvwRssFeedRoot.Sort = "Sequence"
 
@@ -803,8 +805,8 @@ Public Class GridRssFeedRoot
             Dim RssFeedRoot As New Crm.ClsRssFeedRoot
             RssFeedRoot.Fetch(rootid)
             ' Spaces are removed from the title for the file name, so "My Feed" becomes MyFeed.xml
-            ' in the documents folder.
-            Dim Name As String = RssFeedRoot.title.Replace(" ", "")
+            ' in the documents folder; characters not allowed in a file name become _.
+            Dim Name As String = String.Join("_", RssFeedRoot.title.Replace(" ", "").Split(System.IO.Path.GetInvalidFileNameChars()))
 
             ScrRssFeed.Create(rootid, CommonLib.CommonFunctions.plusbar(options.MapDocuments) & Name & ".xml", publisch)
 
@@ -931,7 +933,7 @@ Public Class GridRssFeedRoot
             BindData()
 
         Catch ex As Exception
-
+            APControls.clsMessageBox.MessageBoxOK(ex.Message, "Albatross Rss", Window.GetWindow(Me))
         End Try
     End Sub
 
