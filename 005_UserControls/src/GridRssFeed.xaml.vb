@@ -318,6 +318,9 @@ Partial Public Class GridRssFeed
 		CurrentSortField = "Sequence"
 		RssFeed.DvwRssFeed.Sort = "Sequence"
 		DvwRssFeed = RssFeed.DvwRssFeed
+		BtnUp.IsEnabled = True
+		BtnDown.IsEnabled = True
+		statusButton()
 
 	End Function
 
@@ -336,6 +339,9 @@ Partial Public Class GridRssFeed
 		RssFeed.DvwRssFeed.Sort = "Sequence"
 
 		DvwRssFeed = RssFeed.DvwRssFeed
+		BtnUp.IsEnabled = True
+		BtnDown.IsEnabled = True
+		statusButton()
 
 	End Function
 
@@ -661,9 +667,10 @@ Partial Public Class GridRssFeed
 
 	Sub searchSQl()
 		Try
-			' Failures are swallowed and the grid keeps its previous view.
+			' On failure the message is shown and the grid keeps its previous view.
 			DvwRssFeed = RssFeed.GetListRssFeed(ColActionFields.SQL)
-		Catch
+		Catch ex As Exception
+			MsgBox(ex.Message, MsgBoxStyle.Exclamation)
 		End Try
 	End Sub
 #End Region
