@@ -2,6 +2,9 @@ Public Class ScrGroupsGrid2
     Dim foo As System.Speech.Synthesis.SpeechSynthesizer
     Private Sub Window1_Loaded(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles Window1.Loaded
     End Sub
+    Private Sub Window1_Closed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Window1.Closed
+        foo.Dispose()
+    End Sub
     Sub New()
         ' Dit wordt vereist door de Windows Form-ontwerper.
         InitializeComponent()

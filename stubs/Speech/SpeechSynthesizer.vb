@@ -10,5 +10,9 @@ Namespace Global.System.Speech.Synthesis
         Public Sub SpeakAsync(ByVal textToSpeak As String)
             Spoken.Add(textToSpeak)
         End Sub
+
+        ' Holds no device, so there is nothing to release.
+        Public Sub Dispose()
+        End Sub
     End Class
 End Namespace
