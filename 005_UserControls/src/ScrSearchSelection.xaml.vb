@@ -113,10 +113,9 @@ Partial Public Class ScrSearchSelection
             OkClick()
         End If
     End Sub
-    Private Sub Favorites_SizeChanged(ByVal sender As Object, ByVal e As System.Windows.SizeChangedEventArgs) Handles Me.SizeChanged
+    Private Sub Favorites_SizeChanged(ByVal sender As Object, ByVal e As System.Windows.SizeChangedEventArgs) Handles Search.SizeChanged
         Try
-            ' Setting Height raises SizeChanged again only when the value differs, so this settles
-            ' once the heights match.
+            ' The window height follows the hosted list whenever the list changes size.
             Me.Height = Search.ActualHeight + 75
         Catch
         End Try
