@@ -96,7 +96,7 @@ Public Class TreeviewHelp
         img.Width = 15
         img.Height = 15
         img.Margin = New Thickness(7)
-        img.ToolTip = txt
+        img.ToolTip = txtT
         img.Stretch = Media.Stretch.Fill
         img.Source = source
 
