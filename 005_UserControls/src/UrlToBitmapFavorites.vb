@@ -111,18 +111,18 @@ Public Class GuidToBitmapFavorites2
         Dim url As String = TryCast(value, String)
         Try
             ' One-line layout hides the element for every value. DBNull also hides it.
-            If options.OneLineLayout = True Then Return 0
-            If IsDBNull(value) Then Return 0
+            If options.OneLineLayout = True Then Return 0.0
+            If IsDBNull(value) Then Return 0.0
             ' CStr turns Nothing into "", so Nothing hides the element too. A value CStr
             ' cannot convert throws, and the Catch returns 0, which also hides the element.
             Select Case CStr(value)
                 Case ""
-                    Return 0
+                    Return 0.0
                 Case Else
                     Return Double.NaN
             End Select
         Catch
-            Return 0
+            Return 0.0
         End Try
 
     End Function
@@ -152,10 +152,10 @@ Public Class GuidToBitmapFavorites3
 
         Dim url As String = TryCast(value, String)
         Try
-            If options.OneLineLayout Then Return 0
+            If options.OneLineLayout Then Return 0.0
             Return Double.NaN
         Catch
-            Return 0
+            Return 0.0
         End Try
 
     End Function
