@@ -23,7 +23,7 @@ Public Class WordToColorConverter
 
         ' Lowercasing and trimming first means " HOT " and "Cold" match too. Only these two
         ' words, once normalised, get a colour of their own.
-        Select Case num.ToLower().Trim()
+        Select Case If(num, String.Empty).ToLower().Trim()
             Case "hot"
                 brush = New SolidColorBrush(Colors.Red)
                 Exit Select
