@@ -470,7 +470,8 @@ Partial Public Class GridConnections
             ' The search result replaces the bound view. If the query fails, the previous list
             ' stays.
             DvwConnections = Connections.GetListConnections(ColActionFields.SQL)
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
 
 
         End Try
