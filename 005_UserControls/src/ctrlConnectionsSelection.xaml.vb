@@ -219,9 +219,9 @@ Partial Public Class CtrlConnectionsSelection
 
         _IsLoading = True
 
-        ' An empty filter is passed, so this list ignores ExtraFilter and the Hidden clause and
-        ' shows every row, sorted by Name.
-        dvw = connections.GetListConnections("")
+        ' ExtraFilter is passed, so this list keeps the caller's filter and the Hidden clause,
+        ' sorted by Name.
+        dvw = connections.GetListConnections(ExtraFilter)
         dvw.Sort = "Name"
         LstConnections.DataContext = dvw
 
