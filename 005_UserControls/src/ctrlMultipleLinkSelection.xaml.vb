@@ -262,9 +262,8 @@ Partial Public Class CtrlMultipleLinkSelection
         _IsLoading = True
         options.ViewMultipleLink = 0
         Connection.handlesHpGroup(hpGroupStyle, 0)
-        ' An empty filter is passed here, so neither ExtraFilter nor the Hidden clause narrows
-        ' this list.
-        dvw = multiplelink.GetListMultipleLink("")
+        ' ExtraFilter is passed here, so it and the Hidden clause still narrow this list.
+        dvw = multiplelink.GetListMultipleLink(ExtraFilter)
         dvw.Sort = "Name"
         LstMultipleLink.DataContext = dvw
         _IsLoading = False
