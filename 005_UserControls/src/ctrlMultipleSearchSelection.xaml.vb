@@ -215,9 +215,9 @@ Partial Public Class CtrlMultipleSearchSelection
         _IsLoading = True
         options.ViewMultipleSearch = 0
         Connection.handlesHpGroup(hpGroupStyle, 0)
-        ' An empty filter is passed, so neither ExtraFilter nor the Hidden clause applies to this
+        ' ExtraFilter is passed, so both the extra filter and the Hidden clause apply to this
         ' list.
-        dvw = multiplesearch.GetListMultipleSearch("")
+        dvw = multiplesearch.GetListMultipleSearch(ExtraFilter)
         dvw.Sort = "Name"
         LstMultipleSearch.DataContext = dvw
         _IsLoading = False
