@@ -196,12 +196,13 @@ Partial Public Class GridRssFeedItem
     End Sub
 
     ''' <summary>
-    ''' Any exception is swallowed, so on failure the grid stays bound to the previous view.
+    ''' On failure the error is shown and the grid stays bound to the previous view.
     ''' </summary>
     Public Sub searchSQl()
         Try
             Me.DvwRssFeedItem = Me.RssFeedItem.GetListRssFeedItem(Me.ColActionFields.SQL)
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
         End Try
     End Sub
 
@@ -349,15 +350,21 @@ Partial Public Class GridRssFeedItem
         CurrentSortField = "Sequence"
         Me.RssFeedItem.DvwRssFeedItem.Sort = "Sequence"
         Me.DvwRssFeedItem = Me.RssFeedItem.DvwRssFeedItem
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
+        Me.statusButton()
 
     End Function
 
     Public Function BindDataFilter(ByVal Filter As String) As Boolean
         ' Stored so that every later reload reapplies the same RowFilter.
         _Filter = Filter
+        CurrentSortField = "Sequence"
         Me.RssFeedItem.DvwRssFeedItem.RowFilter = Filter
         Me.RssFeedItem.DvwRssFeedItem.Sort = "Sequence"
         Me.DvwRssFeedItem = Me.RssFeedItem.DvwRssFeedItem
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
 
     End Function
 
@@ -788,6 +795,7 @@ Partial Public Class GridRssFeedItem
         Try
             Dim rwSelected As DataRowView
             rwSelected = Me.LstRssFeedItem.SelectedItem
+            If rwSelected Is Nothing Then Exit Sub
             Dim IndexRow As Integer
             IndexRow = Me.LstRssFeedItem.SelectedIndex
             Dim rssfeeditemid As Int64
@@ -813,10 +821,10 @@ Partial Public Class GridRssFeedItem
                         oRssFeedItem = New ClsRssFeedItem
                         oRssFeedItem.Fetch(rssfeeditemid)
                         oRssFeedItem.Sequence = Sequence2
-                        oRssFeedItem.Update()
+                        If Not oRssFeedItem.Update() Then MsgBox(oRssFeedItem.ErrorMessage, MsgBoxStyle.Exclamation) : Exit Sub
                         oRssFeedItem.Fetch(rssfeeditemid2)
                         oRssFeedItem.Sequence = Sequence
-                        oRssFeedItem.Update()
+                        If Not oRssFeedItem.Update() Then MsgBox(oRssFeedItem.ErrorMessage, MsgBoxStyle.Exclamation) : Exit Sub
                         Me.RssFeedItem.ResetList()
                         Me.RssFeedItem.DvwRssFeedItem.RowFilter = _Filter
 
@@ -833,7 +841,7 @@ Partial Public Class GridRssFeedItem
 
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
         End Try
     End Sub
 
@@ -846,6 +854,7 @@ Partial Public Class GridRssFeedItem
         Try
             Dim rwSelected As DataRowView
             rwSelected = Me.LstRssFeedItem.SelectedItem
+            If rwSelected Is Nothing Then Exit Sub
             Dim IndexRow As Integer
             IndexRow = Me.LstRssFeedItem.SelectedIndex
             Dim rssfeeditemid As Int64
@@ -870,10 +879,10 @@ Partial Public Class GridRssFeedItem
                         oRssFeedItem = New ClsRssFeedItem
                         oRssFeedItem.Fetch(rssfeeditemid)
                         oRssFeedItem.Sequence = Sequence2
-                        oRssFeedItem.Update()
+                        If Not oRssFeedItem.Update() Then MsgBox(oRssFeedItem.ErrorMessage, MsgBoxStyle.Exclamation) : Exit Sub
                         oRssFeedItem.Fetch(rssfeeditemid2)
                         oRssFeedItem.Sequence = Sequence
-                        oRssFeedItem.Update()
+                        If Not oRssFeedItem.Update() Then MsgBox(oRssFeedItem.ErrorMessage, MsgBoxStyle.Exclamation) : Exit Sub
                         Me.RssFeedItem.ResetList()
                         Me.RssFeedItem.DvwRssFeedItem.RowFilter = _Filter
                         Me.BindData()
@@ -885,7 +894,7 @@ Partial Public Class GridRssFeedItem
             Next
             Me.statusButton()
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
         End Try
     End Sub
 
