@@ -310,16 +310,16 @@ Partial Public Class CtrlRssFeedDetail
         ' Only administrators may open the group editor.
         If user.Administrator Then
             Dim scr As New ScrGroupsGrid2
-            Dim selectedValue As Guid = Nothing
+            Dim selectedValue As Guid = RssFeed.GroupID
             If CmbGroupID.SelectedValue <> "" Then
                 selectedValue = New Guid(CmbGroupID.SelectedValue)
             End If
             scr.Owner = Window.GetWindow(Me)
             scr.ShowDialog()
             Dim g As New Crm.ClsGroups
-            ' Reloads the list so groups added in the dialog appear, then selects the record's
-            ' stored GroupID, not the value selected before the dialog opened.
-            Me.CmbGroupID.Init(g.DvwGroups, "GroupName", "GroupID", RssFeed.GroupID)
+            ' Reloads the list so groups added in the dialog appear, then selects the value
+            ' selected before the dialog opened, or the record's GroupID if none was selected.
+            Me.CmbGroupID.Init(g.DvwGroups, "GroupName", "GroupID", selectedValue)
         Else
             clsMessageBox.MessageBoxOK("You don't have the user rights to add new categories", "No User Rights", Window.GetWindow(Me))
         End If
