@@ -536,10 +536,10 @@ Public Class GridClouds
         Try
 
             ' This replaces the view with the query result, without applying Filter or the
-            ' Sequence sort. On failure, the current view stays.
+            ' Sequence sort. On failure, the error message is shown and the current view stays.
             DvwClouds = Clouds.GetListClouds(ColActionFields.SQL)
-        Catch
-
+        Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
 
     End Sub
