@@ -222,6 +222,7 @@ Partial Public Class GridContacts
     ''' </summary>
     Public Function BindData() As Boolean
         CurrentSortField = "Sequence"
+        CurrentSortDirection = "ASC"
         Contacts.DvwContacts.Sort = "Sequence"
         DvwContacts = Contacts.DvwContacts
         BtnUp.IsEnabled = True
@@ -232,9 +233,13 @@ Partial Public Class GridContacts
     Public Function BindDataFilter(ByVal Filter As String) As Boolean
         ' The filter is stored so that later rebuilds after add, edit, delete or move reapply it.
         _Filter = Filter
+        CurrentSortField = "Sequence"
+        CurrentSortDirection = "ASC"
         Contacts.DvwContacts.RowFilter = Filter
         Contacts.DvwContacts.Sort = "Sequence"
         DvwContacts = Contacts.DvwContacts
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
 
     End Function
 
@@ -726,6 +731,7 @@ Partial Public Class GridContacts
                         t2 = DvwContacts.Item(i - 1)("ContactID")
 
                         Dim ClsTmpContacts As New ClsContacts
+                        ClsTmpContacts.ConnectionStringDatabase = Contacts.ConnectionStringDatabase
 
                         ClsTmpContacts.Fetch(t1)
                         ClsTmpContacts.Sequence = b
@@ -778,6 +784,7 @@ Partial Public Class GridContacts
                         t2 = DvwContacts.Item(i + 1)("ContactID")
 
                         Dim ClsTmpContacts As New ClsContacts
+                        ClsTmpContacts.ConnectionStringDatabase = Contacts.ConnectionStringDatabase
 
                         ClsTmpContacts.Fetch(t1)
                         ClsTmpContacts.Sequence = b
