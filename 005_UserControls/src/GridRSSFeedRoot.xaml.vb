@@ -388,10 +388,11 @@ Public Class GridRssFeedRoot
         Try
 
             ' The query result is bound directly; neither Filter nor the Sequence sort from
-            ' BindData is applied to it. If the query throws, the previous view stays bound.
+            ' BindData is applied to it. If the query throws, the error is shown and the previous
+            ' view stays bound.
             DvwRssFeedRoot = RssFeedRoot.GetListRssFeedRoot(ColActionFields.SQL)
-        Catch
-
+        Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -861,11 +862,11 @@ Public Class GridRssFeedRoot
             AddHandler WSC.DownloadStringCompleted, AddressOf DownloadCompleteLocal
             ' The download runs asynchronously, and WebClient raises the completion event on the
             ' context that started it. An invalid address throws in the Uri constructor, and the
-            ' catch ends the import quietly.
+            ' catch ends the import with its message.
             WSC.DownloadStringAsync(New Uri(FileNameDownloadLocal))
 
         Catch ex As Exception
-
+            APControls.clsMessageBox.MessageBoxOK(ex.Message, "Albatross Rss", Window.GetWindow(Me))
         End Try
     End Function
     Public Sub DownloadCompleteLocal(sender As Object, e As System.Net.DownloadStringCompletedEventArgs)
