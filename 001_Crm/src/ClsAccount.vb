@@ -625,9 +625,9 @@ Public Class ClsAccount
         ' in GUID format.
         If DvwAccount.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New System.Guid(DvwAccount(0).Item("AccountId").ToString))
+            FetchFirst = Fetch(New System.Guid(DvwAccount(0).Item("AccountId").ToString))
         End If
     End Function
     '=========================================================================================

@@ -1193,9 +1193,9 @@ Public Class ClsClouds
     Public Function FetchFirst() As Boolean
         If DvwClouds.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(DvwClouds.Item(0)("CloudID").ToString))
+            FetchFirst = Fetch(New Guid(DvwClouds.Item(0)("CloudID").ToString))
         End If
 
     End Function

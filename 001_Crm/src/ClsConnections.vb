@@ -622,9 +622,9 @@ Public Class ClsConnections
         ' cached list is loaded.
         If DvwConnections.Count = 0 Then
             GetDefaulValues()
-            AddNew() 'one row for connections
+            FetchFirst = AddNew() 'one row for connections
         Else
-            Fetch(New Guid(DvwConnections(0)("ConnectionID").ToString))
+            FetchFirst = Fetch(New Guid(DvwConnections(0)("ConnectionID").ToString))
         End If
     End Function
 

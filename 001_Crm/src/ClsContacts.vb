@@ -676,9 +676,9 @@ Public Class ClsContacts
 		' are not seen until ResetList runs.
 		If DvwContacts.Count = 0 Then
 			GetDefaulValues()
-			AddNew()
+			FetchFirst = AddNew()
 		Else
-			Fetch(New Guid(DvwContacts(0).Item("ContactID").ToString))
+			FetchFirst = Fetch(New Guid(DvwContacts(0).Item("ContactID").ToString))
 		End If
 	End Function
 	Public Sub GetDefaulValues()

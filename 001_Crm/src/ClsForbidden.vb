@@ -511,9 +511,9 @@ Public Class ClsForbidden
         ' reflected until ResetList runs.
         If Me.DvwForbidden.Count = 0 Then
             Me.GetDefaulValues()
-            Me.AddNew()
+            FetchFirst = Me.AddNew()
         Else
-            Me.Fetch(New Guid(Me.DvwForbidden.Item(0).Item("ForBiddenID").ToString))
+            FetchFirst = Me.Fetch(New Guid(Me.DvwForbidden.Item(0).Item("ForBiddenID").ToString))
         End If
     End Function
     Public Sub GetDefaulValues()

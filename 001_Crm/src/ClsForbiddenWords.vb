@@ -514,9 +514,9 @@ Public Class ClsForbiddenWords
 
         If DvwForbiddenWords.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(DvwForbiddenWords.Item(0)("ForbiddenWordID").ToString))
+            FetchFirst = Fetch(New Guid(DvwForbiddenWords.Item(0)("ForbiddenWordID").ToString))
         End If
 
     End Function

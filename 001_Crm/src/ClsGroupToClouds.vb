@@ -428,10 +428,10 @@ Public Class ClsGroupToClouds
         ' id; otherwise the first cached row is loaded.
         If DvwGroupToClouds.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
             ' The column value goes through its string form to build the Guid passed to Fetch.
-            Fetch(New System.Guid(DvwGroupToClouds(0)("CloudToGroupID").ToString))
+            FetchFirst = Fetch(New System.Guid(DvwGroupToClouds(0)("CloudToGroupID").ToString))
         End If
     End Function
     

@@ -526,10 +526,10 @@ Public Class ClsGroupToForBiddenWords
     Public Function FetchFirst() As Boolean
         If DvwGroupToForBiddenWords.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
             ' Row 0 follows the view's current order, not any key order.
-            Fetch(New Guid(DvwGroupToForBiddenWords(0)("GroupToForBiddenWordsID").ToString))
+            FetchFirst = Fetch(New Guid(DvwGroupToForBiddenWords(0)("GroupToForBiddenWordsID").ToString))
         End If
     End Function
 

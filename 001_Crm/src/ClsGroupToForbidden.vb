@@ -512,11 +512,11 @@ Public Class ClsGroupToForbidden
         ' an empty table writes to the database.
         If DvwGroupToForbidden.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
             ' Reads from the cached list, which may be stale until ResetList or
             ' GetListGroupToForbidden reloads it.
-            Fetch(New Guid(DvwGroupToForbidden(0).Item("ForbiddenToGroupID").ToString))
+            FetchFirst = Fetch(New Guid(DvwGroupToForbidden(0).Item("ForbiddenToGroupID").ToString))
         End If
     End Function
 

@@ -438,9 +438,9 @@ Public Class ClsGroupToMap
     Public Function FetchFirst() As Boolean
         If DvwGroupToMap.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(DvwGroupToMap(0).Item("MapToGroupID").ToString))
+            FetchFirst = Fetch(New Guid(DvwGroupToMap(0).Item("MapToGroupID").ToString))
         End If
     End Function
     '

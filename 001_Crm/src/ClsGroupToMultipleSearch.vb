@@ -458,10 +458,10 @@ Public Class ClsGroupToMultipleSearch
         ' loaded. An empty list leads to inserting a row holding the current ids.
         If DvwGroupToMultipleSearch.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
             ' The key is read through its text form and parsed back into a Guid before the row is fetched.
-            Fetch(New System.Guid(DvwGroupToMultipleSearch(0)("MultipleSearchToGroupID").ToString))
+            FetchFirst = Fetch(New System.Guid(DvwGroupToMultipleSearch(0)("MultipleSearchToGroupID").ToString))
         End If
 
     End Function

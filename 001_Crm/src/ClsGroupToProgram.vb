@@ -293,9 +293,9 @@ Public Class ClsGroupToProgram
         If DvwGroupToProgram.Count = 0 Then
             'This registry doesnt exist, create a new one filled with default values
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(DvwGroupToProgram.Item(0).Item("FavoriteToGroupID").ToString))
+            FetchFirst = Fetch(New Guid(DvwGroupToProgram.Item(0).Item("FavoriteToGroupID").ToString))
         End If
     End Function
 

@@ -487,10 +487,10 @@ vbTab & vbTab & "RssFeedToGroupID = ?"
         ' already set, under a new key unless NoNewGuid is True.
         If Me.DvwGroupToRssFeed.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
 
         Else
-            Fetch(New Guid(Me.DvwGroupToRssFeed(0)("RssFeedToGroupID").ToString))
+            FetchFirst = Fetch(New Guid(Me.DvwGroupToRssFeed(0)("RssFeedToGroupID").ToString))
 
         End If
     End Function

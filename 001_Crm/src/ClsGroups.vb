@@ -605,9 +605,9 @@ vbTab & vbTab & "GroupID = ?"
         ' Otherwise the first row of the cached list is loaded.
         If DvwGroups.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(DvwGroups(0).Item("GroupID").ToString))
+            FetchFirst = Fetch(New Guid(DvwGroups(0).Item("GroupID").ToString))
         End If
     End Function
 

@@ -734,10 +734,10 @@ Public Class ClsHistory
     Function FetchFirst() As Boolean
         If DvwHistory.Count = 0 Then
             Call GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
 
         Else
-            Call Fetch(DvwHistory(0)("HistoryID"))
+            FetchFirst = Fetch(DvwHistory(0)("HistoryID"))
         End If
     End Function
     Sub GetDefaulValues()

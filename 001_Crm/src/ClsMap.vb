@@ -615,9 +615,9 @@ Public Class ClsMap
 	Public Function FetchFirst() As Boolean
 		If DvwMap.Count = 0 Then
 			GetDefaulValues()
-			AddNew()
+			FetchFirst = AddNew()
 		Else
-			Fetch(New Guid(DvwMap(0)("MapID").ToString))
+			FetchFirst = Fetch(New Guid(DvwMap(0)("MapID").ToString))
 		End If
 	End Function
 	Public Sub GetDefaulValues()

@@ -352,9 +352,9 @@ End function
 Function FetchFirst() As boolean
 If DvwMix.Count = 0 Then
 	GetDefaulValues()
-	AddNew()
+	FetchFirst = AddNew()
 Else
-	Fetch(New Guid(DvwMix.Item(0).Item("MixID").ToString))
+	FetchFirst = Fetch(New Guid(DvwMix.Item(0).Item("MixID").ToString))
 End If
 End Function
 Sub GetDefaulValues()

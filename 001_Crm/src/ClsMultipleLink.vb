@@ -727,9 +727,9 @@ Public Class ClsMultipleLink
     Public Function FetchFirst() As Boolean
         If DvwMultipleLink.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(DvwMultipleLink(0)("MutipleLinkID").ToString))
+            FetchFirst = Fetch(New Guid(DvwMultipleLink(0)("MutipleLinkID").ToString))
         End If
     End Function
 #End Region

@@ -536,9 +536,9 @@ End Function
 Public Function FetchFirst() As Boolean
     If DvwMultipleLink_To_Link.Count = 0 Then
         GetDefaulValues()
-        AddNew()
+        FetchFirst = AddNew()
     Else
-        Fetch(New Guid(DvwMultipleLink_To_Link(0)("MultipleToLinkID").ToString))
+        FetchFirst = Fetch(New Guid(DvwMultipleLink_To_Link(0)("MultipleToLinkID").ToString))
     End If
 End Function
 Public Sub GetDefaulValues()

@@ -689,9 +689,9 @@ Public Class ClsMultipleSearch
         ' No exist item in the table, Create the default
         If DvwMultipleSearch.Count = 0 Then
             Call GetDefaulValues()
-            Call AddNew()
+            FetchFirst = AddNew()
         Else
-            Call Fetch(New Guid(DvwMultipleSearch(0).Item("MultipeSearchID").ToString))
+            FetchFirst = Fetch(New Guid(DvwMultipleSearch(0).Item("MultipeSearchID").ToString))
         End If
 
     End Function

@@ -640,9 +640,9 @@ Public Class ClsPageSpecial
     Function FetchFirst() As Boolean
         If DvwPageSpecial.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(DvwPageSpecial(0)("PageSpecialID").ToString))
+            FetchFirst = Fetch(New Guid(DvwPageSpecial(0)("PageSpecialID").ToString))
         End If
     End Function
 

@@ -600,9 +600,9 @@ Public Class ClsPsWds
         ' values.
         If DvwPsWds.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New System.Guid(DvwPsWds(0).Item("PsWdID").ToString))
+            FetchFirst = Fetch(New System.Guid(DvwPsWds(0).Item("PsWdID").ToString))
         End If
     End Function
     Sub GetDefaulValues()

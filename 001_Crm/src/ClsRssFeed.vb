@@ -1190,10 +1190,10 @@ Public Class ClsRssFeed
 
         If DvwRssFeed.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
 
-            Fetch(New System.Guid(DvwRssFeed.Item(0).Item("RssFeedID").ToString))
+            FetchFirst = Fetch(New System.Guid(DvwRssFeed.Item(0).Item("RssFeedID").ToString))
 
         End If
 

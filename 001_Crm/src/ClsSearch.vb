@@ -813,10 +813,10 @@ Public Class ClsSearch
     Public Function FetchFirst() As Boolean
         If DvwSearch.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
             ' The key is read through ToString, so the column value must give a Guid string.
-            Fetch(New Guid(DvwSearch(0).Item("SearchID").ToString))
+            FetchFirst = Fetch(New Guid(DvwSearch(0).Item("SearchID").ToString))
         End If
     End Function
 

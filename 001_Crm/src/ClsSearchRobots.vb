@@ -939,9 +939,9 @@ Public Class ClsSearchRobots
     Public Function FetchFirst() As Boolean
         If DvwSearchRobots.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(DvwSearchRobots(0)("SearchRobotsID").ToString))
+            FetchFirst = Fetch(New Guid(DvwSearchRobots(0)("SearchRobotsID").ToString))
         End If
 
     End Function

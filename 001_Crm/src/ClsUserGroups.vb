@@ -643,11 +643,11 @@ Public Class ClsUserGroups
         ' set. Otherwise it loads the first row of the cached list.
         If DvwUserGroups.Count() = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
             ' The id column is converted through its text form because the Guid constructor takes
             ' a string.
-            Fetch(New Guid(DvwUserGroups.Item(0)("UserGroupID").ToString))
+            FetchFirst = Fetch(New Guid(DvwUserGroups.Item(0)("UserGroupID").ToString))
         End If
     End Function
 

@@ -1597,10 +1597,10 @@ Public Class ClsUsers
 
         If DvwUsers.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
             ' The UserID cell is converted to text and then parsed back into a Guid.
-            Me.Fetch(New Guid(DvwUsers(0)("UserID").ToString))
+            FetchFirst = Me.Fetch(New Guid(DvwUsers(0)("UserID").ToString))
         End If
 
     End Function

@@ -957,9 +957,9 @@ Public Class ClsWindowsProgram
     Public Function FetchFirst() As Boolean
         If DvwWindowsProgram.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(DvwWindowsProgram(0)("WindowProgramID").ToString))
+            FetchFirst = Fetch(New Guid(DvwWindowsProgram(0)("WindowProgramID").ToString))
         End If
     End Function
     Public Sub GetDefaulValues()

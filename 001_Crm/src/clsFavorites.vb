@@ -1402,9 +1402,9 @@ Public Class ClsFavorites
         ' currently has, is loaded.
         If DvwFavorites.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(DvwFavorites(0)("FavoriteID").ToString))
+            FetchFirst = Fetch(New Guid(DvwFavorites(0)("FavoriteID").ToString))
         End If
 
     End Function

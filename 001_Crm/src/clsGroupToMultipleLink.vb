@@ -496,9 +496,9 @@ Public Class ClsGroupToMultipleLink
         ' until ResetList. On an empty list a row is inserted from the current field values.
         If DvwGroupToMultipleLink.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(DvwGroupToMultipleLink(0)("MultipleLinkToGroupID").ToString))
+            FetchFirst = Fetch(New Guid(DvwGroupToMultipleLink(0)("MultipleLinkToGroupID").ToString))
         End If
 
     End Function

@@ -453,9 +453,9 @@ Public Class ClsGroupToSearchRobots
     Public Function FetchFirst() As Boolean
         If DvwGroupToSearchRobots.Count = 0 Then
             Call GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New System.Guid(DvwGroupToSearchRobots(0)("SearchRobotToGroupID").ToString))
+            FetchFirst = Fetch(New System.Guid(DvwGroupToSearchRobots(0)("SearchRobotToGroupID").ToString))
         End If
     End Function
     Public Sub GetDefaulValues()
