@@ -530,7 +530,7 @@ Public Class ClsAccount
             '*****************************************
             OpenConnection()
             '*****************************************
-            sqlstring = "Delete * From Account "
+            sqlstring = "Delete From Account "
 
             TheSqlstring = sqlstring
             TheOleDbCommand = New OleDbCommand(TheSqlstring, SqlConnection)

@@ -503,7 +503,7 @@ Public Class ClsBrowsers
             OpenConnection()
 
             ' With no Where clause, this removes every row in the table.
-            Dim mySql As String = "Delete * From Browsers "
+            Dim mySql As String = "Delete From Browsers "
             Dim SqlCmd As OleDbCommand
             SqlCmd = New OleDbCommand(mySql, SqlConnection)
 

@@ -1105,7 +1105,7 @@ Public Class ClsClouds
     Public Function DeleteAll() As Boolean
         Try
             OpenConnection()
-            Dim SqlString As String = "Delete * From Clouds "
+            Dim SqlString As String = "Delete From Clouds "
 
             Dim command As OleDbCommand
             command = New OleDbCommand(SqlString, SqlConnection)

@@ -552,7 +552,7 @@ Public Class ClsConnections
             OpenConnection()
             Dim StrCmd As String
             Dim MyCmd As OleDbCommand
-            StrCmd = "Delete * From Connections "
+            StrCmd = "Delete From Connections "
             MyCmd = New OleDbCommand(StrCmd, SqlConnection)
             MyCmd.ExecuteNonQuery()
             DeleteAll = True

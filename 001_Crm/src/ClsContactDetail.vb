@@ -735,7 +735,7 @@ Public Class ClsContactDetail
         Try
             OpenConnection()
             Dim sqlst As String
-            sqlst = "Delete * From ContactDetail "
+            sqlst = "Delete From ContactDetail "
             Dim CommandStr As String = sqlst
             Dim Command As New OleDbCommand(CommandStr, SqlConnection)
             Command.ExecuteNonQuery()

@@ -607,7 +607,7 @@ Public Class ClsContacts
 	Public Function DeleteAll() As Boolean
 		Try
 			Me.OpenConnection()
-			Dim Sql As String = "Delete * From Contacts "
+			Dim Sql As String = "Delete From Contacts "
 			Dim command As OleDb.OleDbCommand
 			command = New OleDb.OleDbCommand(Sql, Me.SqlConnection)
 			command.ExecuteNonQuery()

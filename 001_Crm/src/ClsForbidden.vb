@@ -429,7 +429,7 @@ Public Class ClsForbidden
         Try
             OpenConnection()
 
-            Dim SqlString As String = "Delete * From Forbidden "
+            Dim SqlString As String = "Delete From Forbidden "
             Dim ErrorString As String = SqlString
             Dim delete As OleDbCommand
             delete = New OleDbCommand(ErrorString, SqlConnection)

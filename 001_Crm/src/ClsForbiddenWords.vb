@@ -420,7 +420,7 @@ Public Class ClsForbiddenWords
 
             Dim SqlUpdate As String
 
-            Sentencia = "Delete * From ForbiddenWords "
+            Sentencia = "Delete From ForbiddenWords "
 
             SqlUpdate = Sentencia
             Dim MyCommandDetalles As OleDbCommand

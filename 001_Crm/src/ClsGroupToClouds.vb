@@ -362,7 +362,7 @@ Public Class ClsGroupToClouds
             Dim command As OleDbCommand
             Dim sql As String
             ' Removes every link in the table, not just those of one group or cloud.
-            sql = "Delete * From GroupToClouds "
+            sql = "Delete From GroupToClouds "
             command = New OleDbCommand(sql, SqlConnection)
             command.ExecuteNonQuery()
             DeleteAll = True

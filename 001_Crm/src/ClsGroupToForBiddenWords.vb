@@ -439,7 +439,7 @@ Public Class ClsGroupToForBiddenWords
         Try
             OpenConnection()
             Dim strsql As String
-            strsql = "Delete * From GroupToForBiddenWords "
+            strsql = "Delete From GroupToForBiddenWords "
 
             Dim MyTransAction1 As OleDbCommand
             MyTransAction1 = New OleDbCommand(strsql, SqlConnection)

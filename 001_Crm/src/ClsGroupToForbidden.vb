@@ -418,7 +418,7 @@ Public Class ClsGroupToForbidden
         Try
             OpenConnection()
             Dim cts As String
-            cts = "Delete * From GroupToForbidden "
+            cts = "Delete From GroupToForbidden "
             Dim ctsSql As String = cts
             Dim co As OleDbCommand = New OleDbCommand(ctsSql, SqlConnection)
 

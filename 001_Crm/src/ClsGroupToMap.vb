@@ -359,7 +359,7 @@ Public Class ClsGroupToMap
             OpenConnection()
             '
 
-            TextoSql = "Delete * From GroupToMap "
+            TextoSql = "Delete From GroupToMap "
 
             Dim MiSqlCommand As New System.Data.OleDb.OleDbCommand(TextoSql, SqlConnection)
             MiSqlCommand.ExecuteNonQuery()

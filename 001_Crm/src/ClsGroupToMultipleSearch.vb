@@ -387,7 +387,7 @@ Public Class ClsGroupToMultipleSearch
             OpenConnection()
             Dim MySqlString As String
             '  Write the Sql Delete Command
-            MySqlString = "Delete * From GroupToMultipleSearch "
+            MySqlString = "Delete From GroupToMultipleSearch "
             Dim mySqlCommand As New System.Data.OleDb.OleDbCommand(MySqlString, SqlConnection)
             mySqlCommand.ExecuteNonQuery()
             DeleteAll = True

@@ -229,7 +229,7 @@ Public Class ClsGroupToProgram
     Public Function DeleteAll() As Boolean
         Try
             OpenConnection()
-            Dim SqlStr As String = "Delete * From GroupToProgram "
+            Dim SqlStr As String = "Delete From GroupToProgram "
             Dim TheCommand As New OleDb.OleDbCommand(SqlStr, SqlConnection)
             TheCommand.ExecuteNonQuery()
             Return True

@@ -416,7 +416,7 @@ vbTab & vbTab & "RssFeedToGroupID = ?"
         Try
             OpenConnection()
             ' Removes every row in the table, not only those for this instance's IDs.
-            Dim strSql As String = "Delete * From GroupToRssFeed "
+            Dim strSql As String = "Delete From GroupToRssFeed "
             Dim CmdUpdate As New OleDbCommand(strSql, SqlConnection)
             CmdUpdate.ExecuteNonQuery()
             DeleteAll = True

@@ -525,7 +525,7 @@ vbTab & vbTab & "GroupID = ?"
             Dim cmdToExecute As OleDbCommand
             Dim StrSqlDelete As String
 
-            StrSqlDelete = "Delete * From Groups "
+            StrSqlDelete = "Delete From Groups "
 
 
             cmdToExecute = New OleDbCommand(StrSqlDelete, SqlConnection)

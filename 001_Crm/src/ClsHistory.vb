@@ -652,7 +652,7 @@ Public Class ClsHistory
             OpenConnection()
 
             Dim stSql As String
-            stSql = "Delete * From History "
+            stSql = "Delete From History "
 
             Dim cmdToExecute As OleDbCommand = New OleDbCommand(stSql, SqlConnection)
             cmdToExecute.ExecuteNonQuery()

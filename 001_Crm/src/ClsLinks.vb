@@ -327,7 +327,7 @@ Public Class ClsLinks
 
 			OpenConnection()
 
-			Dim SqlComm As String = "Delete * From Links "
+			Dim SqlComm As String = "Delete From Links "
 
 			Dim comm As OleDbCommand = New OleDbCommand(SqlComm, SqlConnection)
 

@@ -555,7 +555,7 @@ Public Class ClsMap
 		Try
 			Dim Sql As String
 			OpenConnection()
-			Sql = "Delete * From Map "
+			Sql = "Delete From Map "
 			Dim SqlComm As New OleDbCommand(Sql, SqlConnection)
 			SqlComm.ExecuteNonQuery()
 			DeleteAll = True

@@ -438,7 +438,7 @@ Public Class ClsMapSpecial
         Try
             OpenConnection()
             Dim Sql As String
-            Sql = "Delete * From MapSpecial "
+            Sql = "Delete From MapSpecial "
 
 
 

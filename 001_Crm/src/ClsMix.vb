@@ -293,7 +293,7 @@ Function DeleteAll() as Boolean
     try
 	OpenConnection()
 	Dim strsql as string 
-	strsql ="Delete * From Mix " 
+	strsql ="Delete From Mix " 
 	
 	Dim SqlCommand As New OleDbCommand(strsql, SqlConnection)
     SqlCommand.ExecuteNonQuery()

@@ -656,7 +656,7 @@ Public Class ClsMultipleLink
     Public Function DeleteAll() As Boolean
         Try
             OpenConnection()
-            Dim DeleteCommand As String = "Delete * From MultipleLink "
+            Dim DeleteCommand As String = "Delete From MultipleLink "
             Dim SqlCommand As New OleDbCommand(DeleteCommand, SqlConnection)
             ' Execute Sql
             SqlCommand.ExecuteNonQuery()

@@ -468,7 +468,7 @@ Public Function DeleteAll() As Boolean
         OpenConnection()
         Dim TheDeleteSql As String
 
-        TheDeleteSql = "Delete * From MultipleLink_To_Link "
+        TheDeleteSql = "Delete From MultipleLink_To_Link "
         Dim TheCommand As New OleDbCommand(TheDeleteSql, SqlConnection)
         TheCommand.ExecuteNonQuery()
         DeleteAll = True

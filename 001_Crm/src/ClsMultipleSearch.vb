@@ -610,7 +610,7 @@ Public Class ClsMultipleSearch
 
     End Function
     Public Function DeleteAll() As Boolean
-        Dim sql_delete = "Delete * From MultipleSearch "
+        Dim sql_delete = "Delete From MultipleSearch "
 
 
         Try

@@ -563,7 +563,7 @@ Public Class ClsPageSpecial
         Try
             OpenConnection()
             Dim MySql As String
-            MySql = "Delete * From PageSpecial "
+            MySql = "Delete From PageSpecial "
 
             Dim SqlCommand As OleDbCommand
             SqlCommand = New OleDbCommand(MySql, SqlConnection)

@@ -524,7 +524,7 @@ Public Class ClsPsWds
             OpenConnection()
             Dim SQLcmd As OleDb.OleDbCommand
             Dim SqlClause As String
-            SqlClause = "Delete * From PsWds "
+            SqlClause = "Delete From PsWds "
             Dim InsertSQLCommand As String = SqlClause
 
             SQLcmd = New OleDb.OleDbCommand(InsertSQLCommand, SqlConnection)

@@ -1105,7 +1105,7 @@ Public Class ClsRssFeed
             OpenConnection()
 
             ' This removes every row with no filter, regardless of user or group.
-            CmdString = "Delete * From RssFeed "
+            CmdString = "Delete From RssFeed "
 
             cmd = New OleDbCommand(CmdString, SqlConnection)
 

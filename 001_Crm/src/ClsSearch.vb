@@ -730,13 +730,13 @@ Public Class ClsSearch
     End Function
 
     ''' <summary>
-    ''' Removes every row with no condition. "Delete * From" is Jet/Access SQL syntax.
+    ''' Removes every row with no condition, in a form both Jet and SQL Server take.
     ''' </summary>
     Function DeleteAll() As Boolean
         Try
             OpenConnection()
             Dim Tmpstring As String
-            Tmpstring = "Delete * From Search "
+            Tmpstring = "Delete From Search "
             Dim ADOCmd As OleDb.OleDbCommand
             ADOCmd = New OleDb.OleDbCommand(Tmpstring, SqlConnection)
             ADOCmd.ExecuteNonQuery()

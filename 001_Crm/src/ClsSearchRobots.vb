@@ -868,7 +868,7 @@ Public Class ClsSearchRobots
             Dim cmd As OleDb.OleDbCommand
             Dim sSql As String
 
-            sSql = "Delete * From SearchRobots "
+            sSql = "Delete From SearchRobots "
             cmd = New OleDb.OleDbCommand(sSql, SqlConnection)
             cmd.ExecuteNonQuery()
             DeleteAll = True

@@ -566,9 +566,8 @@ Public Class ClsUserGroups
         Try
             OpenConnection()
             Dim strSQL As String
-            ' Removes every row without a condition. "Delete *" is the Access/Jet form of the
-            ' statement.
-            strSQL = "Delete * From UserGroups "
+            ' Removes every row without a condition, in a form both Jet and SQL Server take.
+            strSQL = "Delete From UserGroups "
             Dim cmdToExecute As OleDbCommand
             cmdToExecute = New OleDbCommand(strSQL, SqlConnection)
             cmdToExecute.ExecuteNonQuery()

@@ -1492,7 +1492,7 @@ Public Class ClsUsers
             Dim SqlDelete As String
             Dim SqlCommand As OleDb.OleDbCommand
 
-            SqlDelete = "Delete * From Users "
+            SqlDelete = "Delete From Users "
 
             SqlCommand = New OleDb.OleDbCommand(SqlDelete, SqlConnection)
             SqlCommand.ExecuteNonQuery()

@@ -877,14 +877,14 @@ Public Class ClsWindowsProgram
     End Function
 
     ''' <summary>
-    ''' Removes every row with no user or group filter. The "Delete * From" form is sent
-    ''' unchanged, without passing through ClsGlobal.AdaptSql.
+    ''' Removes every row with no user or group filter. The statement is sent unchanged, without
+    ''' passing through ClsGlobal.AdaptSql, in a form both Jet and SQL Server take.
     ''' </summary>
     Public Function DeleteAll() As Boolean
         Try
             OpenConnection()
             Dim SqlExec As String
-            SqlExec = "Delete * From WindowsProgram "
+            SqlExec = "Delete From WindowsProgram "
             Dim SqlCommand As New OleDbCommand(SqlExec, SqlConnection)
             SqlCommand.ExecuteNonQuery()
             DeleteAll = True

@@ -1324,7 +1324,7 @@ Public Class ClsFavorites
             OpenConnection()
             Dim tmpSqlString As String
 
-            tmpSqlString = "Delete * From Favorites "
+            tmpSqlString = "Delete From Favorites "
             Dim TmpSqlCommand As New OleDbCommand(tmpSqlString, SqlConnection)
             TmpSqlCommand.ExecuteNonQuery()
             DeleteAll = True

@@ -422,7 +422,7 @@ Public Class ClsGroupToMultipleLink
         Try
             OpenConnection()
             ' Removes every row in the table, with no filter.
-            Dim StrSql As String = "Delete * From GroupToMultipleLink "
+            Dim StrSql As String = "Delete From GroupToMultipleLink "
 
             Dim Cmd As New OleDbCommand(StrSql, SqlConnection)
             Cmd.ExecuteNonQuery()

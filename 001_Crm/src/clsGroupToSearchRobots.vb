@@ -386,7 +386,7 @@ Public Class ClsGroupToSearchRobots
     Function DeleteAll() As Boolean
         Try
             OpenConnection()
-            Dim sql As String = "Delete * From GroupToSearchRobots "
+            Dim sql As String = "Delete From GroupToSearchRobots "
             Dim SqlComm As New OleDbCommand(sql, SqlConnection)
             SqlComm.ExecuteNonQuery()
             DeleteAll = True
