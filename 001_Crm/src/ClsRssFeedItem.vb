@@ -719,10 +719,13 @@ Public Class ClsRssFeedItem
         Try
             sqlcmd.ExecuteNonQuery()
             AddNew = True
-            ' The new id is taken as the highest RssFeedItemID in the table after the insert, so
-            ' the new row must hold the largest id. AddNew is already True at this point, and if
-            ' the lookup fails RssFeedItemID becomes 0.
-            RssFeedItemID = GetNewId()
+            ' The new id is the last identity value created on this connection. AddNew is already
+            ' True at this point, and if the lookup fails RssFeedItemID becomes 0.
+            Try
+                RssFeedItemID = Convert.ToInt64(New OleDbCommand("Select @@IDENTITY", SqlConnection).ExecuteScalar())
+            Catch
+                RssFeedItemID = 0
+            End Try
         Catch err As System.Data.OleDb.OleDbException
             Dim msg As String
             msg = err.Message

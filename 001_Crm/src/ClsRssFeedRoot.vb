@@ -682,9 +682,13 @@ Public Class ClsRssFeedRoot
         Try
             SqlInsert.ExecuteNonQuery()
             AddNew = True
-            ' Reads MAX(RssFeedRootID) after the insert. This is the new row's ID only if no other
-            ' row with a higher ID was added in between.
-            Me.RssFeedRootID = GetNewId
+            ' Reads the last identity value created on this connection, the new row's ID; 0 if
+            ' that read fails.
+            Try
+                Me.RssFeedRootID = Convert.ToInt64(New OleDb.OleDbCommand("Select @@IDENTITY", SqlConnection).ExecuteScalar())
+            Catch
+                Me.RssFeedRootID = 0
+            End Try
         Catch SqlError As OleDb.OleDbException
             Dim Myerr As String
             Myerr = SqlError.Message()

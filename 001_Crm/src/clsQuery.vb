@@ -306,9 +306,13 @@ Public Class ClsQuery
         Try
             oleDbCommand.ExecuteNonQuery()
             AddNew = True
-            ' The new ID is taken as the largest QueryID in the table after the insert. If that
-            ' lookup fails, GetNewId yields 0.
-            QueryID = GetNewId()
+            ' The new ID is the last identity value created on this connection. If that lookup
+            ' fails, the ID is 0.
+            Try
+                QueryID = Convert.ToInt64(New OleDbCommand("Select @@IDENTITY", SqlConnection).ExecuteScalar())
+            Catch
+                QueryID = 0
+            End Try
         Catch ex As OleDbException
             Dim TheMessage As String
             TheMessage = ex.Message
