@@ -82,6 +82,7 @@ Public Class RssTests
         s.FileName = "RssTests.Setup.xml"
         s.Save()
         Dim back As New RssFeed.ClsSetup("RssTests.Setup.xml", RssFeed.SourceXML.localFile)
+        Assert.Equal({"800", "True", "50"}, {back.Width, back.FitToPage.ToString, back.MinimumHeightItem.ToString})
         Assert.Equal(2, back.ColSetup.Count)
         Assert.Equal({"A", "http://a/rss", "UTF8"}, {back.ColSetup(0).feedName, back.ColSetup(0).FeedUrl, back.ColSetup(0).Encoding})
         Assert.True(back.ColSetup(0).MinState)

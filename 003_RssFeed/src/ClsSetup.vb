@@ -33,9 +33,14 @@ Public Class ClsSetup
                     'Write the Root Element
 
                     xmlOut.WriteStartElement("RootSetup")
-                    ' Only the feed list is written here. Width, FitToPage, FrameLayout,
-                    ' TargetFrame, MinimumHeightItem, FrameBackground and StartPage are not part
-                    ' of the saved output.
+                    ' The page options come first, before the first item, where the loader reads them.
+                    xmlOut.WriteElementString("Width", Width)
+                    xmlOut.WriteElementString("FitToPage", FitToPage)
+                    xmlOut.WriteElementString("FrameLayout", FrameLayout)
+                    xmlOut.WriteElementString("TargetFrame", TargetFrame)
+                    xmlOut.WriteElementString("MinimumHeightItem", MinimumHeightItem)
+                    xmlOut.WriteElementString("FrameBackground", FrameBackground)
+                    xmlOut.WriteElementString("StartPage", StartPage)
                     xmlOut.WriteStartElement("items") 'Items Element
 
                     'Write the item element the loader reads, once for each item
