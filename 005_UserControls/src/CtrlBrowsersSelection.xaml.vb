@@ -230,9 +230,8 @@ Public Class CtrlBrowsersSelection
 
     Private Sub SearchAlfabet_AlfabeticClick() Handles SearchAlfabet.AlfabeticClick
         _IsLoading = True
-        ' An empty filter lists every row by name, with neither the search text nor ExtraFilter
-        ' applied.
-        dvw = browsers.GetListBrowsers("")
+        ' Lists the rows by name with ExtraFilter applied and without the search text.
+        dvw = browsers.GetListBrowsers(ExtraFilter)
         dvw.Sort = "BrowserName"
         LstBrowsers.DataContext = dvw
         _IsLoading = False
