@@ -250,7 +250,7 @@ Partial Public Class CtrlCloudsDetail
         If Not MultipeAdd Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(Clouds.CloudID)
+            RaiseEvent HideScreenOk(_LastSavedCloudID)
         End If
 
     End Sub
@@ -303,6 +303,7 @@ Partial Public Class CtrlCloudsDetail
     End Function
 
     Private _MultipeAdd As Boolean
+    Private _LastSavedCloudID As System.Guid
     Private Property MultipeAdd() As Boolean
         Get
             Return _MultipeAdd
@@ -317,6 +318,7 @@ Partial Public Class CtrlCloudsDetail
         ' save succeeded.
         If Not save() Then Exit Sub
         MultipeAdd = True
+        _LastSavedCloudID = Clouds.CloudID
         ShowForAddNew()
     End Sub
 
@@ -408,20 +410,20 @@ Partial Public Class CtrlCloudsDetail
 
     ''' <summary>
     ''' Only administrators may open the group editor. Afterwards the list is rebuilt so that added
-    ''' or renamed groups appear, and it reselects the record's stored GroupID rather than the
-    ''' current selection.
+    ''' or renamed groups appear, and it reselects the combo's value from before the dialog, or
+    ''' the record's stored GroupID if none.
     ''' </summary>
     Public Sub CmbGroupIDButtonClick() Handles CmbGroupID.ButtonClicked
         If user.Administrator Then
             Dim ShowObjectDialog As New ScrGroupsGrid2
-            Dim CloudID As Guid
+            Dim CloudID As Guid = Clouds.GroupID
             If CmbGroupID.SelectedValue <> "" Then
                 CloudID = New Guid(CmbGroupID.SelectedValue)
             End If
             ShowObjectDialog.Owner = Windows.Window.GetWindow(Me)
             ShowObjectDialog.ShowDialog()
             Dim GroupWork As New Crm.ClsGroups
-            CmbGroupID.Init(GroupWork.DvwGroups, "GroupName", "GroupID", Clouds.GroupID)
+            CmbGroupID.Init(GroupWork.DvwGroups, "GroupName", "GroupID", CloudID)
         Else
             APControls.clsMessageBox.MessageBoxOK("You don't have the user rights to add new categories", "No User Rights", Window.GetWindow(Me))
         End If
