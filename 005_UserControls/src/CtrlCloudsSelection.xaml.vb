@@ -35,9 +35,9 @@ Partial Public Class CtrlCloudsSelection
     Public clouds As New ClsClouds
 
     Public Sub Unload()
-        ' A new ClsClouds is created here without a connection string; it gets one only when
-        ' ConnectionString is set again.
+        ' A new ClsClouds is created here and keeps the connection string set earlier.
         clouds = New ClsClouds
+        clouds.ConnectionStringDatabase = _connectionstring
     End Sub
 
     Public Sub itemMouseOver(ByVal sender As Object, ByVal e As System.Windows.Input.MouseEventArgs)
