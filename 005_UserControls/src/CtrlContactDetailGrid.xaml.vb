@@ -195,6 +195,8 @@ Public Class GridContactDetail
         CurrentSortField = "Sequence"
         Me._ContactDetail.DvwContactDetail.Sort = "Sequence"
         Me.DvwContactDetail = Me._ContactDetail.DvwContactDetail
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
 
     End Function
     Dim _Filter As String
@@ -454,11 +456,11 @@ Public Class GridContactDetail
 
     Public Sub searchSQl()
         Try
-            ' The view is replaced by the query result. On an exception the previous view stays
-            ' bound.
+            ' The view is replaced by the query result. On an exception the error message is shown
+            ' and the previous view stays bound.
             Me.DvwContactDetail = Me.ContactDetail.GetListContactDetail(Me.ColActionFields.SQL)
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
     End Sub
 
