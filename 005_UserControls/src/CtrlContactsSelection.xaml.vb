@@ -21,6 +21,7 @@ Public Class CtrlContactsSelection
 
     Public Sub Unload()
         contacts = New Crm.ClsContacts
+        contacts.ConnectionStringDatabase = _connectionstring
     End Sub
 
     Public Sub itemMouseOver(ByVal sender As Object, ByVal e As System.Windows.Input.MouseEventArgs)
