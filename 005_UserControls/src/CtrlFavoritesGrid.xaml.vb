@@ -105,8 +105,7 @@ Partial Public Class GridFavorites
         Dim strFieldAndDirection As String = field & " " & Direction
         DvwFavorites.Sort = strFieldAndDirection
         ' Up/Down swap Sequence with neighbours in view order, so they are switched off under any
-        ' other sort. statusButton only changes Opacity, so they stay disabled after later
-        ' refreshes.
+        ' other sort. BindData switches them on again.
         BtnUp.IsEnabled = False
         BtnDown.IsEnabled = False
         BtnDown.Opacity = 0.5
@@ -220,6 +219,8 @@ Partial Public Class GridFavorites
         CurrentSortField = "Sequence"
         Favorites.DvwFavorites.Sort = "Sequence"
         DvwFavorites = Favorites.DvwFavorites
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
 
     End Function
     Public Function BindDataFilter(ByVal Filter As String) As Boolean
@@ -480,11 +481,11 @@ Partial Public Class GridFavorites
         Try
 
             ' Replaces the view with the query result, without the Sequence sort or Filter. Any
-            ' failure leaves the previous list shown.
+            ' failure shows its error message and leaves the previous list shown.
             DvwFavorites = Favorites.GetListFavorites(ColActionFields.SQL)
 
-        Catch
-
+        Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
     End Sub
 #End Region
