@@ -18,6 +18,7 @@ Partial Public Class CtrlFavoritesSelection
     Private dvw As DataView
     Public Sub Unload()
         favorites = New ClsFavorites
+        favorites.ConnectionStringDatabase = _connectionstring
     End Sub
 
     Public Sub itemMouseOver(ByVal sender As Object, ByVal e As System.Windows.Input.MouseEventArgs)
@@ -41,8 +42,8 @@ Partial Public Class CtrlFavoritesSelection
             Return _connectionstring
         End Get
         Set(ByVal value)
-            ' The value is also passed to the current favorites object. A later Unload creates a
-            ' new instance that does not get it here.
+            ' The value is also passed to the current favorites object. A later Unload passes it
+            ' to the new instance.
             _connectionstring = value
             favorites.ConnectionStringDatabase = value
         End Set
