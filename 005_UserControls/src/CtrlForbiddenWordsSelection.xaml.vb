@@ -244,8 +244,8 @@ Partial Public Class CtrlForbiddenWordsSelection
 
     Private Sub SearchAlfabet_AlfabeticClick() Handles SearchAlfabet.AlfabeticClick
         _IsLoading = True
-        ' Passes an empty filter, so ExtraFilter and the Hidden rule do not apply to this list.
-        dvw = forbiddenwords.GetListForbiddenWords("")
+        ' Passes ExtraFilter, so the caller filter and the Hidden rule apply to this list.
+        dvw = forbiddenwords.GetListForbiddenWords(ExtraFilter)
         dvw.Sort = "Word"
         LstForbiddenWords.DataContext = dvw
         _IsLoading = False
