@@ -166,7 +166,7 @@ Public Class CtrlHistoryDetail
         If MultipeAdd = False Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(History.HistoryID)
+            RaiseEvent HideScreenOk(_LastSavedHistoryID)
         End If
     End Sub
 
@@ -189,6 +189,7 @@ Public Class CtrlHistoryDetail
     End Function
 
     Private _MultipeAdd As Boolean
+    Private _LastSavedHistoryID As System.Guid
     Private Property MultipeAdd() As Boolean
         Get
             Return _MultipeAdd
@@ -207,6 +208,7 @@ Public Class CtrlHistoryDetail
             Exit Sub
         End If
         MultipeAdd = True
+        _LastSavedHistoryID = History.HistoryID
         ShowForAddNew()
     End Sub
     Private Sub TxtNavigateDate_GotFocus(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles TxtNavigateDate.GotFocus
