@@ -287,22 +287,22 @@ Partial Public Class CtrlMapDetail
     End Sub
 
     ''' <summary>
-    ''' Only administrators may open the groups screen. The reload reselects Map.GroupID, so an
-    ''' unsaved on-screen group choice is replaced.
+    ''' Only administrators may open the groups screen. The reload reselects the on-screen group
+    ''' choice, or Map.GroupID if none.
     ''' </summary>
     Public Sub CmbGroupIDButtonClick() Handles CmbGroupID.ButtonClicked
         If user.Administrator Then
 
 
             Dim frm = New ScrGroupsGrid2
-            Dim i As Guid
+            Dim i As Guid = Map.GroupID
             If CmbGroupID.SelectedValue <> "" Then
                 i = New Guid(CmbGroupID.SelectedValue)
             End If
             frm.Owner = Window.GetWindow(Me)
             frm.ShowDialog()
             Dim groups1 As New Crm.ClsGroups
-            Me.CmbGroupID.Init(groups1.DvwGroups, "GroupName", "GroupID", Map.GroupID)
+            Me.CmbGroupID.Init(groups1.DvwGroups, "GroupName", "GroupID", i)
         Else
             APControls.clsMessageBox.MessageBoxOK("You don't have the user rights to add new categories", "No User Rights", Window.GetWindow(Me))
 
