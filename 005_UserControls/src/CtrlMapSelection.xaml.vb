@@ -21,10 +21,11 @@ Partial Public Class CtrlMapSelection
     End Enum
     ''' <summary>
     ''' Replaces the map with a new instance, dropping any fetched record; the connection string is
-    ''' not passed to the new one here.
+    ''' passed to the new one.
     ''' </summary>
     Public Sub Unload()
         map = New Crm.ClsMap()
+        map.ConnectionStringDatabase = _connectionstring
     End Sub
 
     Public Sub itemMouseOver(ByVal sender As Object, ByVal e As System.Windows.Input.MouseEventArgs)
