@@ -265,8 +265,8 @@ Partial Public Class CtrlMixSelection : Inherits UserControl : Implements ISelec
         _IsLoading = True
         options.ViewMix = 0
         handlesHpGroup(hpGroupStyle, 0)
-        ' An empty filter lists every mix, without ExtraFilter.
-        dvw = mix.GetListMix("")
+        ' Lists every mix that ExtraFilter allows.
+        dvw = mix.GetListMix(ExtraFilter)
         dvw.Sort = "Name"
         LstMix.DataContext = dvw
         _IsLoading = False
