@@ -163,7 +163,7 @@ Partial Public Class CtrlMultipleLinkDetail
         If Not MultipeAdd Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(MultipleLink.MutipleLinkID)
+            RaiseEvent HideScreenOk(_LastSavedMutipleLinkID)
         End If
     End Sub
 
@@ -196,6 +196,7 @@ Partial Public Class CtrlMultipleLinkDetail
     End Function
 
     Private _MultipeAdd As Boolean
+    Private _LastSavedMutipleLinkID As System.Guid
     Private Property MultipeAdd() As Boolean
         Get
             Return _MultipeAdd
@@ -209,6 +210,7 @@ Partial Public Class CtrlMultipleLinkDetail
         ' Switches to add mode only if the current record saved successfully.
         If Not save() Then Exit Sub
         MultipeAdd = True
+        _LastSavedMutipleLinkID = MultipleLink.MutipleLinkID
         ShowForAddNew()
     End Sub
     Private Sub TxtName_GotFocus(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles TxtName.GotFocus
