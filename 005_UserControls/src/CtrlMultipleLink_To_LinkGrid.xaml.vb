@@ -227,6 +227,8 @@ Partial Public Class GridMultipleLink_To_Link
         CurrentSortField = "Sequence"
         Me.MultipleLink_To_Link.DvwMultipleLink_To_Link.Sort = "Sequence"
         Me.DvwMultipleLink_To_Link = MultipleLink_To_Link.DvwMultipleLink_To_Link
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
 
 
     End Function
@@ -532,10 +534,12 @@ Partial Public Class GridMultipleLink_To_Link
     Public Sub searchSQl()
         Try
             ' The query result replaces the bound view as it comes back, without the Sequence
-            ' sort or Filter applied. On an exception the previous view stays bound.
+            ' sort or Filter applied. On an exception the error message is shown and the previous
+            ' view stays bound.
             DvwMultipleLink_To_Link = MultipleLink_To_Link.GetListMultipleLink_To_Link(ColActionFields.SQL)
 
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
 
     End Sub
