@@ -120,11 +120,11 @@ Public Class CtrlMultipleSearch_To_SearchDetail
 
     Private Sub BtnCancel_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnCancel.Click
         ' MultipeAdd is only ever set to True, so once New has saved an entry, Cancel reports OK
-        ' with the current ID for as long as the control lives.
+        ' with the last saved ID for as long as the control lives.
         If Not MultipeAdd Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(MultipleSearch_To_Search.MultipleSearch_To_SearchID)
+            RaiseEvent HideScreenOk(_LastSavedMultipleSearch_To_SearchID)
         End If
     End Sub
 #End Region
@@ -157,12 +157,14 @@ Public Class CtrlMultipleSearch_To_SearchDetail
         End Set
     End Property
     Private _MultipeAdd As Boolean
+    Private _LastSavedMultipleSearch_To_SearchID As System.Guid
 
     Private Sub BtnNew_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If Not save() Then
             Exit Sub
         End If
         MultipeAdd = True
+        _LastSavedMultipleSearch_To_SearchID = MultipleSearch_To_Search.MultipleSearch_To_SearchID
         ShowForAddNew()
     End Sub
 
