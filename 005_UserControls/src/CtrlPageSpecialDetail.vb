@@ -125,12 +125,11 @@ Public Class CtrlPageSpecialDetail
     End Sub
     Private Sub BtnCancel_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnCancel.Click
         ' After at least one save-and-new, Cancel still reports OK so the caller knows records
-        ' were added. The ID passed is the one PageSpecial holds after the last ShowForAddNew, not
-        ' necessarily the last saved one.
+        ' were added. The ID passed is the one of the last saved record.
         If MultipeAdd = False Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(PageSpecial.PageSpecialID)
+            RaiseEvent HideScreenOk(_LastSavedPageSpecialID)
         End If
     End Sub
     Public Function CheckInput() As Boolean
@@ -152,10 +151,12 @@ Public Class CtrlPageSpecialDetail
 
         End If
     End Function
+    Private _LastSavedPageSpecialID As System.Guid
     Private Property MultipeAdd() As Boolean
 
     Private Sub BtnNew_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If Not save() Then Exit Sub
+        _LastSavedPageSpecialID = PageSpecial.PageSpecialID
         ' Set only after a successful save; ShowForAddNew and ShowForUpdate reset it, so it is set
         ' again after the screen is cleared.
         ShowForAddNew()
