@@ -207,9 +207,8 @@ Public Class CtrlPageSpecialSelection
     Private Sub SearchAlfabet_AlfabeticClick() Handles SearchAlfabet.AlfabeticClick
         _IsLoading = True
 
-        ' This passes an empty filter, so ExtraFilter and the Hidden clause are not applied to
-        ' this list.
-        dvw = pagespecial.GetListPageSpecial("")
+        ' This passes ExtraFilter, so the caller filter and the Hidden clause apply to this list.
+        dvw = pagespecial.GetListPageSpecial(ExtraFilter)
         dvw.Sort = "Name"
         lstPageSpecial.DataContext = dvw
         _IsLoading = False
