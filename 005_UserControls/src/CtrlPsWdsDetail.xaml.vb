@@ -149,7 +149,7 @@ Partial Public Class CtrlPsWdsDetail
             RaiseEvent HideScreenCancel()
 
         Else
-            RaiseEvent HideScreenOk(PsWds.PsWdID)
+            RaiseEvent HideScreenOk(_LastSavedPsWdID)
 
         End If
 
@@ -187,6 +187,7 @@ Partial Public Class CtrlPsWdsDetail
     End Function
 
     Private _MultipeAdd As Boolean
+    Private _LastSavedPsWdID As System.Guid
     Private Property MultipeAdd() As Boolean
         Get
             Return Me._MultipeAdd
@@ -202,6 +203,7 @@ Partial Public Class CtrlPsWdsDetail
             Exit Sub
         End If
 
+        _LastSavedPsWdID = PsWds.PsWdID
         ShowForAddNew()
         MultipeAdd = True
     End Sub
