@@ -402,7 +402,7 @@ Partial Public Class CtrlRssFeedSelection
         If e.KeyboardDevice.Modifiers = Windows.Input.ModifierKeys.Control And e.Key = Windows.Input.Key.U Then
             UptdateItem()
         End If
-        If e.KeyboardDevice.Modifiers = Windows.Input.ModifierKeys.Control And e.Key = Windows.Input.Key.A Then
+        If e.KeyboardDevice.Modifiers = Windows.Input.ModifierKeys.Control And e.Key = Windows.Input.Key.A And (user.Administrator Or user.CanAddFavorites) Then
             AddNewITem()
         End If
         If e.KeyboardDevice.Modifiers = Windows.Input.ModifierKeys.Control And e.Key = Windows.Input.Key.D Then
