@@ -133,7 +133,7 @@ Public Class CtrlSearchDetail
     If MultipeAdd = False Then
       RaiseEvent HideScreenCancel()
     Else
-      RaiseEvent HideScreenOk(Search.SearchID)
+      RaiseEvent HideScreenOk(_LastSavedSearchID)
     End If
   End Sub
 
@@ -164,6 +164,7 @@ Public Class CtrlSearchDetail
   End Function
 
   Private _MultipeAdd As Boolean
+  Private _LastSavedSearchID As System.Guid
   Private Property MultipeAdd() As Boolean
     Get
       Return _MultipeAdd
@@ -175,6 +176,7 @@ Public Class CtrlSearchDetail
   Private Sub BtnNew_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
     If save() = False Then Exit Sub
     MultipeAdd = True
+    _LastSavedSearchID = Search.SearchID
     ShowForAddNew()
   End Sub
   Private Sub TxtName_GotFocus(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles TxtName.GotFocus
