@@ -378,18 +378,20 @@ Partial Public Class CtrlSearchRobotsDetail
 
     ''' <summary>
     ''' Only administrators may open the group editor. Afterwards the list is reloaded so groups
-    ''' added there appear, and the selection again comes from the record's GroupID.
+    ''' added there appear, and the selection is the combo's value before the dialog opened, or
+    ''' the record's GroupID if none.
     ''' </summary>
     Public Sub CmbGroupIDButtonClick() Handles CmbGroupID.ButtonClicked
         If user.Administrator = True Then
             Dim CustomerDetail As New ScrGroupsGrid2
+            Dim SelectedGuid As Guid = SearchRobots.GroupID
             If CmbGroupID.SelectedValue <> "" Then
-                Dim SelectedGuid As New Guid(CmbGroupID.SelectedValue)
+                SelectedGuid = New Guid(CmbGroupID.SelectedValue)
             End If
             CustomerDetail.Owner = Window.GetWindow(Me)
             CustomerDetail.ShowDialog()
             Dim uc As New Crm.ClsGroups
-            CmbGroupID.Init(uc.DvwGroups, "GroupName", "GroupID", SearchRobots.GroupID)
+            CmbGroupID.Init(uc.DvwGroups, "GroupName", "GroupID", SelectedGuid)
         Else
             APControls.clsMessageBox.MessageBoxOK("You don't have the user rights to add new categories", "No User Rights", Window.GetWindow(Me))
         End If
