@@ -452,7 +452,7 @@ Partial Public Class CtrlSearchRobotsSelection
         If e.KeyboardDevice.Modifiers = ModifierKeys.Control And e.Key = Key.U Then
             UptdateItem()
         End If
-        If e.KeyboardDevice.Modifiers = ModifierKeys.Control And e.Key = Key.A Then
+        If e.KeyboardDevice.Modifiers = ModifierKeys.Control And e.Key = Key.A And (user.Administrator Or user.CanAddFavorites) Then
             AddNewITem()
         End If
         If e.KeyboardDevice.Modifiers = ModifierKeys.Control And e.Key = Key.D Then
