@@ -399,10 +399,10 @@ Public Class GridUserGroups
 
     Public Sub searchSQl()
         Try
-            ' On any error the previous view stays in place.
+            ' On any error the message is shown and the previous view stays in place.
             Me.DvwUserGroups = Me.UserGroups.GetListUserGroups(Me.ColActionFields.SQL)
-        Catch
-
+        Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
     End Sub
     Private Sub BtnSearch_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnSearch.Click
