@@ -147,7 +147,7 @@ Partial Public Class CtrlWindowsProgramDetail
         If Not MultipeAdd Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(WindowsProgram.WindowProgramID)
+            RaiseEvent HideScreenOk(_LastSavedWindowProgramID)
         End If
     End Sub
 
@@ -196,6 +196,7 @@ Partial Public Class CtrlWindowsProgramDetail
 
     End Function
 
+    Private _LastSavedWindowProgramID As System.Guid
     Private Property MultipeAdd() As Boolean
 
     ''' <summary>
@@ -204,6 +205,7 @@ Partial Public Class CtrlWindowsProgramDetail
     Private Sub BtnNew_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If Not save() Then Exit Sub
         MultipeAdd = True
+        _LastSavedWindowProgramID = WindowsProgram.WindowProgramID
         ShowForAddNew()
     End Sub
 
