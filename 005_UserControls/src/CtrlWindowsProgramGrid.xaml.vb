@@ -204,6 +204,8 @@ Public Class GridWindowsProgram
         ' assignment also sets the ListView DataContext.
         WindowsProgram.DvwWindowsProgram.Sort = "Sequence"
         DvwWindowsProgram = WindowsProgram.DvwWindowsProgram
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
     End Function
     Function BindDataFilter(ByVal Filter As String) As Boolean
         ' Fill the Grid with Data
@@ -457,11 +459,12 @@ Public Class GridWindowsProgram
     Sub searchSQl()
         ' Search Sql when button button search is clicked
         Try
-            ' Replaces the grid's view with the query result; if the query fails the previous view
-            ' stays.
+            ' Replaces the grid's view with the query result; if the query fails its error message
+            ' is shown and the previous view stays.
             DvwWindowsProgram = WindowsProgram.GetListWindowsProgram(ColActionFields.SQL)
 
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
 
     End Sub
