@@ -12,6 +12,9 @@ Partial Public Class ScrSearchGrid2
     Private Sub Window1_Loaded(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles Window1.Loaded
       
     End Sub
+    Private Sub Window1_Closed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Window1.Closed
+        foo.Dispose()
+    End Sub
 
     Sub New()
 
