@@ -15,6 +15,7 @@ Partial Public Class CtrlRssFeedDetail
     Private _RssFeedID As Guid
     Public DefaulValues As New Hashtable
     Private _MultipeAdd As Boolean
+    Private _LastSavedRssFeedID As System.Guid
     Private _connectionstring As String
 #End Region
 
@@ -182,7 +183,7 @@ Partial Public Class CtrlRssFeedDetail
         If Not MultipeAdd Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(RssFeed.RssFeedID)
+            RaiseEvent HideScreenOk(_LastSavedRssFeedID)
         End If
 
     End Sub
@@ -234,6 +235,7 @@ Partial Public Class CtrlRssFeedDetail
         ' for the next record.
         If Not save() Then Exit Sub
         MultipeAdd = True
+        _LastSavedRssFeedID = RssFeed.RssFeedID
         ShowForAddNew()
     End Sub
 
