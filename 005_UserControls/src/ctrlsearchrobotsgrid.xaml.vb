@@ -223,6 +223,8 @@ Partial Public Class GridSearchRobots
         CurrentSortField = "Sequence"
         SearchRobots.DvwSearchRobots.Sort = "Sequence"
         DvwSearchRobots = SearchRobots.DvwSearchRobots
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
 
     End Function
     Public Function BindDataFilter(ByVal Filter As String) As Boolean
@@ -472,6 +474,7 @@ Partial Public Class GridSearchRobots
             DvwSearchRobots = SearchRobots.GetListSearchRobots(ColActionFields.SQL)
 
         Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
     End Sub
 
