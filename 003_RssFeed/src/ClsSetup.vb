@@ -98,7 +98,9 @@ Public Class ClsSetup
         Select Case source
             Case RssFeed.SourceXML.EmbeddedFile
                 Dim s = A.GetResourceStream(XmlFileName)
-                rd = Xml.XmlReader.Create(s)
+                Dim xmlIn As New XmlReaderSettings()
+                xmlIn.CloseInput = True
+                rd = Xml.XmlReader.Create(s, xmlIn)
                 CurrentLocation = SourceXML.EmbeddedFile
             Case RssFeed.SourceXML.XMLString
                 Dim sw As New StringReader(XmlFileName)
@@ -116,6 +118,7 @@ Public Class ClsSetup
                 Dim file = New System.IO.StreamReader(st.OpenFile(XmlFileName, FileMode.Open, FileAccess.Read))
                 Dim data = file.ReadToEnd()
                 file.Close()
+                st.Dispose()
                 Dim sw As New StringReader(data)
 
                 rd = Xml.XmlReader.Create(sw)

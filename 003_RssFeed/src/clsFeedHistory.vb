@@ -48,7 +48,9 @@ Public Class ClsFeedHistory
         Select Case source
             Case SourceXML.EmbeddedFile
                 Dim stream As System.IO.Stream = A.GetResourceStream(XmlFileName)
-                r = XmlReader.Create(stream)
+                Dim xmlIn As New XmlReaderSettings()
+                xmlIn.CloseInput = True
+                r = XmlReader.Create(stream, xmlIn)
                 Me.CurrentLocation = SourceXML.EmbeddedFile
 
             Case SourceXML.XMLString
@@ -67,6 +69,7 @@ Public Class ClsFeedHistory
                 Dim reader As New StreamReader(storage.OpenFile(XmlFileName, FileMode.Open, FileAccess.Read))
                 Dim txt As String = reader.ReadToEnd
                 reader.Close()
+                storage.Dispose()
                 Dim sr As StringReader = New StringReader(txt)
                 r = XmlReader.Create(sr)
                 Me.CurrentLocation = SourceXML.localFile
