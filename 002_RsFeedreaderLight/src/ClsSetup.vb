@@ -511,10 +511,7 @@ Public Enum EmStatusEdit
     AddNew = 1
     Update = 2
     Delete = 3
-    ''' <summary>
-    ''' NoEdit and Delete both equal 3, so a comparison against one also matches the other.
-    ''' </summary>
-    NoEdit = 3
+    NoEdit = 4
 End Enum
 ''' <summary>
 ''' Members are numbered out of declaration order. Anything holding these as numbers depends on the
