@@ -128,6 +128,7 @@ Public Class ClsRssFeed
                 Dim sr As New StreamReader(IsoStore.OpenFile(XmlFileName, FileMode.Open, FileAccess.Read))
                 Dim strContent As String = sr.ReadToEnd
                 sr.Close()
+                IsoStore.Dispose()
                 reader = XmlReader.Create(New System.IO.StringReader(strContent))
                 Me.CurrentLocation = SourceXML.localFile
         End Select
