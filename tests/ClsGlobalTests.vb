@@ -7,6 +7,8 @@ Public Class ClsGlobalTests
         Assert.Equal("Provider=Microsoft.Jet.OLEDB.4.0;Data Source=/data/Clouds.Alb;Jet OLEDB:Database Password=YOUR_DATABASE_PASSWORD;", ClsGlobal.GetConnectionString())
         Assert.False(CBool(ClsGlobal.IsSqlServer()))
         Assert.Equal("Select * From Groups Where DefaultValue = True", ClsGlobal.AdaptSql("Select * From Groups Where DefaultValue = True"))
+        ' SQL sent to a SQL Server connection is written for it, whatever the main database is.
+        Assert.Equal("Select * From Groups Where DefaultValue = 1", ClsGlobal.AdaptSql("Select * From Groups Where DefaultValue = True", "Server=db;Database=crm"))
     End Sub
 
     <Fact>

@@ -112,6 +112,9 @@ Public Class DataJobsTests
         Assert.Equal("second", i.title)
         Assert.True(i.DeleteAll())
         Assert.False(i.HasItems())
+        ' On an empty table the first FetchFirst adds one row, and the second fetches it.
+        i.ResetList() : Assert.True(i.FetchFirst()) : Assert.True(i.FetchFirst())
+        Assert.Equal(1, i.GetListRssFeedItem().Count)
         Assert.True(r.Delete())
         r.ResetList() : r.FetchFirst()
         Assert.Equal("My feed", r.title)
@@ -185,11 +188,15 @@ Public Class DataJobsTests
         Dim k2 As New ClsLinks : k2.Name = "two" : k2.TypeLinkId = 4 : k2.ReferenceID = 20 : Assert.True(k2.AddNew())
         Dim k As New ClsLinks
         Assert.Equal("Map", k.GetListLinks("Links.Name = 'TWO'")(0)("TypeLinkTypeLinkName"))
+        ' A link with no name, fetched after a named one, shows no name.
+        Dim k3 As New ClsLinks : k3.TypeLinkId = 1 : Assert.True(k3.AddNew())
+        Assert.True(k.Fetch(k2.LinkID)) : Assert.True(k.Fetch(k3.LinkID))
+        Assert.Equal("", k.Name)
         Assert.True(k.Fetch(k2.LinkID))
         Assert.Equal(20, k.ReferenceID)
         k.Name = "three" : Assert.True(k.Update())
         Assert.True(k.Delete())
-        k.ResetList() : k.FetchFirst()
+        k.ResetList() : Assert.True(k.FetchFirst())
         Assert.Equal("one", k.Name)
         Assert.True(k.DeleteAll())
         Assert.Equal(0, k.GetListLinks().Count)

@@ -24,6 +24,9 @@ Public Class DataRulesTests
             Dim f As New ClsFavorites
             Dim names As DataView = f.GetListFavorites("Url Is Null Order By Name")
             Assert.Equal(New Object() {"Own", "Shared"}, New Object() {names(0)("Name"), names(1)("Name")})
+            ' A quoted word "order" before the real Order By is not taken for it.
+            names = f.GetListFavorites("Url Is Null And Name <> 'In order' Order By Name")
+            Assert.Equal(2, names.Count)
             Assert.Equal(2, New ClsMix().GetListMix().Count)
             ' Everything except what the group names, and except others' private items.
             user.EveryThingExceptThis = True

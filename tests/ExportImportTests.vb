@@ -134,7 +134,7 @@ Public Class ExportImportTests
             ids.Add(Make(kind, kind, g.GroupID))
         Next
         Dim kept As Guid = Make("Favorites", "Kept", other.GroupID)
-        Call New ExportBuisiness().DeleteFullGroup(g.GroupID)
+        Assert.True(New ExportBuisiness().DeleteFullGroup(g.GroupID))
         For i As Integer = 0 To kinds.Length - 1
             Assert.True(Fetched(kinds(i), ids(i)) Is Nothing, kinds(i))
         Next

@@ -1,7 +1,7 @@
 Public Class RssTests
     Private Const Feed As String = "<?xml version=""1.0""?><rss version=""2.0""><channel><title>News</title>" &
         "<link>http://example.org/</link><description>Daily" & vbLf & " news</description><language>en</language>" &
-        "<image><url>http://example.org/logo.png</url></image>" &
+        "<image><url>http://example.org/logo.png</url><title>Logo</title><link>http://example.org/home</link></image>" &
         "<item><title>First</title><link>http://example.org/1</link><category>c</category><guid>g1</guid>" &
         "<description><![CDATA[<p>Caf&eacute; &amp; <b>bar</b> &copy; 2024</p><img src=""http://example.org/a.png"" height=""40"" width=""60"">]]></description>" &
         "<comments>FontColor=Red</comments></item>" &
@@ -12,6 +12,7 @@ Public Class RssTests
         Dim f As New RssFeed.ClsRssFeed(Feed, RssFeed.SourceXML.XMLString)
         Assert.Equal({"News", "http://example.org/", "Daily news", "en", "http://example.org/logo.png"},
                      {f.title, f.link, f.description, f.language, f.image_url})
+        Assert.Equal({"Logo", "http://example.org/home"}, {f.image_title, f.image_link})
         Assert.Equal(2, f.ColRssFeed.Count)
         Assert.Equal({"First", "http://example.org/1", "c", "g1", "FontColor=Red"},
                      {f.ColRssFeed(0).i_title, f.ColRssFeed(0).i_link, f.ColRssFeed(0).i_category, f.ColRssFeed(0).guid, f.ColRssFeed(0).comments})
