@@ -123,8 +123,8 @@ Public Class ClsAccount
                 sqlstring = "Update Account Set"
 
                 ' Every empty string is written as DBNull, so on save an empty field and a
-                ' null field end up the same in the table. Fetch then skips null columns, so
-                ' such a field reads back as whatever the property already held.
+                ' null field end up the same in the table. Fetch clears the fields first, so
+                ' such a field reads back as "".
                 sqlstring += "[AccountName] = @AccountName,"
                 sqlstring += "[Description] = @Description,"
                 sqlstring += "[Logon] = @Logon,"
@@ -363,8 +363,9 @@ Public Class ClsAccount
             End If
             '**************************************************************
             If TheDataView.Count = 1 Then
-                ' A null column leaves the matching property unchanged, so a value from a
-                ' record read earlier stays in place unless Clear was called first.
+                Clear()
+                _AccountId = AccountId
+                ' A null column leaves the matching property at the value Clear gave it.
                 If IsDBNull(TheDataView(0).Item("AccountId")) = False Then
 
 
