@@ -75,6 +75,7 @@ Public Class ClsBrowsers
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
     End Function
 
@@ -124,7 +125,12 @@ Public Class ClsBrowsers
 
         Dim da As New OleDbDataAdapter(SqlCmd)
         Dim ds As New DataSet
-        da.Fill(ds)
+        Try
+            da.Fill(ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If ds.Tables.Count > 0 Then
             dv = ds.Tables(0).DefaultView
         End If

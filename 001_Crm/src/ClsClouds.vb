@@ -103,6 +103,7 @@ Public Class ClsClouds
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
     End Function
     Private _SqlSpecial As String = ""
@@ -165,7 +166,12 @@ Public Class ClsClouds
 
         adapter = New OleDbDataAdapter(command)
         dst = New DataSet
-        adapter.Fill(dst)
+        Try
+            adapter.Fill(dst)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If dst.Tables.Count > 0 Then
             dw = dst.Tables(0).DefaultView
         End If

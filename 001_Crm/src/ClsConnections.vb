@@ -73,13 +73,14 @@ Public Class ClsConnections
             If Ds.Tables.Count > 0 Then
                 dv = Ds.Tables(0).DefaultView
                 If dv.Count > 0 Then
-                    Return True
+                    HasItems = True
                 Else
-                    Return False
+                    HasItems = False
                 End If
             End If
             Closeconnection()
         Catch
+            Closeconnection()
             Return False
         End Try
 
@@ -126,7 +127,12 @@ Public Class ClsConnections
 
         Dim Adp As New OleDbDataAdapter(Cmd)
         Dim DS As New DataSet
-        Adp.Fill(DS)
+        Try
+            Adp.Fill(DS)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If DS.Tables.Count > 0 Then
             Dvw = DS.Tables(0).DefaultView
         End If

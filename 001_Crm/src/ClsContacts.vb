@@ -65,6 +65,7 @@ Public Class ClsContacts
 
 		Catch ex As Exception
 			HasItems = False
+			Me.Closeconnection()
 		End Try
 	End Function
 	Dim _forcenew As Boolean
@@ -117,7 +118,12 @@ Public Class ClsContacts
 		End If
 		Dim Adapter As New OleDb.OleDbDataAdapter(Command)
 		Dim MySet As New DataSet
-		Adapter.Fill(MySet)
+		Try
+			Adapter.Fill(MySet)
+		Catch
+			Me.Closeconnection()
+			Throw
+		End Try
 		If MySet.Tables.Count > 0 Then MyView = MySet.Tables(0).DefaultView
 		' The result also replaces the cached list behind DvwContacts. Nothing is returned and
 		' cached when the fill yields no table.

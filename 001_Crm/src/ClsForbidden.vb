@@ -67,6 +67,7 @@ Public Class ClsForbidden
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
     End Function
     Public Property SqlSpecial() As String
@@ -113,7 +114,12 @@ Public Class ClsForbidden
         ' Create the DataAdapter.
         Dim da As New OleDbDataAdapter(OleDbCommand)
         Dim ds As New DataSet
-        da.Fill(ds)
+        Try
+            da.Fill(ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If ds.Tables.Count > 0 Then
             GetListForbidden = ds.Tables(0).DefaultView
         End If

@@ -85,6 +85,7 @@ Public Class ClsForbiddenWords
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
     End Function
 
@@ -132,7 +133,12 @@ Public Class ClsForbiddenWords
         MyDataAdapter = New OleDbDataAdapter(MyCommand)
         MyDataSet = New DataSet()
 
-        MyDataAdapter.Fill(MyDataSet)
+        Try
+            MyDataAdapter.Fill(MyDataSet)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
 
         If MyDataSet.Tables.Count > 0 Then
             MyDataView = MyDataSet.Tables(0).DefaultView

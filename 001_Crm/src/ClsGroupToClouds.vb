@@ -74,6 +74,7 @@ Public Class ClsGroupToClouds
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
     End Function
     
@@ -117,7 +118,12 @@ Public Class ClsGroupToClouds
         End If
         adapter = New OleDbDataAdapter(command)
         Dim ds As DataSet = New DataSet
-        adapter.Fill(ds)
+        Try
+            adapter.Fill(ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If ds.Tables.Count > 0 Then
             dv = ds.Tables(0).DefaultView
         End If

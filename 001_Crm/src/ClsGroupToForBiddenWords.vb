@@ -82,6 +82,7 @@ Public Class ClsGroupToForBiddenWords
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
     End Function
 
@@ -133,7 +134,12 @@ Public Class ClsGroupToForBiddenWords
 
         Dim CustomerAdapter As New OleDbDataAdapter(MyCommand)
         Dim CustomerDataSet As New DataSet
-        CustomerAdapter.Fill(CustomerDataSet)
+        Try
+            CustomerAdapter.Fill(CustomerDataSet)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If CustomerDataSet.Tables.Count > 0 Then
             UserDataView = CustomerDataSet.Tables(0).DefaultView
 

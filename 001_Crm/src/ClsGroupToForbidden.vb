@@ -80,6 +80,7 @@ Public Class ClsGroupToForbidden
             ' Any failure, including a failed connection, is reported as "no items". An empty
             ' result set also returns False.
             HasItems = False
+            Closeconnection()
         End Try
     End Function
     Public Property SqlSpecial() As String
@@ -125,7 +126,12 @@ Public Class ClsGroupToForbidden
         Dim dsp As DataSet
         doc = New System.Data.OleDb.OleDbDataAdapter(co)
         dsp = New DataSet
-        doc.Fill(dsp)
+        Try
+            doc.Fill(dsp)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If (dsp.Tables.Count > 0) Then
             doGroupToForbidden = dsp.Tables(0).DefaultView
         End If
@@ -360,9 +366,9 @@ Public Class ClsGroupToForbidden
                     End If
                     Dim mySecurity = New CommonLib.CryptoCore
 
-                    Return True
+                    Fetch = True
                 Else
-                    Return False
+                    Fetch = False
 
 
                 End If
@@ -370,7 +376,7 @@ Public Class ClsGroupToForbidden
             End If
         Catch errorCode As System.Data.OleDb.OleDbException
             ErrorMessage = errorCode.Message
-            Return False
+            Fetch = False
         End Try
         Closeconnection()
 

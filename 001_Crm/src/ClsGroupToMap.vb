@@ -64,6 +64,7 @@ Public Class ClsGroupToMap
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
     End Function
     '
@@ -107,7 +108,12 @@ Public Class ClsGroupToMap
         Dim Ds As New DataSet
         '
 
-        oleDA.Fill(Ds)
+        Try
+            oleDA.Fill(Ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If Ds.Tables.Count > 0 Then
             GlDataView = Ds.Tables(0).DefaultView
             GetListGroupToMap = GlDataView

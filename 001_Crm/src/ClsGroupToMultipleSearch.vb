@@ -65,13 +65,14 @@ Public Class ClsGroupToMultipleSearch
             If MyDataSet.Tables.Count > 0 Then
                 MyDataView = MyDataSet.Tables(0).DefaultView
                 If MyDataView.Count > 0 Then
-                    Return True
+                    HasItems = True
                 Else
-                    Return False
+                    HasItems = False
                 End If
             End If
             Closeconnection()
         Catch
+            Closeconnection()
             Return False
         End Try
     End Function
@@ -120,7 +121,12 @@ Public Class ClsGroupToMultipleSearch
 
         MyDataAdapter = New System.Data.OleDb.OleDbDataAdapter(mycommand)
         MyDataSet = New DataSet
-        MyDataAdapter.Fill(MyDataSet)
+        Try
+            MyDataAdapter.Fill(MyDataSet)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         ' If the fill returns no table, Nothing is returned and also cached in GlDataView.
         If MyDataSet.Tables.Count > 0 Then MyDataView = MyDataSet.Tables(0).DefaultView
         GlDataView = MyDataView
@@ -318,15 +324,15 @@ Public Class ClsGroupToMultipleSearch
                         Dim myguidconverter As New System.ComponentModel.GuidConverter
                         MultipeSearchID = New System.Guid(myguidconverter.ConvertToString(MyDataView(0)("MultipeSearchID")))
                     End If
-                    Return True
+                    Fetch = True
                 Else
-                    Return False
+                    Fetch = False
                 End If
             End If
 
         Catch ex As OleDbException
             ErrorMessage = ex.Message
-            Return False
+            Fetch = False
         End Try
         Closeconnection()
     End Function

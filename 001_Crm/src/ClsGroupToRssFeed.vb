@@ -118,7 +118,12 @@ strSql &= "From GroupToRssFeed "
         End If
         Dim DataAdapter As New OleDbDataAdapter(Query)
         Dim DS As New DataSet
-        DataAdapter.Fill(DS)
+        Try
+            DataAdapter.Fill(DS)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If DS.Tables.Count > 0 Then
             Dvw = DS.Tables(0).DefaultView
         End If
@@ -558,6 +563,7 @@ vbTab & vbTab & "RssFeedToGroupID = ?"
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
     End Function
 

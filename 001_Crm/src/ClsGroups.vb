@@ -72,6 +72,7 @@ Public Class ClsGroups
         Catch
             ' Any failure, including a failed connection, is reported as "no items".
             ResultSql = False
+            Closeconnection()
         End Try
         Return ResultSql
     End Function
@@ -122,7 +123,12 @@ Public Class ClsGroups
 
             OleDbDataAdapter = New OleDbDataAdapter(DaCommand)
             DsResults = New DataSet
-            OleDbDataAdapter.Fill(DsResults)
+            Try
+                OleDbDataAdapter.Fill(DsResults)
+            Catch
+                Closeconnection()
+                Throw
+            End Try
             If DsResults.Tables.Count > 0 Then
                 DvResults = DsResults.Tables(0).DefaultView
             End If

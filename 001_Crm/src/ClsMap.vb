@@ -74,6 +74,7 @@ Public Class ClsMap
 			Closeconnection()
 		Catch
 			HasItems = False
+			Closeconnection()
 		End Try
 	End Function
 
@@ -126,7 +127,12 @@ Public Class ClsMap
 		If ConnectionStringDatabase = ClsGlobal.ConnectionDatabase Then SqlComm.CommandText = Sql Else SqlComm.CommandText = ClsGlobal.AdaptSql(Sql)
 		SqlDat = New OleDb.OleDbDataAdapter(SqlComm)
 		DstData = New DataSet
-		SqlDat.Fill(DstData)
+		Try
+			SqlDat.Fill(DstData)
+		Catch
+			Closeconnection()
+			Throw
+		End Try
 		If DstData.Tables.Count > 0 Then
 			DvwMap = DstData.Tables(0).DefaultView
 		End If

@@ -79,6 +79,7 @@ Public Class ClsMultipleLink
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
     End Function
 #End Region
@@ -128,7 +129,12 @@ Public Class ClsMultipleLink
         Oda = New OleDbDataAdapter(SqlCommand)
 
         Ds = New DataSet
-        Oda.Fill(Ds)
+        Try
+            Oda.Fill(Ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If Ds.Tables.Count > 0 Then
             Dvw = Ds.Tables(0).DefaultView
         End If

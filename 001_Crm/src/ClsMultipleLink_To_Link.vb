@@ -70,6 +70,7 @@ Public Function HasItems() As Boolean
     Closeconnection()
     Catch
         HasItems = False
+        Closeconnection()
     End Try
 End Function
 Public Property SqlSpecial() As String
@@ -109,7 +110,12 @@ Public Function GetListMultipleLink_To_Link(Optional ByVal Criteria As String = 
     End If
     Dim Da As OleDbDataAdapter = New OleDbDataAdapter(cmd)
     Dim Ds As New DataSet
-    Da.Fill(Ds)
+    Try
+        Da.Fill(Ds)
+    Catch
+        Closeconnection()
+        Throw
+    End Try
     If Not Ds.Tables.Count = 0 Then
         TheAns = Ds.Tables(0).DefaultView
     End If

@@ -29,6 +29,7 @@ Public Class ClsMultipleSearch
             End If
             Closeconnection()
         Catch
+            Closeconnection()
             Return False
         End Try
 
@@ -88,7 +89,12 @@ Public Class ClsMultipleSearch
         Dim Da As New OleDbDataAdapter(CmdSel)
         Dim Ds As New DataSet
 
-        Da.Fill(Ds)
+        Try
+            Da.Fill(Ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If Ds.Tables.Count > 0 Then
             Dvw = Ds.Tables(0).DefaultView
         End If

@@ -85,6 +85,7 @@ Public Class ClsPageSpecial
             Closeconnection()
         Catch ex As Exception
             HasItems = False
+            Closeconnection()
         End Try
     End Function
 
@@ -124,7 +125,12 @@ Public Class ClsPageSpecial
 
         Dim MyDatAdapter As New OleDbDataAdapter(MyCommand)
         Dim MyDataSet As DataSet = New System.Data.DataSet
-        MyDatAdapter.Fill(MyDataSet)
+        Try
+            MyDatAdapter.Fill(MyDataSet)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If MyDataSet.Tables.Count > 0 Then
             MyView = MyDataSet.Tables(0).DefaultView
         End If

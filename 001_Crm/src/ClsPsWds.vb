@@ -66,6 +66,7 @@ Public Class ClsPsWds
             End If
             Closeconnection()
         Catch
+            Closeconnection()
             Return False
         End Try
         Return HasItems
@@ -115,7 +116,12 @@ Public Class ClsPsWds
 
         SQLDataAdapter = New OleDb.OleDbDataAdapter(SQLCommand)
         SQLDataSet = New DataSet
-        SQLDataAdapter.Fill(SQLDataSet)
+        Try
+            SQLDataAdapter.Fill(SQLDataSet)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         ' Returns Nothing when the query yields no table. The result is also cached for DvwPsWds.
         If SQLDataSet.Tables.Count > 0 Then
             SQLDataView = SQLDataSet.Tables(0).DefaultView
@@ -388,15 +394,15 @@ Public Class ClsPsWds
                         Pswd = crypt.DecryptString(Pswd)
                     End If
 
-                    Return True
+                    Fetch = True
                 Else
-                    Return False
+                    Fetch = False
                 End If
 
             End If
         Catch OleEx As OleDb.OleDbException
             ErrorMessage = OleEx.Message
-            Return False
+            Fetch = False
         End Try
         Closeconnection()
     End Function

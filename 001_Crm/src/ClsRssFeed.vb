@@ -92,13 +92,14 @@ Public Class ClsRssFeed
                 Dim dvw As DataView
                 dvw = dst.Tables(0).DefaultView
                 If dvw.Count > 0 Then
-                    Return True
+                    HasItems = True
                 Else
-                    Return False
+                    HasItems = False
                 End If
             End If
             Closeconnection()
         Catch
+            Closeconnection()
             Return False
         End Try
     End Function
@@ -161,7 +162,12 @@ Public Class ClsRssFeed
         dad = New OleDbDataAdapter(cmd)
 
         dst = New DataSet
-        dad.Fill(dst)
+        Try
+            dad.Fill(dst)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If dst.Tables.Count > 0 Then
             dvw = dst.Tables(0).DefaultView
         End If

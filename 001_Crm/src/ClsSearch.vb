@@ -92,6 +92,7 @@ Public Class ClsSearch
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
             Return False
         End Try
     End Function
@@ -145,7 +146,12 @@ Public Class ClsSearch
         End If
         ADOAdapt = New OleDb.OleDbDataAdapter(ADOCmd)
         DS = New DataSet
-        ADOAdapt.Fill(DS)
+        Try
+            ADOAdapt.Fill(DS)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
 
         If DS.Tables.Count > 0 Then
             GetListSearch = DS.Tables.Item(0).DefaultView

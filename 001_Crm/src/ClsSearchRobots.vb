@@ -81,13 +81,14 @@ Public Class ClsSearchRobots
             If dts.Tables.Count > 0 Then
                 dtb = dts.Tables(0).DefaultView
                 If dtb.Count > 0 Then
-                    Return True
+                    HasItems = True
                 Else
-                    Return False
+                    HasItems = False
                 End If
             End If
             Closeconnection()
         Catch
+            Closeconnection()
             Return False
         End Try
     End Function
@@ -142,7 +143,12 @@ Public Class ClsSearchRobots
         End If
         adp = New OleDb.OleDbDataAdapter(cm)
         dts = New DataSet
-        adp.Fill(dts)
+        Try
+            adp.Fill(dts)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If dts.Tables.Count > 0 Then
             dtb = dts.Tables(0).DefaultView
         End If
@@ -627,14 +633,14 @@ Public Class ClsSearchRobots
 
                     Dim Cr As New CryptoCore
 
-                    Return True
+                    Fetch = True
                 Else
-                    Return False
+                    Fetch = False
                 End If
             End If
         Catch ex As OleDb.OleDbException
             ErrorMessage = ex.Message
-            Return False
+            Fetch = False
         End Try
         Closeconnection()
     End Function
@@ -1047,9 +1053,9 @@ Public Class ClsSearchRobots
             If dts.Tables.Count > 0 Then
                 dtb = dts.Tables(0).DefaultView
                 If dtb.Count > 0 Then
-                    Return CType(dtb.Item(0)("SearchRobotsID"), Guid)
+                    GetDefaultID = CType(dtb.Item(0)("SearchRobotsID"), Guid)
                 Else
-                    Return Nothing
+                    GetDefaultID = Nothing
                 End If
             End If
         Catch

@@ -85,6 +85,7 @@ Public Class ClsUserGroups
 
         Catch ex As Exception
             HasItems = False
+            Closeconnection()
         End Try
     End Function
 
@@ -128,8 +129,13 @@ Public Class ClsUserGroups
         Dim sda As OleDbDataAdapter = New OleDbDataAdapter(Sql)
         Dim ds As New DataSet
 
-        ' No Try here: a failing query throws to the caller instead of setting ErrorMessage.
-        sda.Fill(ds)
+        ' A failing query throws to the caller instead of setting ErrorMessage.
+        Try
+            sda.Fill(ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
 
         If ds.Tables.Count > 0 Then
 

@@ -139,6 +139,7 @@ Public Class ClsUsers
 
         Catch ex As Exception
             HasItems = False
+            Closeconnection()
         End Try
 
     End Function
@@ -199,7 +200,12 @@ Public Class ClsUsers
         Dim SqlAdapter As New OleDb.OleDbDataAdapter(SqlCommand)
         Dim SqlDataSet As New DataSet
 
-        SqlAdapter.Fill(SqlDataSet)
+        Try
+            SqlAdapter.Fill(SqlDataSet)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
 
         ' If the fill returns no table, Nothing is returned and cached, and the next DvwUsers read
         ' queries again.
@@ -1749,9 +1755,9 @@ Public Class ClsUsers
                 SqlDataView = SqlDataSet.Tables(0).DefaultView
 
                 If SqlDataView.Count > 0 Then
-                    Return SqlDataView(0).Item("UserID")
+                    GetDefaultID = SqlDataView(0).Item("UserID")
                 Else
-                    Return Guid.Empty
+                    GetDefaultID = Guid.Empty
                 End If
             End If
 

@@ -87,6 +87,7 @@ Public Class ClsWindowsProgram
             End If
             Closeconnection()
         Catch
+            Closeconnection()
             Return False
         End Try
     End Function
@@ -152,7 +153,12 @@ Public Class ClsWindowsProgram
         End If
         SqlDataAdapter = New OleDbDataAdapter(Sqlcommand)
         SqlDataSet = New DataSet
-        SqlDataAdapter.Fill(SqlDataSet)
+        Try
+            SqlDataAdapter.Fill(SqlDataSet)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If SqlDataSet.Tables.Count > 0 Then
             SqlDataView = SqlDataSet.Tables(0).DefaultView
         End If

@@ -107,6 +107,7 @@ Public Class ClsFavorites
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
 
     End Function
@@ -167,7 +168,12 @@ Public Class ClsFavorites
 
         Dim TmpSqlDataAdapter As New OleDbDataAdapter(TmpSqlCommand)
         Dim tmpDataSet As New DataSet
-        TmpSqlDataAdapter.Fill(tmpDataSet)
+        Try
+            TmpSqlDataAdapter.Fill(tmpDataSet)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         ' Returns Nothing if the fill produced no table.
         If tmpDataSet.Tables.Count > 0 Then
             tmpDataView = tmpDataSet.Tables(0).DefaultView

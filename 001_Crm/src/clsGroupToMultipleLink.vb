@@ -82,6 +82,7 @@ Public Class ClsGroupToMultipleLink
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
     End Function
 
@@ -123,7 +124,12 @@ Public Class ClsGroupToMultipleLink
         End If
         Dim SqlDa As New OleDbDataAdapter(SelectCommand)
         Dim Ds As New DataSet()
-        SqlDa.Fill(Ds)
+        Try
+            SqlDa.Fill(Ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If Ds.Tables.Count > 0 Then
             Dv = Ds.Tables(0).DefaultView
         End If

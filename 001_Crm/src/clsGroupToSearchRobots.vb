@@ -76,6 +76,7 @@ Public Class ClsGroupToSearchRobots
 
         Catch
             HasItems = False
+            Closeconnection()
         End Try
 
     End Function
@@ -121,7 +122,12 @@ Public Class ClsGroupToSearchRobots
         End If
         Dim GlDataAdapter As New OleDbDataAdapter(SqlCommand)
         Dim GlDataSet As New DataSet()
-        GlDataAdapter.Fill(GlDataSet)
+        Try
+            GlDataAdapter.Fill(GlDataSet)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If GlDataSet.Tables.Count > 0 Then
             dvw = GlDataSet.Tables(0).DefaultView
         End If
