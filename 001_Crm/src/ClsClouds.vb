@@ -103,6 +103,7 @@ Public Class ClsClouds
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
     End Function
     Private _SqlSpecial As String = ""
@@ -165,7 +166,12 @@ Public Class ClsClouds
 
         adapter = New OleDbDataAdapter(command)
         dst = New DataSet
-        adapter.Fill(dst)
+        Try
+            adapter.Fill(dst)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If dst.Tables.Count > 0 Then
             dw = dst.Tables(0).DefaultView
         End If
@@ -1105,7 +1111,7 @@ Public Class ClsClouds
     Public Function DeleteAll() As Boolean
         Try
             OpenConnection()
-            Dim SqlString As String = "Delete * From Clouds "
+            Dim SqlString As String = "Delete From Clouds "
 
             Dim command As OleDbCommand
             command = New OleDbCommand(SqlString, SqlConnection)
@@ -1193,9 +1199,9 @@ Public Class ClsClouds
     Public Function FetchFirst() As Boolean
         If DvwClouds.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(DvwClouds.Item(0)("CloudID").ToString))
+            FetchFirst = Fetch(New Guid(DvwClouds.Item(0)("CloudID").ToString))
         End If
 
     End Function

@@ -67,6 +67,7 @@ Public Class ClsForbidden
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
     End Function
     Public Property SqlSpecial() As String
@@ -113,7 +114,12 @@ Public Class ClsForbidden
         ' Create the DataAdapter.
         Dim da As New OleDbDataAdapter(OleDbCommand)
         Dim ds As New DataSet
-        da.Fill(ds)
+        Try
+            da.Fill(ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If ds.Tables.Count > 0 Then
             GetListForbidden = ds.Tables(0).DefaultView
         End If
@@ -429,7 +435,7 @@ Public Class ClsForbidden
         Try
             OpenConnection()
 
-            Dim SqlString As String = "Delete * From Forbidden "
+            Dim SqlString As String = "Delete From Forbidden "
             Dim ErrorString As String = SqlString
             Dim delete As OleDbCommand
             delete = New OleDbCommand(ErrorString, SqlConnection)
@@ -511,9 +517,9 @@ Public Class ClsForbidden
         ' reflected until ResetList runs.
         If Me.DvwForbidden.Count = 0 Then
             Me.GetDefaulValues()
-            Me.AddNew()
+            FetchFirst = Me.AddNew()
         Else
-            Me.Fetch(New Guid(Me.DvwForbidden.Item(0).Item("ForBiddenID").ToString))
+            FetchFirst = Me.Fetch(New Guid(Me.DvwForbidden.Item(0).Item("ForBiddenID").ToString))
         End If
     End Function
     Public Sub GetDefaulValues()

@@ -85,6 +85,7 @@ Public Class ClsForbiddenWords
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
     End Function
 
@@ -132,7 +133,12 @@ Public Class ClsForbiddenWords
         MyDataAdapter = New OleDbDataAdapter(MyCommand)
         MyDataSet = New DataSet()
 
-        MyDataAdapter.Fill(MyDataSet)
+        Try
+            MyDataAdapter.Fill(MyDataSet)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
 
         If MyDataSet.Tables.Count > 0 Then
             MyDataView = MyDataSet.Tables(0).DefaultView
@@ -420,7 +426,7 @@ Public Class ClsForbiddenWords
 
             Dim SqlUpdate As String
 
-            Sentencia = "Delete * From ForbiddenWords "
+            Sentencia = "Delete From ForbiddenWords "
 
             SqlUpdate = Sentencia
             Dim MyCommandDetalles As OleDbCommand
@@ -514,9 +520,9 @@ Public Class ClsForbiddenWords
 
         If DvwForbiddenWords.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(DvwForbiddenWords.Item(0)("ForbiddenWordID").ToString))
+            FetchFirst = Fetch(New Guid(DvwForbiddenWords.Item(0)("ForbiddenWordID").ToString))
         End If
 
     End Function

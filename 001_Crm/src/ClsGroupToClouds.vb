@@ -74,6 +74,7 @@ Public Class ClsGroupToClouds
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
     End Function
     
@@ -117,7 +118,12 @@ Public Class ClsGroupToClouds
         End If
         adapter = New OleDbDataAdapter(command)
         Dim ds As DataSet = New DataSet
-        adapter.Fill(ds)
+        Try
+            adapter.Fill(ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If ds.Tables.Count > 0 Then
             dv = ds.Tables(0).DefaultView
         End If
@@ -362,7 +368,7 @@ Public Class ClsGroupToClouds
             Dim command As OleDbCommand
             Dim sql As String
             ' Removes every link in the table, not just those of one group or cloud.
-            sql = "Delete * From GroupToClouds "
+            sql = "Delete From GroupToClouds "
             command = New OleDbCommand(sql, SqlConnection)
             command.ExecuteNonQuery()
             DeleteAll = True
@@ -428,10 +434,10 @@ Public Class ClsGroupToClouds
         ' id; otherwise the first cached row is loaded.
         If DvwGroupToClouds.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
             ' The column value goes through its string form to build the Guid passed to Fetch.
-            Fetch(New System.Guid(DvwGroupToClouds(0)("CloudToGroupID").ToString))
+            FetchFirst = Fetch(New System.Guid(DvwGroupToClouds(0)("CloudToGroupID").ToString))
         End If
     End Function
     

@@ -82,6 +82,7 @@ Public Class ClsGroupToForBiddenWords
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
     End Function
 
@@ -133,7 +134,12 @@ Public Class ClsGroupToForBiddenWords
 
         Dim CustomerAdapter As New OleDbDataAdapter(MyCommand)
         Dim CustomerDataSet As New DataSet
-        CustomerAdapter.Fill(CustomerDataSet)
+        Try
+            CustomerAdapter.Fill(CustomerDataSet)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If CustomerDataSet.Tables.Count > 0 Then
             UserDataView = CustomerDataSet.Tables(0).DefaultView
 
@@ -439,7 +445,7 @@ Public Class ClsGroupToForBiddenWords
         Try
             OpenConnection()
             Dim strsql As String
-            strsql = "Delete * From GroupToForBiddenWords "
+            strsql = "Delete From GroupToForBiddenWords "
 
             Dim MyTransAction1 As OleDbCommand
             MyTransAction1 = New OleDbCommand(strsql, SqlConnection)
@@ -526,10 +532,10 @@ Public Class ClsGroupToForBiddenWords
     Public Function FetchFirst() As Boolean
         If DvwGroupToForBiddenWords.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
             ' Row 0 follows the view's current order, not any key order.
-            Fetch(New Guid(DvwGroupToForBiddenWords(0)("GroupToForBiddenWordsID").ToString))
+            FetchFirst = Fetch(New Guid(DvwGroupToForBiddenWords(0)("GroupToForBiddenWordsID").ToString))
         End If
     End Function
 

@@ -64,6 +64,7 @@ Public Class ClsGroupToMap
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
     End Function
     '
@@ -107,7 +108,12 @@ Public Class ClsGroupToMap
         Dim Ds As New DataSet
         '
 
-        oleDA.Fill(Ds)
+        Try
+            oleDA.Fill(Ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If Ds.Tables.Count > 0 Then
             GlDataView = Ds.Tables(0).DefaultView
             GetListGroupToMap = GlDataView
@@ -359,7 +365,7 @@ Public Class ClsGroupToMap
             OpenConnection()
             '
 
-            TextoSql = "Delete * From GroupToMap "
+            TextoSql = "Delete From GroupToMap "
 
             Dim MiSqlCommand As New System.Data.OleDb.OleDbCommand(TextoSql, SqlConnection)
             MiSqlCommand.ExecuteNonQuery()
@@ -438,9 +444,9 @@ Public Class ClsGroupToMap
     Public Function FetchFirst() As Boolean
         If DvwGroupToMap.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(DvwGroupToMap(0).Item("MapToGroupID").ToString))
+            FetchFirst = Fetch(New Guid(DvwGroupToMap(0).Item("MapToGroupID").ToString))
         End If
     End Function
     '

@@ -118,7 +118,12 @@ strSql &= "From GroupToRssFeed "
         End If
         Dim DataAdapter As New OleDbDataAdapter(Query)
         Dim DS As New DataSet
-        DataAdapter.Fill(DS)
+        Try
+            DataAdapter.Fill(DS)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If DS.Tables.Count > 0 Then
             Dvw = DS.Tables(0).DefaultView
         End If
@@ -416,7 +421,7 @@ vbTab & vbTab & "RssFeedToGroupID = ?"
         Try
             OpenConnection()
             ' Removes every row in the table, not only those for this instance's IDs.
-            Dim strSql As String = "Delete * From GroupToRssFeed "
+            Dim strSql As String = "Delete From GroupToRssFeed "
             Dim CmdUpdate As New OleDbCommand(strSql, SqlConnection)
             CmdUpdate.ExecuteNonQuery()
             DeleteAll = True
@@ -487,10 +492,10 @@ vbTab & vbTab & "RssFeedToGroupID = ?"
         ' already set, under a new key unless NoNewGuid is True.
         If Me.DvwGroupToRssFeed.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
 
         Else
-            Fetch(New Guid(Me.DvwGroupToRssFeed(0)("RssFeedToGroupID").ToString))
+            FetchFirst = Fetch(New Guid(Me.DvwGroupToRssFeed(0)("RssFeedToGroupID").ToString))
 
         End If
     End Function
@@ -558,6 +563,7 @@ vbTab & vbTab & "RssFeedToGroupID = ?"
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
     End Function
 

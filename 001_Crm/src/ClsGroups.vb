@@ -72,6 +72,7 @@ Public Class ClsGroups
         Catch
             ' Any failure, including a failed connection, is reported as "no items".
             ResultSql = False
+            Closeconnection()
         End Try
         Return ResultSql
     End Function
@@ -122,7 +123,12 @@ Public Class ClsGroups
 
             OleDbDataAdapter = New OleDbDataAdapter(DaCommand)
             DsResults = New DataSet
-            OleDbDataAdapter.Fill(DsResults)
+            Try
+                OleDbDataAdapter.Fill(DsResults)
+            Catch
+                Closeconnection()
+                Throw
+            End Try
             If DsResults.Tables.Count > 0 Then
                 DvResults = DsResults.Tables(0).DefaultView
             End If
@@ -525,7 +531,7 @@ vbTab & vbTab & "GroupID = ?"
             Dim cmdToExecute As OleDbCommand
             Dim StrSqlDelete As String
 
-            StrSqlDelete = "Delete * From Groups "
+            StrSqlDelete = "Delete From Groups "
 
 
             cmdToExecute = New OleDbCommand(StrSqlDelete, SqlConnection)
@@ -605,9 +611,9 @@ vbTab & vbTab & "GroupID = ?"
         ' Otherwise the first row of the cached list is loaded.
         If DvwGroups.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(DvwGroups(0).Item("GroupID").ToString))
+            FetchFirst = Fetch(New Guid(DvwGroups(0).Item("GroupID").ToString))
         End If
     End Function
 

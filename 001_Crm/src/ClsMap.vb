@@ -74,6 +74,7 @@ Public Class ClsMap
 			Closeconnection()
 		Catch
 			HasItems = False
+			Closeconnection()
 		End Try
 	End Function
 
@@ -126,7 +127,12 @@ Public Class ClsMap
 		If ConnectionStringDatabase = ClsGlobal.ConnectionDatabase Then SqlComm.CommandText = Sql Else SqlComm.CommandText = ClsGlobal.AdaptSql(Sql)
 		SqlDat = New OleDb.OleDbDataAdapter(SqlComm)
 		DstData = New DataSet
-		SqlDat.Fill(DstData)
+		Try
+			SqlDat.Fill(DstData)
+		Catch
+			Closeconnection()
+			Throw
+		End Try
 		If DstData.Tables.Count > 0 Then
 			DvwMap = DstData.Tables(0).DefaultView
 		End If
@@ -555,7 +561,7 @@ Public Class ClsMap
 		Try
 			Dim Sql As String
 			OpenConnection()
-			Sql = "Delete * From Map "
+			Sql = "Delete From Map "
 			Dim SqlComm As New OleDbCommand(Sql, SqlConnection)
 			SqlComm.ExecuteNonQuery()
 			DeleteAll = True
@@ -615,9 +621,9 @@ Public Class ClsMap
 	Public Function FetchFirst() As Boolean
 		If DvwMap.Count = 0 Then
 			GetDefaulValues()
-			AddNew()
+			FetchFirst = AddNew()
 		Else
-			Fetch(New Guid(DvwMap(0)("MapID").ToString))
+			FetchFirst = Fetch(New Guid(DvwMap(0)("MapID").ToString))
 		End If
 	End Function
 	Public Sub GetDefaulValues()

@@ -293,7 +293,7 @@ Function DeleteAll() as Boolean
     try
 	OpenConnection()
 	Dim strsql as string 
-	strsql ="Delete * From Mix " 
+	strsql ="Delete From Mix " 
 	
 	Dim SqlCommand As New OleDbCommand(strsql, SqlConnection)
     SqlCommand.ExecuteNonQuery()
@@ -352,9 +352,9 @@ End function
 Function FetchFirst() As boolean
 If DvwMix.Count = 0 Then
 	GetDefaulValues()
-	AddNew()
+	FetchFirst = AddNew()
 Else
-	Fetch(New Guid(DvwMix.Item(0).Item("MixID").ToString))
+	FetchFirst = Fetch(New Guid(DvwMix.Item(0).Item("MixID").ToString))
 End If
 End Function
 Sub GetDefaulValues()

@@ -79,6 +79,7 @@ Public Class ClsMultipleLink
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
     End Function
 #End Region
@@ -128,7 +129,12 @@ Public Class ClsMultipleLink
         Oda = New OleDbDataAdapter(SqlCommand)
 
         Ds = New DataSet
-        Oda.Fill(Ds)
+        Try
+            Oda.Fill(Ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If Ds.Tables.Count > 0 Then
             Dvw = Ds.Tables(0).DefaultView
         End If
@@ -656,7 +662,7 @@ Public Class ClsMultipleLink
     Public Function DeleteAll() As Boolean
         Try
             OpenConnection()
-            Dim DeleteCommand As String = "Delete * From MultipleLink "
+            Dim DeleteCommand As String = "Delete From MultipleLink "
             Dim SqlCommand As New OleDbCommand(DeleteCommand, SqlConnection)
             ' Execute Sql
             SqlCommand.ExecuteNonQuery()
@@ -727,9 +733,9 @@ Public Class ClsMultipleLink
     Public Function FetchFirst() As Boolean
         If DvwMultipleLink.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(DvwMultipleLink(0)("MutipleLinkID").ToString))
+            FetchFirst = Fetch(New Guid(DvwMultipleLink(0)("MutipleLinkID").ToString))
         End If
     End Function
 #End Region

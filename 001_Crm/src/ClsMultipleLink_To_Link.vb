@@ -70,6 +70,7 @@ Public Function HasItems() As Boolean
     Closeconnection()
     Catch
         HasItems = False
+        Closeconnection()
     End Try
 End Function
 Public Property SqlSpecial() As String
@@ -109,7 +110,12 @@ Public Function GetListMultipleLink_To_Link(Optional ByVal Criteria As String = 
     End If
     Dim Da As OleDbDataAdapter = New OleDbDataAdapter(cmd)
     Dim Ds As New DataSet
-    Da.Fill(Ds)
+    Try
+        Da.Fill(Ds)
+    Catch
+        Closeconnection()
+        Throw
+    End Try
     If Not Ds.Tables.Count = 0 Then
         TheAns = Ds.Tables(0).DefaultView
     End If
@@ -468,7 +474,7 @@ Public Function DeleteAll() As Boolean
         OpenConnection()
         Dim TheDeleteSql As String
 
-        TheDeleteSql = "Delete * From MultipleLink_To_Link "
+        TheDeleteSql = "Delete From MultipleLink_To_Link "
         Dim TheCommand As New OleDbCommand(TheDeleteSql, SqlConnection)
         TheCommand.ExecuteNonQuery()
         DeleteAll = True
@@ -536,9 +542,9 @@ End Function
 Public Function FetchFirst() As Boolean
     If DvwMultipleLink_To_Link.Count = 0 Then
         GetDefaulValues()
-        AddNew()
+        FetchFirst = AddNew()
     Else
-        Fetch(New Guid(DvwMultipleLink_To_Link(0)("MultipleToLinkID").ToString))
+        FetchFirst = Fetch(New Guid(DvwMultipleLink_To_Link(0)("MultipleToLinkID").ToString))
     End If
 End Function
 Public Sub GetDefaulValues()

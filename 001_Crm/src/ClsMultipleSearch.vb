@@ -29,6 +29,7 @@ Public Class ClsMultipleSearch
             End If
             Closeconnection()
         Catch
+            Closeconnection()
             Return False
         End Try
 
@@ -88,7 +89,12 @@ Public Class ClsMultipleSearch
         Dim Da As New OleDbDataAdapter(CmdSel)
         Dim Ds As New DataSet
 
-        Da.Fill(Ds)
+        Try
+            Da.Fill(Ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If Ds.Tables.Count > 0 Then
             Dvw = Ds.Tables(0).DefaultView
         End If
@@ -610,7 +616,7 @@ Public Class ClsMultipleSearch
 
     End Function
     Public Function DeleteAll() As Boolean
-        Dim sql_delete = "Delete * From MultipleSearch "
+        Dim sql_delete = "Delete From MultipleSearch "
 
 
         Try
@@ -689,9 +695,9 @@ Public Class ClsMultipleSearch
         ' No exist item in the table, Create the default
         If DvwMultipleSearch.Count = 0 Then
             Call GetDefaulValues()
-            Call AddNew()
+            FetchFirst = AddNew()
         Else
-            Call Fetch(New Guid(DvwMultipleSearch(0).Item("MultipeSearchID").ToString))
+            FetchFirst = Fetch(New Guid(DvwMultipleSearch(0).Item("MultipeSearchID").ToString))
         End If
 
     End Function

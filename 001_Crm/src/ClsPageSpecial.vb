@@ -85,6 +85,7 @@ Public Class ClsPageSpecial
             Closeconnection()
         Catch ex As Exception
             HasItems = False
+            Closeconnection()
         End Try
     End Function
 
@@ -124,7 +125,12 @@ Public Class ClsPageSpecial
 
         Dim MyDatAdapter As New OleDbDataAdapter(MyCommand)
         Dim MyDataSet As DataSet = New System.Data.DataSet
-        MyDatAdapter.Fill(MyDataSet)
+        Try
+            MyDatAdapter.Fill(MyDataSet)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If MyDataSet.Tables.Count > 0 Then
             MyView = MyDataSet.Tables(0).DefaultView
         End If
@@ -563,7 +569,7 @@ Public Class ClsPageSpecial
         Try
             OpenConnection()
             Dim MySql As String
-            MySql = "Delete * From PageSpecial "
+            MySql = "Delete From PageSpecial "
 
             Dim SqlCommand As OleDbCommand
             SqlCommand = New OleDbCommand(MySql, SqlConnection)
@@ -640,9 +646,9 @@ Public Class ClsPageSpecial
     Function FetchFirst() As Boolean
         If DvwPageSpecial.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(DvwPageSpecial(0)("PageSpecialID").ToString))
+            FetchFirst = Fetch(New Guid(DvwPageSpecial(0)("PageSpecialID").ToString))
         End If
     End Function
 

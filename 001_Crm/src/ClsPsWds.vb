@@ -66,6 +66,7 @@ Public Class ClsPsWds
             End If
             Closeconnection()
         Catch
+            Closeconnection()
             Return False
         End Try
         Return HasItems
@@ -115,7 +116,12 @@ Public Class ClsPsWds
 
         SQLDataAdapter = New OleDb.OleDbDataAdapter(SQLCommand)
         SQLDataSet = New DataSet
-        SQLDataAdapter.Fill(SQLDataSet)
+        Try
+            SQLDataAdapter.Fill(SQLDataSet)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         ' Returns Nothing when the query yields no table. The result is also cached for DvwPsWds.
         If SQLDataSet.Tables.Count > 0 Then
             SQLDataView = SQLDataSet.Tables(0).DefaultView
@@ -388,15 +394,15 @@ Public Class ClsPsWds
                         Pswd = crypt.DecryptString(Pswd)
                     End If
 
-                    Return True
+                    Fetch = True
                 Else
-                    Return False
+                    Fetch = False
                 End If
 
             End If
         Catch OleEx As OleDb.OleDbException
             ErrorMessage = OleEx.Message
-            Return False
+            Fetch = False
         End Try
         Closeconnection()
     End Function
@@ -524,7 +530,7 @@ Public Class ClsPsWds
             OpenConnection()
             Dim SQLcmd As OleDb.OleDbCommand
             Dim SqlClause As String
-            SqlClause = "Delete * From PsWds "
+            SqlClause = "Delete From PsWds "
             Dim InsertSQLCommand As String = SqlClause
 
             SQLcmd = New OleDb.OleDbCommand(InsertSQLCommand, SqlConnection)
@@ -600,9 +606,9 @@ Public Class ClsPsWds
         ' values.
         If DvwPsWds.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New System.Guid(DvwPsWds(0).Item("PsWdID").ToString))
+            FetchFirst = Fetch(New System.Guid(DvwPsWds(0).Item("PsWdID").ToString))
         End If
     End Function
     Sub GetDefaulValues()

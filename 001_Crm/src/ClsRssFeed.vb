@@ -92,13 +92,14 @@ Public Class ClsRssFeed
                 Dim dvw As DataView
                 dvw = dst.Tables(0).DefaultView
                 If dvw.Count > 0 Then
-                    Return True
+                    HasItems = True
                 Else
-                    Return False
+                    HasItems = False
                 End If
             End If
             Closeconnection()
         Catch
+            Closeconnection()
             Return False
         End Try
     End Function
@@ -161,7 +162,12 @@ Public Class ClsRssFeed
         dad = New OleDbDataAdapter(cmd)
 
         dst = New DataSet
-        dad.Fill(dst)
+        Try
+            dad.Fill(dst)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If dst.Tables.Count > 0 Then
             dvw = dst.Tables(0).DefaultView
         End If
@@ -1105,7 +1111,7 @@ Public Class ClsRssFeed
             OpenConnection()
 
             ' This removes every row with no filter, regardless of user or group.
-            CmdString = "Delete * From RssFeed "
+            CmdString = "Delete From RssFeed "
 
             cmd = New OleDbCommand(CmdString, SqlConnection)
 
@@ -1190,10 +1196,10 @@ Public Class ClsRssFeed
 
         If DvwRssFeed.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
 
-            Fetch(New System.Guid(DvwRssFeed.Item(0).Item("RssFeedID").ToString))
+            FetchFirst = Fetch(New System.Guid(DvwRssFeed.Item(0).Item("RssFeedID").ToString))
 
         End If
 

@@ -719,10 +719,13 @@ Public Class ClsRssFeedItem
         Try
             sqlcmd.ExecuteNonQuery()
             AddNew = True
-            ' The new id is taken as the highest RssFeedItemID in the table after the insert, so
-            ' the new row must hold the largest id. AddNew is already True at this point, and if
-            ' the lookup fails RssFeedItemID becomes 0.
-            RssFeedItemID = GetNewId()
+            ' The new id is the last identity value created on this connection. AddNew is already
+            ' True at this point, and if the lookup fails RssFeedItemID becomes 0.
+            Try
+                RssFeedItemID = Convert.ToInt64(New OleDbCommand("Select @@IDENTITY", SqlConnection).ExecuteScalar())
+            Catch
+                RssFeedItemID = 0
+            End Try
         Catch err As System.Data.OleDb.OleDbException
             Dim msg As String
             msg = err.Message
@@ -1337,7 +1340,7 @@ Public Class ClsRssFeedItem
         Dim strsql As String
         Try
             OpenConnection()
-            strsql = "Delete * From RssFeedItem "
+            strsql = "Delete From RssFeedItem "
             Dim sqlcmd As New OleDbCommand(strsql, SqlConnection)
             sqlcmd.ExecuteNonQuery()
             DeleteAll = True
@@ -1415,9 +1418,10 @@ Public Class ClsRssFeedItem
     Public Function FetchFirst() As Boolean
         If DvwRssFeedItem.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
+            ResetList()
         Else
-            Fetch(CInt(DvwRssFeedItem(0)("RssFeedItemID")))
+            FetchFirst = Fetch(CInt(DvwRssFeedItem(0)("RssFeedItemID")))
         End If
     End Function
 

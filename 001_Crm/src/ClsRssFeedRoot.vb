@@ -102,6 +102,8 @@ Public Class ClsRssFeedRoot
             Closeconnection()
         Catch
             Return False
+        Finally
+            Closeconnection()
         End Try
     End Function
 
@@ -680,9 +682,13 @@ Public Class ClsRssFeedRoot
         Try
             SqlInsert.ExecuteNonQuery()
             AddNew = True
-            ' Reads MAX(RssFeedRootID) after the insert. This is the new row's ID only if no other
-            ' row with a higher ID was added in between.
-            Me.RssFeedRootID = GetNewId
+            ' Reads the last identity value created on this connection, the new row's ID; 0 if
+            ' that read fails.
+            Try
+                Me.RssFeedRootID = Convert.ToInt64(New OleDb.OleDbCommand("Select @@IDENTITY", SqlConnection).ExecuteScalar())
+            Catch
+                Me.RssFeedRootID = 0
+            End Try
         Catch SqlError As OleDb.OleDbException
             Dim Myerr As String
             Myerr = SqlError.Message()
@@ -783,6 +789,8 @@ Public Class ClsRssFeedRoot
             ErrorMessage = SqlError.Message
             Fetch = False
             Exit Function
+        Finally
+            Closeconnection()
         End Try
         Closeconnection()
     End Function
@@ -1198,7 +1206,7 @@ Public Class ClsRssFeedRoot
         Try
             OpenConnection()
             Dim Stmt As String
-            Stmt = "Delete * From RssFeedRoot "
+            Stmt = "Delete From RssFeedRoot "
             Dim SqlInsert As New OleDb.OleDbCommand(Stmt, SqlConnection)
             SqlInsert.ExecuteNonQuery()
             DeleteAll = True
@@ -1277,11 +1285,11 @@ Public Class ClsRssFeedRoot
     Public Function FetchFirst() As Boolean
         If DvwRssFeedRoot.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
             ' The ID is narrowed to Integer before being widened back to Long for Fetch. IDs
             ' beyond the Int32 range would fail here.
-            Fetch(CType(DvwRssFeedRoot.Item(0).Item("RssFeedRootID"), Integer))
+            FetchFirst = Fetch(CType(DvwRssFeedRoot.Item(0).Item("RssFeedRootID"), Integer))
         End If
     End Function
 

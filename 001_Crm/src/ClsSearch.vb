@@ -92,6 +92,7 @@ Public Class ClsSearch
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
             Return False
         End Try
     End Function
@@ -145,7 +146,12 @@ Public Class ClsSearch
         End If
         ADOAdapt = New OleDb.OleDbDataAdapter(ADOCmd)
         DS = New DataSet
-        ADOAdapt.Fill(DS)
+        Try
+            ADOAdapt.Fill(DS)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
 
         If DS.Tables.Count > 0 Then
             GetListSearch = DS.Tables.Item(0).DefaultView
@@ -730,13 +736,13 @@ Public Class ClsSearch
     End Function
 
     ''' <summary>
-    ''' Removes every row with no condition. "Delete * From" is Jet/Access SQL syntax.
+    ''' Removes every row with no condition, in a form both Jet and SQL Server take.
     ''' </summary>
     Function DeleteAll() As Boolean
         Try
             OpenConnection()
             Dim Tmpstring As String
-            Tmpstring = "Delete * From Search "
+            Tmpstring = "Delete From Search "
             Dim ADOCmd As OleDb.OleDbCommand
             ADOCmd = New OleDb.OleDbCommand(Tmpstring, SqlConnection)
             ADOCmd.ExecuteNonQuery()
@@ -813,10 +819,10 @@ Public Class ClsSearch
     Public Function FetchFirst() As Boolean
         If DvwSearch.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
             ' The key is read through ToString, so the column value must give a Guid string.
-            Fetch(New Guid(DvwSearch(0).Item("SearchID").ToString))
+            FetchFirst = Fetch(New Guid(DvwSearch(0).Item("SearchID").ToString))
         End If
     End Function
 

@@ -85,6 +85,7 @@ Public Class ClsUserGroups
 
         Catch ex As Exception
             HasItems = False
+            Closeconnection()
         End Try
     End Function
 
@@ -128,8 +129,13 @@ Public Class ClsUserGroups
         Dim sda As OleDbDataAdapter = New OleDbDataAdapter(Sql)
         Dim ds As New DataSet
 
-        ' No Try here: a failing query throws to the caller instead of setting ErrorMessage.
-        sda.Fill(ds)
+        ' A failing query throws to the caller instead of setting ErrorMessage.
+        Try
+            sda.Fill(ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
 
         If ds.Tables.Count > 0 Then
 
@@ -566,9 +572,8 @@ Public Class ClsUserGroups
         Try
             OpenConnection()
             Dim strSQL As String
-            ' Removes every row without a condition. "Delete *" is the Access/Jet form of the
-            ' statement.
-            strSQL = "Delete * From UserGroups "
+            ' Removes every row without a condition, in a form both Jet and SQL Server take.
+            strSQL = "Delete From UserGroups "
             Dim cmdToExecute As OleDbCommand
             cmdToExecute = New OleDbCommand(strSQL, SqlConnection)
             cmdToExecute.ExecuteNonQuery()
@@ -643,11 +648,11 @@ Public Class ClsUserGroups
         ' set. Otherwise it loads the first row of the cached list.
         If DvwUserGroups.Count() = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
             ' The id column is converted through its text form because the Guid constructor takes
             ' a string.
-            Fetch(New Guid(DvwUserGroups.Item(0)("UserGroupID").ToString))
+            FetchFirst = Fetch(New Guid(DvwUserGroups.Item(0)("UserGroupID").ToString))
         End If
     End Function
 

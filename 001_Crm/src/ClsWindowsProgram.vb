@@ -87,6 +87,7 @@ Public Class ClsWindowsProgram
             End If
             Closeconnection()
         Catch
+            Closeconnection()
             Return False
         End Try
     End Function
@@ -152,7 +153,12 @@ Public Class ClsWindowsProgram
         End If
         SqlDataAdapter = New OleDbDataAdapter(Sqlcommand)
         SqlDataSet = New DataSet
-        SqlDataAdapter.Fill(SqlDataSet)
+        Try
+            SqlDataAdapter.Fill(SqlDataSet)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If SqlDataSet.Tables.Count > 0 Then
             SqlDataView = SqlDataSet.Tables(0).DefaultView
         End If
@@ -877,14 +883,14 @@ Public Class ClsWindowsProgram
     End Function
 
     ''' <summary>
-    ''' Removes every row with no user or group filter. The "Delete * From" form is sent
-    ''' unchanged, without passing through ClsGlobal.AdaptSql.
+    ''' Removes every row with no user or group filter. The statement is sent unchanged, without
+    ''' passing through ClsGlobal.AdaptSql, in a form both Jet and SQL Server take.
     ''' </summary>
     Public Function DeleteAll() As Boolean
         Try
             OpenConnection()
             Dim SqlExec As String
-            SqlExec = "Delete * From WindowsProgram "
+            SqlExec = "Delete From WindowsProgram "
             Dim SqlCommand As New OleDbCommand(SqlExec, SqlConnection)
             SqlCommand.ExecuteNonQuery()
             DeleteAll = True
@@ -957,9 +963,9 @@ Public Class ClsWindowsProgram
     Public Function FetchFirst() As Boolean
         If DvwWindowsProgram.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(DvwWindowsProgram(0)("WindowProgramID").ToString))
+            FetchFirst = Fetch(New Guid(DvwWindowsProgram(0)("WindowProgramID").ToString))
         End If
     End Function
     Public Sub GetDefaulValues()

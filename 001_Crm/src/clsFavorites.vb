@@ -107,6 +107,7 @@ Public Class ClsFavorites
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
 
     End Function
@@ -167,7 +168,12 @@ Public Class ClsFavorites
 
         Dim TmpSqlDataAdapter As New OleDbDataAdapter(TmpSqlCommand)
         Dim tmpDataSet As New DataSet
-        TmpSqlDataAdapter.Fill(tmpDataSet)
+        Try
+            TmpSqlDataAdapter.Fill(tmpDataSet)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         ' Returns Nothing if the fill produced no table.
         If tmpDataSet.Tables.Count > 0 Then
             tmpDataView = tmpDataSet.Tables(0).DefaultView
@@ -1324,7 +1330,7 @@ Public Class ClsFavorites
             OpenConnection()
             Dim tmpSqlString As String
 
-            tmpSqlString = "Delete * From Favorites "
+            tmpSqlString = "Delete From Favorites "
             Dim TmpSqlCommand As New OleDbCommand(tmpSqlString, SqlConnection)
             TmpSqlCommand.ExecuteNonQuery()
             DeleteAll = True
@@ -1402,9 +1408,9 @@ Public Class ClsFavorites
         ' currently has, is loaded.
         If DvwFavorites.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(DvwFavorites(0)("FavoriteID").ToString))
+            FetchFirst = Fetch(New Guid(DvwFavorites(0)("FavoriteID").ToString))
         End If
 
     End Function

@@ -82,6 +82,7 @@ Public Class ClsGroupToMultipleLink
             Closeconnection()
         Catch
             HasItems = False
+            Closeconnection()
         End Try
     End Function
 
@@ -123,7 +124,12 @@ Public Class ClsGroupToMultipleLink
         End If
         Dim SqlDa As New OleDbDataAdapter(SelectCommand)
         Dim Ds As New DataSet()
-        SqlDa.Fill(Ds)
+        Try
+            SqlDa.Fill(Ds)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If Ds.Tables.Count > 0 Then
             Dv = Ds.Tables(0).DefaultView
         End If
@@ -422,7 +428,7 @@ Public Class ClsGroupToMultipleLink
         Try
             OpenConnection()
             ' Removes every row in the table, with no filter.
-            Dim StrSql As String = "Delete * From GroupToMultipleLink "
+            Dim StrSql As String = "Delete From GroupToMultipleLink "
 
             Dim Cmd As New OleDbCommand(StrSql, SqlConnection)
             Cmd.ExecuteNonQuery()
@@ -496,9 +502,9 @@ Public Class ClsGroupToMultipleLink
         ' until ResetList. On an empty list a row is inserted from the current field values.
         If DvwGroupToMultipleLink.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New Guid(DvwGroupToMultipleLink(0)("MultipleLinkToGroupID").ToString))
+            FetchFirst = Fetch(New Guid(DvwGroupToMultipleLink(0)("MultipleLinkToGroupID").ToString))
         End If
 
     End Function

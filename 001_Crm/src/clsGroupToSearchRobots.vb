@@ -76,6 +76,7 @@ Public Class ClsGroupToSearchRobots
 
         Catch
             HasItems = False
+            Closeconnection()
         End Try
 
     End Function
@@ -121,7 +122,12 @@ Public Class ClsGroupToSearchRobots
         End If
         Dim GlDataAdapter As New OleDbDataAdapter(SqlCommand)
         Dim GlDataSet As New DataSet()
-        GlDataAdapter.Fill(GlDataSet)
+        Try
+            GlDataAdapter.Fill(GlDataSet)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If GlDataSet.Tables.Count > 0 Then
             dvw = GlDataSet.Tables(0).DefaultView
         End If
@@ -386,7 +392,7 @@ Public Class ClsGroupToSearchRobots
     Function DeleteAll() As Boolean
         Try
             OpenConnection()
-            Dim sql As String = "Delete * From GroupToSearchRobots "
+            Dim sql As String = "Delete From GroupToSearchRobots "
             Dim SqlComm As New OleDbCommand(sql, SqlConnection)
             SqlComm.ExecuteNonQuery()
             DeleteAll = True
@@ -453,9 +459,9 @@ Public Class ClsGroupToSearchRobots
     Public Function FetchFirst() As Boolean
         If DvwGroupToSearchRobots.Count = 0 Then
             Call GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(New System.Guid(DvwGroupToSearchRobots(0)("SearchRobotToGroupID").ToString))
+            FetchFirst = Fetch(New System.Guid(DvwGroupToSearchRobots(0)("SearchRobotToGroupID").ToString))
         End If
     End Function
     Public Sub GetDefaulValues()

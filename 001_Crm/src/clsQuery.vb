@@ -78,6 +78,7 @@ Public Class ClsQuery
             Closeconnection()
         Catch ex As Exception
             HasItems = False
+            Closeconnection()
         End Try
     End Function
 
@@ -129,7 +130,12 @@ Public Class ClsQuery
 
         dapDataAdapter = New OleDbDataAdapter(sqlTempCommand)
         dstDataSet = New DataSet()
-        dapDataAdapter.Fill(dstDataSet)
+        Try
+            dapDataAdapter.Fill(dstDataSet)
+        Catch
+            Closeconnection()
+            Throw
+        End Try
         If dstDataSet.Tables.Count > 0 Then
             objDw = dstDataSet.Tables(0).DefaultView
         End If
@@ -300,9 +306,13 @@ Public Class ClsQuery
         Try
             oleDbCommand.ExecuteNonQuery()
             AddNew = True
-            ' The new ID is taken as the largest QueryID in the table after the insert. If that
-            ' lookup fails, GetNewId yields 0.
-            QueryID = GetNewId()
+            ' The new ID is the last identity value created on this connection. If that lookup
+            ' fails, the ID is 0.
+            Try
+                QueryID = Convert.ToInt64(New OleDbCommand("Select @@IDENTITY", SqlConnection).ExecuteScalar())
+            Catch
+                QueryID = 0
+            End Try
         Catch ex As OleDbException
             Dim TheMessage As String
             TheMessage = ex.Message
@@ -439,7 +449,7 @@ Public Class ClsQuery
             OpenConnection()
             Dim sSql As String
             ' This has no Where clause and removes every row in the table.
-            sSql = "Delete * From Query "
+            sSql = "Delete From Query "
 
             Dim oleDbCommand As OleDbCommand
             oleDbCommand = New OleDbCommand(sSql, SqlConnection)
@@ -526,9 +536,9 @@ Public Class ClsQuery
         ' hold a list filtered by earlier criteria.
         If DvwQuery.Count = 0 Then
             GetDefaulValues()
-            AddNew()
+            FetchFirst = AddNew()
         Else
-            Fetch(CInt(DvwQuery(0)("QueryID")))
+            FetchFirst = Fetch(CInt(DvwQuery(0)("QueryID")))
         End If
 
     End Function

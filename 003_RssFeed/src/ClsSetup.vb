@@ -33,9 +33,14 @@ Public Class ClsSetup
                     'Write the Root Element
 
                     xmlOut.WriteStartElement("RootSetup")
-                    ' Only the feed list is written here. Width, FitToPage, FrameLayout,
-                    ' TargetFrame, MinimumHeightItem, FrameBackground and StartPage are not part
-                    ' of the saved output.
+                    ' The page options come first, before the first item, where the loader reads them.
+                    xmlOut.WriteElementString("Width", Width)
+                    xmlOut.WriteElementString("FitToPage", FitToPage)
+                    xmlOut.WriteElementString("FrameLayout", FrameLayout)
+                    xmlOut.WriteElementString("TargetFrame", TargetFrame)
+                    xmlOut.WriteElementString("MinimumHeightItem", MinimumHeightItem)
+                    xmlOut.WriteElementString("FrameBackground", FrameBackground)
+                    xmlOut.WriteElementString("StartPage", StartPage)
                     xmlOut.WriteStartElement("items") 'Items Element
 
                     'Write the item element the loader reads, once for each item
@@ -93,7 +98,9 @@ Public Class ClsSetup
         Select Case source
             Case RssFeed.SourceXML.EmbeddedFile
                 Dim s = A.GetResourceStream(XmlFileName)
-                rd = Xml.XmlReader.Create(s)
+                Dim xmlIn As New XmlReaderSettings()
+                xmlIn.CloseInput = True
+                rd = Xml.XmlReader.Create(s, xmlIn)
                 CurrentLocation = SourceXML.EmbeddedFile
             Case RssFeed.SourceXML.XMLString
                 Dim sw As New StringReader(XmlFileName)
@@ -111,6 +118,7 @@ Public Class ClsSetup
                 Dim file = New System.IO.StreamReader(st.OpenFile(XmlFileName, FileMode.Open, FileAccess.Read))
                 Dim data = file.ReadToEnd()
                 file.Close()
+                st.Dispose()
                 Dim sw As New StringReader(data)
 
                 rd = Xml.XmlReader.Create(sw)

@@ -178,17 +178,19 @@ Partial Public Class GridContacts
     Public Sub New()
 
         InitializeComponent()
-        ' OpenQueries must run first, because statusSearchButton reads CmbQueries.SelectedItem. If
-        ' the combo has no selected item, ar.Editable throws.
+        ' OpenQueries runs first because statusSearchButton reads CmbQueries.SelectedItem; with no
+        ' item selected the search buttons are left as they are.
         OpenQueries()
         statusSearchButton()
         statusButton()
     End Sub
 
     Public Sub statusSearchButton()
-        ' This requires a selected query item, because a Nothing item throws on Editable.
+        ' The search buttons are only updated when a query item is selected.
         Dim ar As QueryItem = CmbQueries.SelectedItem
-        ColActionFields.statusSearchButton(ar.Editable)
+        If ar IsNot Nothing Then
+            ColActionFields.statusSearchButton(ar.Editable)
+        End If
     End Sub
 
     Private _DvwContacts As DataView
@@ -220,17 +222,24 @@ Partial Public Class GridContacts
     ''' </summary>
     Public Function BindData() As Boolean
         CurrentSortField = "Sequence"
+        CurrentSortDirection = "ASC"
         Contacts.DvwContacts.Sort = "Sequence"
         DvwContacts = Contacts.DvwContacts
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
 
     End Function
 
     Public Function BindDataFilter(ByVal Filter As String) As Boolean
         ' The filter is stored so that later rebuilds after add, edit, delete or move reapply it.
         _Filter = Filter
+        CurrentSortField = "Sequence"
+        CurrentSortDirection = "ASC"
         Contacts.DvwContacts.RowFilter = Filter
         Contacts.DvwContacts.Sort = "Sequence"
         DvwContacts = Contacts.DvwContacts
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
 
     End Function
 
@@ -508,11 +517,11 @@ Partial Public Class GridContacts
 
         Try
 
-            ' The search result replaces the bound view. If it fails, the exception is swallowed
+            ' The search result replaces the bound view. If it fails, the error message is shown
             ' and the previous view stays shown.
             DvwContacts = Contacts.GetListContacts(ColActionFields.SQL)
-        Catch
-
+        Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
 
 
@@ -722,6 +731,7 @@ Partial Public Class GridContacts
                         t2 = DvwContacts.Item(i - 1)("ContactID")
 
                         Dim ClsTmpContacts As New ClsContacts
+                        ClsTmpContacts.ConnectionStringDatabase = Contacts.ConnectionStringDatabase
 
                         ClsTmpContacts.Fetch(t1)
                         ClsTmpContacts.Sequence = b
@@ -774,6 +784,7 @@ Partial Public Class GridContacts
                         t2 = DvwContacts.Item(i + 1)("ContactID")
 
                         Dim ClsTmpContacts As New ClsContacts
+                        ClsTmpContacts.ConnectionStringDatabase = Contacts.ConnectionStringDatabase
 
                         ClsTmpContacts.Fetch(t1)
                         ClsTmpContacts.Sequence = b

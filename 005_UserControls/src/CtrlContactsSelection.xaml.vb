@@ -21,6 +21,7 @@ Public Class CtrlContactsSelection
 
     Public Sub Unload()
         contacts = New Crm.ClsContacts
+        contacts.ConnectionStringDatabase = _connectionstring
     End Sub
 
     Public Sub itemMouseOver(ByVal sender As Object, ByVal e As System.Windows.Input.MouseEventArgs)
@@ -277,9 +278,9 @@ Public Class CtrlContactsSelection
         _IsLoading = True
         options.ViewContacts = 0
         Connection.handlesHpGroup(hpGroupStyle, 0)
-        ' The empty filter shows every contact, so neither ExtraFilter nor the hidden-contact rule
-        ' applies after an alphabet click.
-        dvw = contacts.GetListContacts("")
+        ' ExtraFilter is read through its getter, so the extra filter and the hidden-contact rule
+        ' still apply after an alphabet click.
+        dvw = contacts.GetListContacts(ExtraFilter)
         dvw.Sort = "Name"
         LstContacts.DataContext = dvw
         _IsLoading = False

@@ -18,6 +18,7 @@ Partial Public Class CtrlFavoritesSelection
     Private dvw As DataView
     Public Sub Unload()
         favorites = New ClsFavorites
+        favorites.ConnectionStringDatabase = _connectionstring
     End Sub
 
     Public Sub itemMouseOver(ByVal sender As Object, ByVal e As System.Windows.Input.MouseEventArgs)
@@ -41,8 +42,8 @@ Partial Public Class CtrlFavoritesSelection
             Return _connectionstring
         End Get
         Set(ByVal value)
-            ' The value is also passed to the current favorites object. A later Unload creates a
-            ' new instance that does not get it here.
+            ' The value is also passed to the current favorites object. A later Unload passes it
+            ' to the new instance.
             _connectionstring = value
             favorites.ConnectionStringDatabase = value
         End Set
@@ -281,9 +282,8 @@ Partial Public Class CtrlFavoritesSelection
         _IsLoading = True
         options.ViewFavorites = 0
         handlesHpGroup(hpGroupStyle, 0)
-        ' This path uses an empty filter, so neither ExtraFilter nor the hidden rule is applied to
-        ' this list.
-        dvw = favorites.GetListFavorites("")
+        ' This path uses ExtraFilter, so the hidden rule is applied to this list as well.
+        dvw = favorites.GetListFavorites(ExtraFilter)
         dvw.Sort = "Name"
 
         LstFavorites.DataContext = dvw
@@ -379,7 +379,7 @@ Partial Public Class CtrlFavoritesSelection
         If e.KeyboardDevice.Modifiers = Input.ModifierKeys.Control And e.Key = Input.Key.U Then
             UptdateItem()
         End If
-        If e.KeyboardDevice.Modifiers = Input.ModifierKeys.Control And e.Key = Input.Key.A Then
+        If e.KeyboardDevice.Modifiers = Input.ModifierKeys.Control And e.Key = Input.Key.A And (user.Administrator Or user.CanAddFavorites) Then
             AddNewITem()
         End If
         If e.KeyboardDevice.Modifiers = Input.ModifierKeys.Control And e.Key = Input.Key.D Then

@@ -21,10 +21,11 @@ Partial Public Class CtrlMapSelection
     End Enum
     ''' <summary>
     ''' Replaces the map with a new instance, dropping any fetched record; the connection string is
-    ''' not passed to the new one here.
+    ''' passed to the new one.
     ''' </summary>
     Public Sub Unload()
         map = New Crm.ClsMap()
+        map.ConnectionStringDatabase = _connectionstring
     End Sub
 
     Public Sub itemMouseOver(ByVal sender As Object, ByVal e As System.Windows.Input.MouseEventArgs)
@@ -289,9 +290,9 @@ Partial Public Class CtrlMapSelection
         options.ViewMap = 0
         Connection.handlesHpGroup(hpGroupStyle, 0)
 
-        ' An empty filter is passed, so ExtraFilter, including the Hidden rule, is not applied
+        ' ExtraFilter, including the Hidden rule, is applied
         ' here.
-        dvw = map.GetListMap("")
+        dvw = map.GetListMap(ExtraFilter)
         dvw.Sort = "Name"
         LstMap.DataContext = dvw
         _IsLoading = False
@@ -388,7 +389,7 @@ Partial Public Class CtrlMapSelection
         If e.KeyboardDevice.Modifiers = ModifierKeys.Control And e.Key = Key.U Then
             UptdateItem()
         End If
-        If e.KeyboardDevice.Modifiers = ModifierKeys.Control And e.Key = Key.A Then
+        If e.KeyboardDevice.Modifiers = ModifierKeys.Control And e.Key = Key.A And (user.Administrator Or user.CanAddFavorites) Then
             AddNewITem()
         End If
         If e.KeyboardDevice.Modifiers = ModifierKeys.Control And e.Key = Key.D Then

@@ -163,7 +163,7 @@ Partial Public Class CtrlMultipleLinkDetail
         If Not MultipeAdd Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(MultipleLink.MutipleLinkID)
+            RaiseEvent HideScreenOk(_LastSavedMutipleLinkID)
         End If
     End Sub
 
@@ -196,6 +196,7 @@ Partial Public Class CtrlMultipleLinkDetail
     End Function
 
     Private _MultipeAdd As Boolean
+    Private _LastSavedMutipleLinkID As System.Guid
     Private Property MultipeAdd() As Boolean
         Get
             Return _MultipeAdd
@@ -209,6 +210,7 @@ Partial Public Class CtrlMultipleLinkDetail
         ' Switches to add mode only if the current record saved successfully.
         If Not save() Then Exit Sub
         MultipeAdd = True
+        _LastSavedMutipleLinkID = MultipleLink.MutipleLinkID
         ShowForAddNew()
     End Sub
     Private Sub TxtName_GotFocus(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles TxtName.GotFocus
@@ -259,7 +261,7 @@ Partial Public Class CtrlMultipleLinkDetail
     Public Sub CmbGroupIDButtonClick() Handles CmbGroupID.ButtonClicked
         If User.Administrator Then
             Dim scr As New ScrGroupsGrid2
-            Dim GroupID As Guid
+            Dim GroupID As Guid = MultipleLink.GroupID
             If CmbGroupID.SelectedValue <> "" Then
                 GroupID = New Guid(CmbGroupID.SelectedValue)
             End If
@@ -267,8 +269,8 @@ Partial Public Class CtrlMultipleLinkDetail
             scr.ShowDialog()
             Dim grp As New ClsGroups
             ' Reloads the list so groups edited in the dialog appear. The selection comes from
-            ' MultipleLink.GroupID.
-            CmbGroupID.Init(grp.DvwGroups, "GroupName", "GroupID", MultipleLink.GroupID)
+            ' the combo's value before the dialog opened, or MultipleLink.GroupID if none.
+            CmbGroupID.Init(grp.DvwGroups, "GroupName", "GroupID", GroupID)
         Else
             clsMessageBox.MessageBoxOK("You don't have the user rights to add new categories", "No User Rights", Window.GetWindow(Me))
         End If

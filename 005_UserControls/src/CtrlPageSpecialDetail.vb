@@ -60,6 +60,7 @@ Public Class CtrlPageSpecialDetail
     End Sub
     Public Sub ShowForAddNew()
         status = Mode.Addnew
+        MultipeAdd = False
         PageSpecial.Clear()
         ' Defaults must be applied after Clear; in the reverse order Clear would wipe them.
         Correction()
@@ -68,6 +69,7 @@ Public Class CtrlPageSpecialDetail
     End Sub
     Public Sub ShowForUpdate(ByVal PageSpecialID As Guid)
         status = Mode.Update
+        MultipeAdd = False
         ' Kept so save can reload the same record.
         _PageSpecialID = PageSpecialID
         PageSpecial.Fetch(PageSpecialID)
@@ -123,12 +125,11 @@ Public Class CtrlPageSpecialDetail
     End Sub
     Private Sub BtnCancel_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnCancel.Click
         ' After at least one save-and-new, Cancel still reports OK so the caller knows records
-        ' were added. The ID passed is the one PageSpecial holds after the last ShowForAddNew, not
-        ' necessarily the last saved one.
+        ' were added. The ID passed is the one of the last saved record.
         If MultipeAdd = False Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(PageSpecial.PageSpecialID)
+            RaiseEvent HideScreenOk(_LastSavedPageSpecialID)
         End If
     End Sub
     Public Function CheckInput() As Boolean
@@ -150,14 +151,16 @@ Public Class CtrlPageSpecialDetail
 
         End If
     End Function
+    Private _LastSavedPageSpecialID As System.Guid
     Private Property MultipeAdd() As Boolean
 
     Private Sub BtnNew_Click(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If Not save() Then Exit Sub
-        ' Set only after a successful save and never reset here, so it stays True for the life of
-        ' the control.
-        MultipeAdd = True
+        _LastSavedPageSpecialID = PageSpecial.PageSpecialID
+        ' Set only after a successful save; ShowForAddNew and ShowForUpdate reset it, so it is set
+        ' again after the screen is cleared.
         ShowForAddNew()
+        MultipeAdd = True
     End Sub
 #Region "Close popup"
     Private Sub TxtPageSpecialID_GotFocus(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles TxtPageSpecialID.GotFocus

@@ -74,6 +74,7 @@ Partial Public Class CtrlPsWdsDetail
 
     Public Sub ShowForAddNew()
         status = Mode.Addnew
+        MultipeAdd = False
 
         PsWds.Clear()
         Correction()
@@ -83,6 +84,7 @@ Partial Public Class CtrlPsWdsDetail
     End Sub
     Public Sub ShowForUpdate(ByVal PsWdID As Guid)
         status = Mode.Update
+        MultipeAdd = False
         _PsWdID = PsWdID
         ' Fetch before setting the title so the title shows the stored name.
         PsWds.Fetch(PsWdID)
@@ -147,7 +149,7 @@ Partial Public Class CtrlPsWdsDetail
             RaiseEvent HideScreenCancel()
 
         Else
-            RaiseEvent HideScreenOk(PsWds.PsWdID)
+            RaiseEvent HideScreenOk(_LastSavedPsWdID)
 
         End If
 
@@ -185,6 +187,7 @@ Partial Public Class CtrlPsWdsDetail
     End Function
 
     Private _MultipeAdd As Boolean
+    Private _LastSavedPsWdID As System.Guid
     Private Property MultipeAdd() As Boolean
         Get
             Return Me._MultipeAdd
@@ -199,9 +202,10 @@ Partial Public Class CtrlPsWdsDetail
         If save() = False Then
             Exit Sub
         End If
-        MultipeAdd = True
 
+        _LastSavedPsWdID = PsWds.PsWdID
         ShowForAddNew()
+        MultipeAdd = True
     End Sub
 
     Private _connectionstring As String

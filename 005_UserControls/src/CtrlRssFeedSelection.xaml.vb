@@ -300,9 +300,9 @@ Partial Public Class CtrlRssFeedSelection
         _IsLoading = True
         options.ViewRssFeed = 0
         Connection.handlesHpGroup(hpGroupStyle, 0)
-        ' An empty filter is passed here, so neither ExtraFilter nor the Hidden rule limits this
+        ' ExtraFilter is passed here, so the caller's filter and the Hidden rule still limit this
         ' list.
-        dvw = rssfeed.GetListRssFeed("")
+        dvw = rssfeed.GetListRssFeed(ExtraFilter)
         dvw.Sort = "Name"
         LstRssFeed.DataContext = dvw
         _IsLoading = False
@@ -402,7 +402,7 @@ Partial Public Class CtrlRssFeedSelection
         If e.KeyboardDevice.Modifiers = Windows.Input.ModifierKeys.Control And e.Key = Windows.Input.Key.U Then
             UptdateItem()
         End If
-        If e.KeyboardDevice.Modifiers = Windows.Input.ModifierKeys.Control And e.Key = Windows.Input.Key.A Then
+        If e.KeyboardDevice.Modifiers = Windows.Input.ModifierKeys.Control And e.Key = Windows.Input.Key.A And (user.Administrator Or user.CanAddFavorites) Then
             AddNewITem()
         End If
         If e.KeyboardDevice.Modifiers = Windows.Input.ModifierKeys.Control And e.Key = Windows.Input.Key.D Then

@@ -26,6 +26,7 @@ Partial Public Class CtrlSearchRobotsDetail
     Public DefaulValues As New Collections.Hashtable
 
     Private _MultipeAdd As Boolean
+    Private _LastSavedID As Guid
 
     Private _connectionstring As String
 
@@ -189,7 +190,7 @@ Partial Public Class CtrlSearchRobotsDetail
         SearchRobots.ImageBlock = TxtImageBlock.Text
         SearchRobots.DefaultValue = CBool(ChkDefaultValue.IsChecked)
         ' An empty width is written back into the box as "0" before conversion. Any other text
-        ' that is not numeric makes CLng throw.
+        ' has already been checked by CheckInput.
         If TxtWidthTab.Text = "" Then TxtWidthTab.Text = "0"
         SearchRobots.WidthTab = CLng(TxtWidthTab.Text)
         SearchRobots.Hidden = CBool(ChkHidden.IsChecked)
@@ -229,7 +230,7 @@ Partial Public Class CtrlSearchRobotsDetail
         If Not MultipeAdd Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(SearchRobots.SearchRobotsID)
+            RaiseEvent HideScreenOk(_LastSavedID)
         End If
     End Sub
 
@@ -265,6 +266,17 @@ Partial Public Class CtrlSearchRobotsDetail
             TxtUrl.Tag = "2"
             CheckInput = False
         End If
+        If TxtWidthTab.Text <> "" Then
+            Try
+                Dim WidthValue As Long = CLng(TxtWidthTab.Text)
+            Catch ex As Exception
+                ErrorMessage &= "Width must be a number. " & CrLf
+                TxtWidthTab.Focus()
+                TxtWidthTab.Tag = "1"
+                TxtWidthTab.Tag = "2"
+                CheckInput = False
+            End Try
+        End If
 
         ' The dialog only appears when sound is off, but the message is spoken in both cases.
         If ErrorMessage <> "" Then
@@ -289,6 +301,7 @@ Partial Public Class CtrlSearchRobotsDetail
     ''' </summary>
     Private Sub BtnNew_Click(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles BtnNew.Click
         If Not save() Then Exit Sub
+        _LastSavedID = SearchRobots.SearchRobotsID
         MultipeAdd = True
         ShowForAddNew()
     End Sub
@@ -365,18 +378,20 @@ Partial Public Class CtrlSearchRobotsDetail
 
     ''' <summary>
     ''' Only administrators may open the group editor. Afterwards the list is reloaded so groups
-    ''' added there appear, and the selection again comes from the record's GroupID.
+    ''' added there appear, and the selection is the combo's value before the dialog opened, or
+    ''' the record's GroupID if none.
     ''' </summary>
     Public Sub CmbGroupIDButtonClick() Handles CmbGroupID.ButtonClicked
         If user.Administrator = True Then
             Dim CustomerDetail As New ScrGroupsGrid2
+            Dim SelectedGuid As Guid = SearchRobots.GroupID
             If CmbGroupID.SelectedValue <> "" Then
-                Dim SelectedGuid As New Guid(CmbGroupID.SelectedValue)
+                SelectedGuid = New Guid(CmbGroupID.SelectedValue)
             End If
             CustomerDetail.Owner = Window.GetWindow(Me)
             CustomerDetail.ShowDialog()
             Dim uc As New Crm.ClsGroups
-            CmbGroupID.Init(uc.DvwGroups, "GroupName", "GroupID", SearchRobots.GroupID)
+            CmbGroupID.Init(uc.DvwGroups, "GroupName", "GroupID", SelectedGuid)
         Else
             APControls.clsMessageBox.MessageBoxOK("You don't have the user rights to add new categories", "No User Rights", Window.GetWindow(Me))
         End If

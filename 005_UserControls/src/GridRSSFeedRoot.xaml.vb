@@ -162,6 +162,8 @@ Public Class GridRssFeedRoot
         ' No header carries the field name Sequence, so after a rebind the next header click
         ' always starts ascending.
         CurrentSortField = "Sequence"
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
 
         RssFeedRoot.DvwRssFeedRoot.Sort = "Sequence"
 
@@ -386,10 +388,11 @@ Public Class GridRssFeedRoot
         Try
 
             ' The query result is bound directly; neither Filter nor the Sequence sort from
-            ' BindData is applied to it. If the query throws, the previous view stays bound.
+            ' BindData is applied to it. If the query throws, the error is shown and the previous
+            ' view stays bound.
             DvwRssFeedRoot = RssFeedRoot.GetListRssFeedRoot(ColActionFields.SQL)
-        Catch
-
+        Catch ex As Exception
+            MsgBox(ex.Message)
         End Try
     End Sub
 
@@ -803,8 +806,8 @@ Public Class GridRssFeedRoot
             Dim RssFeedRoot As New Crm.ClsRssFeedRoot
             RssFeedRoot.Fetch(rootid)
             ' Spaces are removed from the title for the file name, so "My Feed" becomes MyFeed.xml
-            ' in the documents folder.
-            Dim Name As String = RssFeedRoot.title.Replace(" ", "")
+            ' in the documents folder; characters not allowed in a file name become _.
+            Dim Name As String = String.Join("_", RssFeedRoot.title.Replace(" ", "").Split(System.IO.Path.GetInvalidFileNameChars()))
 
             ScrRssFeed.Create(rootid, CommonLib.CommonFunctions.plusbar(options.MapDocuments) & Name & ".xml", publisch)
 
@@ -859,11 +862,11 @@ Public Class GridRssFeedRoot
             AddHandler WSC.DownloadStringCompleted, AddressOf DownloadCompleteLocal
             ' The download runs asynchronously, and WebClient raises the completion event on the
             ' context that started it. An invalid address throws in the Uri constructor, and the
-            ' catch ends the import quietly.
+            ' catch ends the import with its message.
             WSC.DownloadStringAsync(New Uri(FileNameDownloadLocal))
 
         Catch ex As Exception
-
+            APControls.clsMessageBox.MessageBoxOK(ex.Message, "Albatross Rss", Window.GetWindow(Me))
         End Try
     End Function
     Public Sub DownloadCompleteLocal(sender As Object, e As System.Net.DownloadStringCompletedEventArgs)
@@ -931,7 +934,7 @@ Public Class GridRssFeedRoot
             BindData()
 
         Catch ex As Exception
-
+            APControls.clsMessageBox.MessageBoxOK(ex.Message, "Albatross Rss", Window.GetWindow(Me))
         End Try
     End Sub
 

@@ -15,6 +15,7 @@ Partial Public Class CtrlRssFeedDetail
     Private _RssFeedID As Guid
     Public DefaulValues As New Hashtable
     Private _MultipeAdd As Boolean
+    Private _LastSavedRssFeedID As System.Guid
     Private _connectionstring As String
 #End Region
 
@@ -182,7 +183,7 @@ Partial Public Class CtrlRssFeedDetail
         If Not MultipeAdd Then
             RaiseEvent HideScreenCancel()
         Else
-            RaiseEvent HideScreenOk(RssFeed.RssFeedID)
+            RaiseEvent HideScreenOk(_LastSavedRssFeedID)
         End If
 
     End Sub
@@ -234,6 +235,7 @@ Partial Public Class CtrlRssFeedDetail
         ' for the next record.
         If Not save() Then Exit Sub
         MultipeAdd = True
+        _LastSavedRssFeedID = RssFeed.RssFeedID
         ShowForAddNew()
     End Sub
 
@@ -310,16 +312,16 @@ Partial Public Class CtrlRssFeedDetail
         ' Only administrators may open the group editor.
         If user.Administrator Then
             Dim scr As New ScrGroupsGrid2
-            Dim selectedValue As Guid = Nothing
+            Dim selectedValue As Guid = RssFeed.GroupID
             If CmbGroupID.SelectedValue <> "" Then
                 selectedValue = New Guid(CmbGroupID.SelectedValue)
             End If
             scr.Owner = Window.GetWindow(Me)
             scr.ShowDialog()
             Dim g As New Crm.ClsGroups
-            ' Reloads the list so groups added in the dialog appear, then selects the record's
-            ' stored GroupID, not the value selected before the dialog opened.
-            Me.CmbGroupID.Init(g.DvwGroups, "GroupName", "GroupID", RssFeed.GroupID)
+            ' Reloads the list so groups added in the dialog appear, then selects the value
+            ' selected before the dialog opened, or the record's GroupID if none was selected.
+            Me.CmbGroupID.Init(g.DvwGroups, "GroupName", "GroupID", selectedValue)
         Else
             clsMessageBox.MessageBoxOK("You don't have the user rights to add new categories", "No User Rights", Window.GetWindow(Me))
         End If
