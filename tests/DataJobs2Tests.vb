@@ -1,6 +1,6 @@
 Imports Crm
 
-' The second half of 001_Crm's data jobs, one test per job, through the classes as the screens call them.
+' The second half of Crm's data jobs, one test per job, through the classes as the screens call them.
 Public Class DataJobs2Tests
     <Fact>
     Public Sub Groups()

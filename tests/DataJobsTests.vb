@@ -1,6 +1,6 @@
 Imports Crm
 
-' One test per data job of 001_Crm, through its class as the screens call it, on a fresh database.
+' One test per data job of Crm, through its class as the screens call it, on a fresh database.
 Public Class DataJobsTests
     <Fact>
     Public Sub Browsers()

@@ -1,4 +1,4 @@
-' 004_part: settings, session and speaker. One class, because options, user and Refresh hold Shared state.
+' App: settings, session and speaker. One class, because options, user and Refresh hold Shared state.
 Public Class SettingsTests
     Const Root As String = "Software\LorsaVex\Clouds"
     Const ZoneKey As String = "Software\Microsoft\Windows\CurrentVersion\Internet Settings"

@@ -5,7 +5,7 @@ Imports Crm
 ' The tests share ClsGlobal's database and the Shared user, so they run one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-' Makes a fresh database file from 001_Crm's Schema.sql (its text run once against a new file, as the
+' Makes a fresh database file from Crm's Schema.sql (its text run once against a new file, as the
 ' README says) and points ClsGlobal at it, the way the program names its Jet file (*.Alb).
 Public Module TestDatabase
     Public Function Create(Optional ByVal extension As String = ".Alb") As String

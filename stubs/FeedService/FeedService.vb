@@ -1,8 +1,8 @@
-' Stand-in for the feed web service that 003_RssFeed's ServiceReference1.Service1Client calls: a remote
+' Stand-in for the feed web service that RssFeed's ServiceReference1.Service1Client calls: a remote
 ' server that is not shipped and cannot be had. It answers the feed operations that MainPage.openfeed
 ' sends: it downloads the feed at the address it is given and decodes the bytes in the encoding the
 ' operation names (GetFeedXmlStandard keeps the WebClient's own choice). It listens at the address the
-' client's configuration names (003_RssFeed/src/app.config, a localhost address).
+' client's configuration names (RssFeed/src/app.config, a localhost address).
 Imports System.ServiceModel
 Imports System.ServiceModel.Configuration
 

@@ -2,7 +2,7 @@
 ' engine can't be had here, so these classes hand the program's SQL on to SQLite through
 ' Mono.Data.Sqlite. Only the members the code calls. A connection string names the SQLite file by its
 ' "Data Source=" (the Jet string ClsGlobal builds) or is the file path itself; the file must exist
-' (it is made from 001_Crm/src/Schema.sql). Parameters bind by position, for "@name" and "?" alike.
+' (it is made from Crm/src/Schema.sql). Parameters bind by position, for "@name" and "?" alike.
 ' Jet SQL that SQLite does not take is rewritten: Delete * From, Select Top N, {guid {...}}, #date#, = -1
 ' and @@IDENTITY.
 ' Guids are stored as lower-case text (BinaryGUID=False), so quoted Guid text compares as it does in Jet;

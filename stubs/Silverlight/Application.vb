@@ -1,4 +1,4 @@
-' Stand-in for Silverlight's Application as 003's pages use it (compiled into RssFeedPages, namespace
+' Stand-in for Silverlight's Application as RssFeed's pages use it (compiled into RssFeedPages, namespace
 ' RssFeed, so the pages' "Application" means this one): Current.Resources, where the start-up parameters
 ' were kept (the WPF application's resources), and Current.Host.Content, the plug-in's area in the web
 ' page, which in the WPF program is its main window.

@@ -1,4 +1,4 @@
-' Stand-in for Silverlight's System.Windows.Browser: the web page and browser window that hosted 003's
+' Stand-in for Silverlight's System.Windows.Browser: the web page and browser window that hosted RssFeed's
 ' Silverlight pages. The WPF program has no host page, so the page holds no elements (GetElementById gives
 ' Nothing, which the pages' callers catch), its address is about:blank and its body is the program's main
 ' window; the window opens an address with the system's handler (the browser). Only the members the pages

@@ -1,6 +1,6 @@
 ' Stand-in for Silverlight's IsolatedStorageSettings.SiteSettings (not in the .NET Framework): named
 ' settings of the site, kept as name/value lines in a file of the user's isolated store and written on
-' each change. Only the members 003's IsoSettings calls.
+' each change. Only the members RssFeed's IsoSettings calls.
 Imports System.Collections.Generic
 Imports System.IO
 

@@ -1,5 +1,5 @@
 ' Stand-in for the few Silverlight System.Windows / System.Windows.Media value types that the RSS
-' classes of 003_RssFeed keep for display (Color, SolidColorBrush, Visibility, Thickness, FontWeight,
+' classes of RssFeed keep for display (Color, SolidColorBrush, Visibility, Thickness, FontWeight,
 ' Stretch). Silverlight does not exist here and WPF's copies cannot load under Mono, so these plain
 ' types hold the same values; nothing is drawn. Compiled into RssFeed as RssFeed.Silverlight, a
 ' namespace of its own, so that a project using WPF sees no clash with WPF's types. The conversions to and

@@ -1,8 +1,8 @@
 ' Stand-in for System.Speech's SpeechSynthesizer, which Mono does not ship: a speech device is not
 ' rebuilt here. It keeps the texts that its synthesizers were asked to speak, in order, in one shared
-' list, and makes no sound. Compiled into 004_part and 005_UserControls where System.Speech is missing
+' list, and makes no sound. Compiled into App and UserControls where System.Speech is missing
 ' (not on Windows, where they reference System.Speech); Friend, so that a project referencing both sees
-' no clash. 004_part lets the tests read the list (InternalsVisibleTo in App.vbproj).
+' no clash. App lets the tests read the list (InternalsVisibleTo in App.vbproj).
 Namespace Global.System.Speech.Synthesis
     Friend Class SpeechSynthesizer
         Public Shared ReadOnly Spoken As New Collections.Generic.List(Of String)

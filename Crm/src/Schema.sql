@@ -1,6 +1,6 @@
--- The database of the program (001_Crm's data classes, and 004's ScreenSettings), for SQLite: the OleDb
+-- The database of the program (Crm's data classes, and App's ScreenSettings), for SQLite: the OleDb
 -- stand-in in stubs/OleDb hands the program's SQL on to SQLite. Run this file once against a new, empty
--- file to make the database the program opens, e.g.  sqlite3 Clouds.Alb < 001_Crm/src/Schema.sql
+-- file to make the database the program opens, e.g.  sqlite3 Clouds.Alb < Crm/src/Schema.sql
 -- Types as the stand-in reads them back: GUID -> System.Guid (kept as lower-case text), BIT -> Boolean
 -- (0/1), INT -> Integer, DATETIME -> Date, DOUBLE -> Double. Text is COLLATE NOCASE: Jet compares text
 -- without regard to case. The INTEGER PRIMARY KEY AUTOINCREMENT columns are the autonumbers that the
@@ -546,7 +546,7 @@ CREATE TABLE ScreenSettings (
     PhoneCommand TEXT
 );
 
--- The settings row that 004's SettingParameter reads and writes (Where ID = 1).
+-- The settings row that App's SettingParameter reads and writes (Where ID = 1).
 INSERT INTO ScreenSettings (ID) VALUES (1);
 -- The kinds of link a MultipleLink_To_Link row points to (TypeControl in ClsWebCloud.vb).
 INSERT INTO TypeLink (TypeLinkId, TypeLinkName) VALUES (1, 'Link'), (2, 'Rss Feed'), (3, 'Search'), (4, 'Map'), (5, 'Clouds App'), (6, 'Multiple'), (7, 'Group');
