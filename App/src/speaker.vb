@@ -8,17 +8,17 @@ Public Class speaker
     ''' One synthesizer is shared by the whole process. SpeakAsync queues the text and returns at
     ''' once.
     ''' </summary>
-    Shared foo As New SpeechSynthesizer
+    Shared synthesizer As New SpeechSynthesizer
     Public Shared Sub SpeakAlways(ByVal txt As String)
 
         ' Ignores options.Sound and has no Try, so synthesizer errors reach the caller.
-        foo.SpeakAsync(txt)
+        synthesizer.SpeakAsync(txt)
 
     End Sub
     Public Shared Sub Speak(ByVal txt As String)
         Try
             If options.Sound Then
-                foo.SpeakAsync(txt)
+                synthesizer.SpeakAsync(txt)
             End If
         Catch
 

@@ -1,9 +1,9 @@
 Public Class ScrGroupsGrid2
-    Dim foo As System.Speech.Synthesis.SpeechSynthesizer
+    Dim synthesizer As System.Speech.Synthesis.SpeechSynthesizer
     Private Sub Window1_Loaded(ByVal sender As System.Object, ByVal e As System.Windows.RoutedEventArgs) Handles Window1.Loaded
     End Sub
     Private Sub Window1_Closed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Window1.Closed
-        foo.Dispose()
+        synthesizer.Dispose()
     End Sub
     Sub New()
         ' Dit wordt vereist door de Windows Form-ontwerper.
@@ -15,7 +15,7 @@ Public Class ScrGroupsGrid2
         DataGridGroups.BindData()
         DataGridGroups.SelectFirstRow()
         Me.Width = DataGridGroups.GetIdealWidth()
-        foo = New System.Speech.Synthesis.SpeechSynthesizer()
-        foo.SpeakAsync("")
+        synthesizer = New System.Speech.Synthesis.SpeechSynthesizer()
+        synthesizer.SpeakAsync("")
     End Sub
 End Class

@@ -6,14 +6,14 @@ Imports DataAccess
 Imports crm
 Imports System.Speech.Synthesis
 Partial Public Class ScrSearchGrid2
-    Private foo As SpeechSynthesizer
+    Private synthesizer As SpeechSynthesizer
 
 
     Private Sub Window1_Loaded(ByVal sender As Object, ByVal e As System.Windows.RoutedEventArgs) Handles Window1.Loaded
       
     End Sub
     Private Sub Window1_Closed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Window1.Closed
-        foo.Dispose()
+        synthesizer.Dispose()
     End Sub
 
     Sub New()
@@ -30,8 +30,8 @@ Partial Public Class ScrSearchGrid2
         ' in the grid.
         Me.Width = DataGridSearch.GetIdealWidth()
 
-        foo = New SpeechSynthesizer()
-        foo.SpeakAsync("")
+        synthesizer = New SpeechSynthesizer()
+        synthesizer.SpeakAsync("")
 
     End Sub
 End Class
