@@ -104,7 +104,7 @@ Public Class ClsRssFeed
             Case SourceXML.EmbeddedFile 'si c'est un fichier qui est inclus dans le xap
 
                 ' The name is resolved against the program's own folder.
-                stream = A.GetResourceStream(XmlFileName)
+                stream = FeedTextHelpers.GetResourceStream(XmlFileName)
                 reader = XmlReader.Create(stream)
                 Me.CurrentLocation = SourceXML.EmbeddedFile
             Case SourceXML.XMLString 'si c'est une variable string
@@ -173,7 +173,7 @@ Public Class ClsRssFeed
                     Case XmlNodeType.CDATA
 
                         ' CDATA is taken only inside items, and only for title, description and
-                        ' link. It is stored without going through A.Replace10, and CDATA in
+                        ' link. It is stored without going through FeedTextHelpers.Replace10, and CDATA in
                         ' channel elements is dropped. A later Text node in the same element
                         ' overwrites the value.
                         If readingChannels Then
@@ -187,60 +187,60 @@ Public Class ClsRssFeed
                             Select Case CurrentElement
                                 Case "title"
                                     If readingImage Then
-                                        Me.image_title = A.Replace10(reader.Value)
+                                        Me.image_title = FeedTextHelpers.Replace10(reader.Value)
                                     Else
-                                        Me.title = A.Replace10(reader.Value)
+                                        Me.title = FeedTextHelpers.Replace10(reader.Value)
                                     End If
                                 Case "link"
                                     If readingImage Then
-                                        Me.image_link = A.Replace10(reader.Value)
+                                        Me.image_link = FeedTextHelpers.Replace10(reader.Value)
                                     Else
-                                        Me.link = A.Replace10(reader.Value)
+                                        Me.link = FeedTextHelpers.Replace10(reader.Value)
                                     End If
                                 Case "description"
-                                    Me.description = A.Replace10(reader.Value)
+                                    Me.description = FeedTextHelpers.Replace10(reader.Value)
                                 Case "language"
-                                    Me.language = A.Replace10(reader.Value)
+                                    Me.language = FeedTextHelpers.Replace10(reader.Value)
                                 Case "managingEditor"
-                                    Me.managingEditor = A.Replace10(reader.Value)
+                                    Me.managingEditor = FeedTextHelpers.Replace10(reader.Value)
                                 Case "webMaster"
-                                    Me.webMaster = A.Replace10(reader.Value)
+                                    Me.webMaster = FeedTextHelpers.Replace10(reader.Value)
                                 Case "pubDate"
-                                    Me.pubDate = A.Replace10(reader.Value)
+                                    Me.pubDate = FeedTextHelpers.Replace10(reader.Value)
                                 Case "lastBuildDate"
-                                    Me.lastBuildDate = A.Replace10(reader.Value)
+                                    Me.lastBuildDate = FeedTextHelpers.Replace10(reader.Value)
                                 Case "category"
-                                    Me.category = A.Replace10(reader.Value)
+                                    Me.category = FeedTextHelpers.Replace10(reader.Value)
                                 Case "generator"
-                                    Me.generator = A.Replace10(reader.Value)
+                                    Me.generator = FeedTextHelpers.Replace10(reader.Value)
                                 Case "docs"
-                                    Me.docs = A.Replace10(reader.Value)
+                                    Me.docs = FeedTextHelpers.Replace10(reader.Value)
                                 Case "cloud"
-                                    Me.cloud = A.Replace10(reader.Value)
+                                    Me.cloud = FeedTextHelpers.Replace10(reader.Value)
                                 Case "ttl"
-                                    Me.ttl = A.Replace10(reader.Value)
+                                    Me.ttl = FeedTextHelpers.Replace10(reader.Value)
                                 ' Any url element before the first item lands here, because names
                                 ' are matched without regard to their parent element.
                                 Case "url"
-                                    Me.image_url = A.Replace10(reader.Value)
+                                    Me.image_url = FeedTextHelpers.Replace10(reader.Value)
                                 Case "image_link"
-                                    Me.image_link = A.Replace10(reader.Value)
+                                    Me.image_link = FeedTextHelpers.Replace10(reader.Value)
                                 Case "image_description"
-                                    Me.image_description = A.Replace10(reader.Value)
+                                    Me.image_description = FeedTextHelpers.Replace10(reader.Value)
                                 Case "image_title"
-                                    Me.image_title = A.Replace10(reader.Value)
+                                    Me.image_title = FeedTextHelpers.Replace10(reader.Value)
                                 Case "rating"
-                                    Me.rating = A.Replace10(reader.Value)
+                                    Me.rating = FeedTextHelpers.Replace10(reader.Value)
                                 Case "textInput"
-                                    Me.textInput = A.Replace10(reader.Value)
+                                    Me.textInput = FeedTextHelpers.Replace10(reader.Value)
                                 Case "skipHours"
-                                    Me.skipHours = A.Replace10(reader.Value)
+                                    Me.skipHours = FeedTextHelpers.Replace10(reader.Value)
                                 Case "skipDays"
-                                    Me.skipDays = A.Replace10(reader.Value)
+                                    Me.skipDays = FeedTextHelpers.Replace10(reader.Value)
                                 Case "ImageWidth"
                                     ' ImageWidth is Int64, so the value is converted to a number
                                     ' on assignment.
-                                    Me.ImageWidth = A.Replace10(reader.Value)
+                                    Me.ImageWidth = FeedTextHelpers.Replace10(reader.Value)
                             End Select
 
                         Else
@@ -248,30 +248,30 @@ Public Class ClsRssFeed
                                 ' Read and exists are not RSS 2.0 item elements; they are filled
                                 ' only when the input carries them.
                                 Case "Read"
-                                    itm.Read = A.Replace10(reader.Value)
+                                    itm.Read = FeedTextHelpers.Replace10(reader.Value)
                                 Case "title", "i_title"
-                                    itm.i_title = A.Replace10(reader.Value)
+                                    itm.i_title = FeedTextHelpers.Replace10(reader.Value)
                                 Case "link", "i_link"
-                                    itm.i_link = A.Replace10(reader.Value)
+                                    itm.i_link = FeedTextHelpers.Replace10(reader.Value)
                                 Case "description", "i_description"
-                                    itm.i_description = A.Replace10(reader.Value)
+                                    itm.i_description = FeedTextHelpers.Replace10(reader.Value)
                                 Case "author"
-                                    itm.author = A.Replace10(reader.Value)
+                                    itm.author = FeedTextHelpers.Replace10(reader.Value)
                                 Case "category", "i_category"
-                                    itm.i_category = A.Replace10(reader.Value)
+                                    itm.i_category = FeedTextHelpers.Replace10(reader.Value)
                                 Case "comments"
                                     ' "#IS#" stays until FillinExtraField has split the entries at "=".
                                     itm.comments = reader.Value.Replace(vbLf, "")
                                 Case "enclosure"
-                                    itm.enclosure = A.Replace10(reader.Value)
+                                    itm.enclosure = FeedTextHelpers.Replace10(reader.Value)
                                 Case "guid"
-                                    itm.guid = A.Replace10(reader.Value)
+                                    itm.guid = FeedTextHelpers.Replace10(reader.Value)
                                 Case "pubDate", "i_pubDate"
-                                    itm.i_pubDate = A.Replace10(reader.Value)
+                                    itm.i_pubDate = FeedTextHelpers.Replace10(reader.Value)
                                 Case "source"
-                                    itm.source = A.Replace10(reader.Value)
+                                    itm.source = FeedTextHelpers.Replace10(reader.Value)
                                 Case "exists"
-                                    itm.exists = A.Replace10(reader.Value)
+                                    itm.exists = FeedTextHelpers.Replace10(reader.Value)
                             End Select
 
                         End If

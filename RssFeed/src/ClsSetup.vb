@@ -97,7 +97,7 @@ Public Class ClsSetup
         Dim rd As XmlReader
         Select Case source
             Case RssFeed.SourceXML.EmbeddedFile
-                Dim s = A.GetResourceStream(XmlFileName)
+                Dim s = FeedTextHelpers.GetResourceStream(XmlFileName)
                 Dim xmlIn As New XmlReaderSettings()
                 xmlIn.CloseInput = True
                 rd = Xml.XmlReader.Create(s, xmlIn)
@@ -154,9 +154,9 @@ Public Class ClsSetup
                                 Case "Width"
                                     Width = rd.Value
                                 Case "FitToPage"
-                                    FitToPage = A.ConvertToBoolaen(rd.Value)
+                                    FitToPage = FeedTextHelpers.ConvertToBoolaen(rd.Value)
                                 Case "FrameLayout"
-                                    FrameLayout = A.ConvertToBoolaen(rd.Value)
+                                    FrameLayout = FeedTextHelpers.ConvertToBoolaen(rd.Value)
                                 Case "TargetFrame"
                                     TargetFrame = rd.Value
                                 Case "MinimumHeightItem"

@@ -62,7 +62,7 @@ Public Class ClsStateItems
         Dim rd As XmlReader
         Select Case source
             Case RssFeed.SourceXML.EmbeddedFile
-                Dim s = A.GetResourceStream(XmlFileName)
+                Dim s = FeedTextHelpers.GetResourceStream(XmlFileName)
                 Dim xmlIn As New XmlReaderSettings()
                 xmlIn.CloseInput = True
                 rd = Xml.XmlReader.Create(s, xmlIn)

@@ -3,7 +3,7 @@ Imports System.Windows
 
 Public Class General
 End Class
-Module A
+Module FeedTextHelpers
     Function Replace10(txt As String) As String
         txt = txt.Replace("#IS#", "=")
         Return txt.Replace(vbLf, "")

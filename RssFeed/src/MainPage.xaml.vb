@@ -110,7 +110,7 @@ Partial Public Class MainPage
         Dim tmp = Application.Current.Resources.Contains("MinState".ToUpper)
         If tmp Then
             Dim tmpstring As String = Application.Current.Resources("MinState".ToUpper()).ToString
-            res = A.ConvertToBoolaen(tmpstring)
+            res = FeedTextHelpers.ConvertToBoolaen(tmpstring)
             If res Then
                 param.MinState = True
             End If
@@ -154,7 +154,7 @@ Partial Public Class MainPage
         If tmp Then
             ' A true flag becomes the fixed value 200; otherwise the resource text itself is taken
             ' as the number.
-            res = A.ConvertToBoolaen(Application.Current.Resources("VisibleDate".ToUpper()))
+            res = FeedTextHelpers.ConvertToBoolaen(Application.Current.Resources("VisibleDate".ToUpper()))
             If res Then
                 param.VisibleDate = 200
             Else
@@ -164,7 +164,7 @@ Partial Public Class MainPage
 
         tmp = (Application.Current.Resources.Contains("FrameLayout".ToUpper))
         If tmp Then
-            res = A.ConvertToBoolaen(Application.Current.Resources("FrameLayout".ToUpper()))
+            res = FeedTextHelpers.ConvertToBoolaen(Application.Current.Resources("FrameLayout".ToUpper()))
             If res Then
                 NavigateToFrame = True
             Else
@@ -174,7 +174,7 @@ Partial Public Class MainPage
 
         tmp = (Application.Current.Resources.Contains("Hiddenmenu".ToUpper))
         If tmp Then
-            res = A.ConvertToBoolaen(Application.Current.Resources("Hiddenmenu".ToUpper()))
+            res = FeedTextHelpers.ConvertToBoolaen(Application.Current.Resources("Hiddenmenu".ToUpper()))
             If res Then
                 param.HiddenMenu = True
             Else
@@ -184,7 +184,7 @@ Partial Public Class MainPage
 
         tmp = (Application.Current.Resources.Contains("Local".ToUpper))
         If tmp Then
-            res = A.ConvertToBoolaen(Application.Current.Resources("Local".ToUpper()))
+            res = FeedTextHelpers.ConvertToBoolaen(Application.Current.Resources("Local".ToUpper()))
             If res Then
                 param.Local = True
             Else
@@ -199,7 +199,7 @@ Partial Public Class MainPage
 
         tmp = (Application.Current.Resources.Contains("DescriptionVisible".ToUpper))
         If tmp Then
-            res = A.ConvertToBoolaen(Application.Current.Resources("DescriptionVisible".ToUpper()).ToString)
+            res = FeedTextHelpers.ConvertToBoolaen(Application.Current.Resources("DescriptionVisible".ToUpper()).ToString)
             If res Then
                 param.DescriptionVisible = True
             End If
@@ -208,7 +208,7 @@ Partial Public Class MainPage
 
         tmp = (Application.Current.Resources.Contains("ItemBorder".ToUpper))
         If tmp Then
-            res = A.ConvertToBoolaen(Application.Current.Resources("ItemBorder".ToUpper()).ToString())
+            res = FeedTextHelpers.ConvertToBoolaen(Application.Current.Resources("ItemBorder".ToUpper()).ToString())
             If res Then
                 param.ItemBorder = True
             End If
@@ -278,9 +278,9 @@ Partial Public Class MainPage
         FeedUrl = SetupItem.FeedUrl
 
         ' -1 means this feed has no stored state; the setup's MinState flag then decides.
-        Dim ID As Integer = A.GetStateID(SetupItem.FeedUrl, ClsState)
+        Dim ID As Integer = FeedTextHelpers.GetStateID(SetupItem.FeedUrl, ClsState)
         If ID = -1 Then 'Not included in State screen
-            If A.ConvertToBoolaen(SetupItem.MinState) Then
+            If FeedTextHelpers.ConvertToBoolaen(SetupItem.MinState) Then
                 Me.StateCurrent = controlstate.Minstate
                 SetState(controlstate.Minstate, True)
             Else
@@ -789,7 +789,7 @@ Partial Public Class MainPage
 
         ' The history file name is derived from the feed URL, so each feed keeps its own read
         ' list.
-        NameHistoryFile = A.getnameHistoryfile(FeedUrl)
+        NameHistoryFile = FeedTextHelpers.getnameHistoryfile(FeedUrl)
         FeedHistory = New ClsFeedHistory(NameHistoryFile, SourceXML.localFile)
         openfeed()
         ' Set as soon as the request is started, not when the feed has arrived.
@@ -964,7 +964,7 @@ Partial Public Class MainPage
             ' written by other instances are not overwritten with a stale copy.
             ClsState = New ClsStateItems("State", SourceXML.localFile)
         End If
-        Dim index As Integer = A.GetStateID(url, ClsState)
+        Dim index As Integer = FeedTextHelpers.GetStateID(url, ClsState)
         ' A feed not yet in the store gets a new entry with the requested state.
         If index = -1 Then
             Dim sti As New StateItemsItem

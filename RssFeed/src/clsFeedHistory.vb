@@ -47,7 +47,7 @@ Public Class ClsFeedHistory
 
         Select Case source
             Case SourceXML.EmbeddedFile
-                Dim stream As System.IO.Stream = A.GetResourceStream(XmlFileName)
+                Dim stream As System.IO.Stream = FeedTextHelpers.GetResourceStream(XmlFileName)
                 Dim xmlIn As New XmlReaderSettings()
                 xmlIn.CloseInput = True
                 r = XmlReader.Create(stream, xmlIn)

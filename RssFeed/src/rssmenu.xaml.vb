@@ -16,7 +16,7 @@ Partial Public Class rssmenu
 
         InitializeComponent()
         ClsState = tmpState
-        RefFile = A.getnameHistoryfile(TheDownloadFile)
+        RefFile = FeedTextHelpers.getnameHistoryfile(TheDownloadFile)
 
         setupFile = TmpsetupFile
         ' While loading is set, statechange ignores events raised by feeds as they are built.
