@@ -1,8 +1,7 @@
 Imports Microsoft.Win32
 
 ''' <summary>
-''' Stored in SettingParameter.TypeValue. The getter compares it with the literals 1, 2 and 3, so
-''' these numbers must not change.
+''' Stored in SettingParameter.TypeValue.
 ''' </summary>
 Public Enum ETypeValue
     TString = 1
@@ -78,7 +77,7 @@ Line1:
                                 _Value = cmd.ExecuteScalar
                             End If
                         Else
-                            If TypeValue = 2 Then
+                            If TypeValue = ETypeValue.TNumber Then
                                 _Value = "0"
                             End If
                         End If
@@ -94,11 +93,11 @@ Line1:
                 ' Type fallback when both the store and DefaultValue are empty: TNumber gives "0",
                 ' TBoolean gives "False", TString gives "".
                 If _Value = "" Then
-                    If TypeValue = 2 Then
+                    If TypeValue = ETypeValue.TNumber Then
                         _Value = "0"
-                    ElseIf TypeValue = 3 Then
+                    ElseIf TypeValue = ETypeValue.TBoolean Then
                         _Value = "False"
-                    ElseIf TypeValue = 1 Then
+                    ElseIf TypeValue = ETypeValue.TString Then
                         _Value = ""
 
                     End If
