@@ -138,8 +138,7 @@ Public Class ClsGlobal
                         GlConnectionGlobal = New OleDbConnection
                     End If
                 End If
-                Dim connectionstring1 = Connectionstring
-                GlConnectionGlobal.ConnectionString = connectionstring1
+                GlConnectionGlobal.ConnectionString = Connectionstring
                 GlConnectionGlobal.Open()
                 Return GlConnectionGlobal
             End If
@@ -154,8 +153,7 @@ Public Class ClsGlobal
                         GlConnectionSqlServer.Close()
                     End If
                 End If
-                Dim connectionstring1 = Connectionstring
-                GlConnectionSqlServer.ConnectionString = connectionstring1
+                GlConnectionSqlServer.ConnectionString = Connectionstring
                 GlConnectionSqlServer.Open()
                 Return GlConnectionSqlServer
             End If
@@ -171,8 +169,7 @@ Public Class ClsGlobal
                     End If
                 End If
 
-                Dim connectionstring1 = Connectionstring
-                GlConnection.ConnectionString = connectionstring1
+                GlConnection.ConnectionString = Connectionstring
                 GlConnection.Open()
                 Return GlConnection
             End If
