@@ -99,7 +99,6 @@ Public Class ClsRssFeedRoot
                     Return False
                 End If
             End If
-            Closeconnection()
         Catch
             Return False
         Finally
@@ -792,7 +791,6 @@ Public Class ClsRssFeedRoot
         Finally
             Closeconnection()
         End Try
-        Closeconnection()
     End Function
     ''' <summary>
     ''' Called by Update and AddNew after validation and before the write. It has no effect as it
