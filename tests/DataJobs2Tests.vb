@@ -237,7 +237,7 @@ Public Class DataJobs2Tests
         Assert.True(ug.Fetch(gb.UserGroupID))
         Assert.True(ug.Guest)
         ug.ForbiddenIsAllowed = True : Assert.True(ug.Update())
-        Dim a As New ClsUsers : a.Logon = "ann" : a.PassWord = "s3cret" : a.UserGroupID = ga.UserGroupID : Assert.True(a.AddNew())
+        Dim a As New ClsUsers : a.Logon = "ann" : a.PassWord = "s3cret" : a.UserGroupID = ga.UserGroupID : Assert.True(a.AddNew()) : Assert.True(a.Update())
         Dim b As New ClsUsers : b.Logon = "bob" : b.PassWord = "pw" : b.UserGroupID = gb.UserGroupID : b.DefaultValue = True : Assert.True(b.AddNew())
         Dim u As New ClsUsers
         ' The logon screen finds the user by the logon as typed, and compares the password decrypted.
@@ -300,7 +300,7 @@ Public Class DataJobs2Tests
     Public Sub PasswordVaultAndAccounts()
         TestDatabase.Create()
         Dim owner As Guid = Guid.NewGuid()
-        Dim a As New ClsPsWds : a.PassWordName = "Bank" : a.LogonID = "me" : a.Pswd = "1234" : a.UserID = owner : Assert.True(a.AddNew())
+        Dim a As New ClsPsWds : a.PassWordName = "Bank" : a.LogonID = "me" : a.Pswd = "1234" : a.UserID = owner : Assert.True(a.AddNew()) : Assert.True(a.Update())
         Dim b As New ClsPsWds : b.PassWordName = "Mail" : b.Pswd = "abcd" : Assert.True(b.AddNew())
         Dim p As New ClsPsWds
         Assert.Equal(1, p.GetListPsWds("UserID = '" & owner.ToString() & "'").Count)

@@ -26,6 +26,8 @@ Public Class DataJobsTests
         TestDatabase.Create()
         Dim g As New ClsGroups : g.GroupName = "Work" : Assert.True(g.AddNew())
         Dim a As New ClsClouds : a.Name = "Mail" : a.PassWord = "secret" : a.GroupID = g.GroupID : Assert.True(a.AddNew())
+        ' A second save of the same object stores the password encrypted once.
+        a.Hint = "h" : Assert.True(a.Update())
         Dim b As New ClsClouds : b.Name = "Drive" : b.Hidden = True : b.GroupID = g.GroupID : Assert.True(b.AddNew())
         Dim c As New ClsClouds
         Assert.Equal("Work", c.GetListClouds("Sequence = 2")(0)("GroupsGroupName"))
@@ -49,7 +51,7 @@ Public Class DataJobsTests
     <Fact>
     Public Sub Favorites()
         TestDatabase.Create()
-        Dim a As New ClsFavorites : a.Name = "News" : a.Url = "http://news.example" : a.PassWord = "pw" : Assert.True(a.AddNew())
+        Dim a As New ClsFavorites : a.Name = "News" : a.Url = "http://news.example" : a.PassWord = "pw" : Assert.True(a.AddNew()) : Assert.True(a.Update())
         Dim b As New ClsFavorites : b.Name = "Wiki" : b.Url = "http://wiki.example" : Assert.True(b.AddNew())
         Dim c As New ClsFavorites
         Assert.Equal(2, c.GetListFavorites().Count)
@@ -205,7 +207,7 @@ Public Class DataJobsTests
     <Fact>
     Public Sub MultiSearchesAndSearchSites()
         TestDatabase.Create()
-        Dim s1 As New ClsSearch : s1.Name = "Engine" : s1.Url = "http://find.example/?q=" : s1.PassWord = "k" : Assert.True(s1.AddNew())
+        Dim s1 As New ClsSearch : s1.Name = "Engine" : s1.Url = "http://find.example/?q=" : s1.PassWord = "k" : Assert.True(s1.AddNew()) : Assert.True(s1.Update())
         Dim s2 As New ClsSearch : s2.Name = "Maps" : s2.Url = "http://maps.example/?q=" : Assert.True(s2.AddNew())
         Dim s As New ClsSearch
         Assert.Equal(2, s.GetListSearch().Count)

@@ -243,9 +243,7 @@ Public Class ClsClouds
 
         Try
             Dim cr As New CommonLib.CryptoCore()
-            ' From here on the PassWord property holds the encrypted text, not the plain one. Only
-            ' Fetch turns it back into plain text. CheckData above saw the plain length.
-            PassWord = cr.EncryptString(PassWord)
+            Dim EncryptedPassWord As String = cr.EncryptString(PassWord)
             Dim SqlString As String
             OpenConnection()
             SqlString = "Update Clouds Set"
@@ -352,8 +350,8 @@ Public Class ClsClouds
 
             command.Parameters.Add(New OleDbParameter("PassWord", OleDbType.VarWChar))
             command.Parameters("PassWord").Size = 50
-            If PassWord <> "" Then
-                command.Parameters("PassWord").Value = PassWord
+            If EncryptedPassWord <> "" Then
+                command.Parameters("PassWord").Value = EncryptedPassWord
             Else
                 command.Parameters("PassWord").Value = DBNull.Value
             End If
@@ -447,7 +445,7 @@ Public Class ClsClouds
     End Function
 
     ''' <summary>
-    ''' Same rules as Update: CheckData first, then the password is encrypted in place, and the
+    ''' Same rules as Update: CheckData first, then the password is encrypted for the row, and the
     ''' result is False with ErrorMessage when an OleDbException is raised by the insert.
     ''' </summary>
     Public Function AddNew() As Boolean
@@ -456,7 +454,7 @@ Public Class ClsClouds
         End If
         Call DefaultRestore()
         Dim cr As New CommonLib.CryptoCore()
-        PassWord = cr.EncryptString(PassWord)
+        Dim EncryptedPassWord As String = cr.EncryptString(PassWord)
 
 
         OpenConnection()
@@ -528,8 +526,8 @@ Public Class ClsClouds
 
         command.Parameters.Add(New OleDbParameter("PassWord", OleDbType.VarWChar))
         command.Parameters("PassWord").Size = 50
-        If PassWord <> "" Then
-            command.Parameters("PassWord").Value = PassWord
+        If EncryptedPassWord <> "" Then
+            command.Parameters("PassWord").Value = EncryptedPassWord
         Else
             command.Parameters("PassWord").Value = DBNull.Value
         End If

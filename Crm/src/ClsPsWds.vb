@@ -184,9 +184,7 @@ Public Class ClsPsWds
         DefaultRestore()
         Try
             Dim crypt As New CryptoCore
-            ' Pswd is replaced by its encrypted form on this object and stays encrypted after the
-            ' call, so the plain text is no longer held here once Update has run.
-            Pswd = crypt.EncryptString(Pswd)
+            Dim EncryptedPswd As String = crypt.EncryptString(Pswd)
 
             OpenConnection()
             Dim SQLcmd As OleDb.OleDbCommand
@@ -233,8 +231,8 @@ Public Class ClsPsWds
             End If
             SQLcmd.Parameters.Add(New OleDb.OleDbParameter("Pswd", OleDb.OleDbType.VarWChar))
             SQLcmd.Parameters("Pswd").Size = 50
-            If Pswd <> "" Then
-                SQLcmd.Parameters("Pswd").Value = Pswd
+            If EncryptedPswd <> "" Then
+                SQLcmd.Parameters("Pswd").Value = EncryptedPswd
             Else
                 SQLcmd.Parameters("Pswd").Value = System.DBNull.Value
             End If
@@ -264,8 +262,7 @@ Public Class ClsPsWds
         End If
         DefaultRestore()
         Dim crypt As New CryptoCore
-        ' As in Update, the Pswd property holds the encrypted text from here on.
-        Pswd = crypt.EncryptString(Pswd)
+        Dim EncryptedPswd As String = crypt.EncryptString(Pswd)
 
         OpenConnection()
         Dim SQLcmd As OleDb.OleDbCommand
@@ -308,8 +305,8 @@ Public Class ClsPsWds
         End If
         SQLcmd.Parameters.Add(New OleDb.OleDbParameter("Pswd", OleDb.OleDbType.VarWChar))
         SQLcmd.Parameters("Pswd").Size = 50
-        If Pswd <> "" Then
-            SQLcmd.Parameters("Pswd").Value = Pswd
+        If EncryptedPswd <> "" Then
+            SQLcmd.Parameters("Pswd").Value = EncryptedPswd
         Else
             SQLcmd.Parameters("Pswd").Value = System.DBNull.Value
         End If

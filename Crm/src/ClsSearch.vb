@@ -220,9 +220,7 @@ Public Class ClsSearch
         Try
             '//Crypt//
             Dim TmpCrypto As New CryptoCore
-            ' The property itself now holds the encrypted text. Calling Update or AddNew again
-            ' without a new Fetch would encrypt it a second time.
-            PassWord = TmpCrypto.EncryptString(PassWord)
+            Dim EncryptedPassWord As String = TmpCrypto.EncryptString(PassWord)
 
             OpenConnection()
 
@@ -297,8 +295,8 @@ Public Class ClsSearch
             End If
             ADOCmd.Parameters.Add(New OleDb.OleDbParameter("PassWord", OleDb.OleDbType.VarWChar))
             ADOCmd.Parameters("PassWord").Size = 50
-            If PassWord <> "" Then
-                ADOCmd.Parameters("PassWord").Value = PassWord
+            If EncryptedPassWord <> "" Then
+                ADOCmd.Parameters("PassWord").Value = EncryptedPassWord
             Else
                 ADOCmd.Parameters("PassWord").Value = DBNull.Value
             End If
@@ -354,7 +352,7 @@ Public Class ClsSearch
         '//Crypt//
         Dim TmpCrypto As New CryptoCore
         ' Runs outside the Try, so a crypto failure reaches the caller.
-        PassWord = TmpCrypto.EncryptString(PassWord)
+        Dim EncryptedPassWord As String = TmpCrypto.EncryptString(PassWord)
 
         ' The connection is opened outside the Try as well, so a failure here propagates.
         OpenConnection()
@@ -410,8 +408,8 @@ Public Class ClsSearch
         End If
         ADOCmd.Parameters.Add(New OleDb.OleDbParameter("PassWord", OleDb.OleDbType.VarWChar))
         ADOCmd.Parameters("PassWord").Size = 50
-        If PassWord <> "" Then
-            ADOCmd.Parameters("PassWord").Value = PassWord
+        If EncryptedPassWord <> "" Then
+            ADOCmd.Parameters("PassWord").Value = EncryptedPassWord
         Else
             ADOCmd.Parameters("PassWord").Value = DBNull.Value
         End If

@@ -286,11 +286,7 @@ Public Class ClsUsers
         Try
 
             Dim Crypto As New CommonLib.CryptoCore
-            ' From here PassWord holds the encrypted text, and it keeps it after the call returns.
-            ' A second Update or AddNew on the same instance encrypts that text again, while Fetch
-            ' restores the plain value. The 50 character check in CheckData was made on the plain
-            ' text.
-            PassWord = Crypto.EncryptString(PassWord)
+            Dim EncryptedPassWord As String = Crypto.EncryptString(PassWord)
 
             OpenConnection()
 
@@ -402,8 +398,8 @@ Public Class ClsUsers
 
             SqlCommand.Parameters.Add(New OleDb.OleDbParameter("PassWord", OleDb.OleDbType.VarWChar))
             SqlCommand.Parameters("PassWord").Size = 50
-            If PassWord <> "" Then
-                SqlCommand.Parameters("PassWord").Value = PassWord
+            If EncryptedPassWord <> "" Then
+                SqlCommand.Parameters("PassWord").Value = EncryptedPassWord
             Else
                 SqlCommand.Parameters("PassWord").Value = System.DBNull.Value
             End If
@@ -610,7 +606,7 @@ Public Class ClsUsers
         DefaultRestore()
 
         Dim Crypto As New CommonLib.CryptoCore
-        PassWord = Crypto.EncryptString(PassWord)
+        Dim EncryptedPassWord As String = Crypto.EncryptString(PassWord)
 
         OpenConnection()
 
@@ -665,8 +661,8 @@ Public Class ClsUsers
 
         SqlCommand.Parameters.Add(New OleDb.OleDbParameter("PassWord", OleDb.OleDbType.VarWChar))
         SqlCommand.Parameters("PassWord").Size = 50
-        If PassWord <> "" Then
-            SqlCommand.Parameters("PassWord").Value = PassWord
+        If EncryptedPassWord <> "" Then
+            SqlCommand.Parameters("PassWord").Value = EncryptedPassWord
         Else
             SqlCommand.Parameters("PassWord").Value = System.DBNull.Value
         End If

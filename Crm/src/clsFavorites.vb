@@ -248,11 +248,7 @@ Public Class ClsFavorites
         DefaultRestore()
         Try
             Dim CrPt As New CommonLib.CryptoCore()
-            ' The password is encrypted in place, so after this call PassWord holds the encrypted
-            ' text, not what the caller entered. Fetch again before saving the same object a
-            ' second time, or the stored value is encrypted twice. CheckData measured the plain
-            ' text, not the encrypted length.
-            PassWord = CrPt.EncryptString(PassWord)
+            Dim EncryptedPassWord As String = CrPt.EncryptString(PassWord)
             OpenConnection()
             Dim tmpSqlString As String
             Dim TmpSqlCommand As OleDbCommand
@@ -374,8 +370,8 @@ Public Class ClsFavorites
             End If
             TmpSqlCommand.Parameters.Add(New OleDbParameter("PassWord", OleDbType.VarWChar))
             TmpSqlCommand.Parameters("PassWord").Size = 50
-            If PassWord <> "" Then
-                TmpSqlCommand.Parameters("PassWord").Value = PassWord
+            If EncryptedPassWord <> "" Then
+                TmpSqlCommand.Parameters("PassWord").Value = EncryptedPassWord
             Else
                 TmpSqlCommand.Parameters("PassWord").Value = System.DBNull.Value
             End If
@@ -474,9 +470,7 @@ Public Class ClsFavorites
         End If
         DefaultRestore()
         Dim CrPt As New CommonLib.CryptoCore()
-        ' Same rule as in Update: from here on PassWord holds the encrypted text, and the length
-        ' check above applied to the plain text.
-        PassWord = CrPt.EncryptString(PassWord)
+        Dim EncryptedPassWord As String = CrPt.EncryptString(PassWord)
         OpenConnection()
         ' The new row goes after the highest Sequence in the list. For example, existing 1, 4 and
         ' 7 give 8, and an empty list gives 1. Any Sequence set by the caller or by ImportDataView
@@ -635,8 +629,8 @@ Public Class ClsFavorites
         End If
         TmpSqlCommand.Parameters.Add(New OleDbParameter("PassWord", OleDbType.VarWChar))
         TmpSqlCommand.Parameters("PassWord").Size = 50
-        If PassWord <> "" Then
-            TmpSqlCommand.Parameters("PassWord").Value = PassWord
+        If EncryptedPassWord <> "" Then
+            TmpSqlCommand.Parameters("PassWord").Value = EncryptedPassWord
         Else
             TmpSqlCommand.Parameters("PassWord").Value = System.DBNull.Value
         End If
