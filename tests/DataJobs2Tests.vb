@@ -319,8 +319,7 @@ Public Class DataJobs2Tests
         Dim y As New ClsAccount : y.AccountName = "Forum" : y.Url = "http://forum.example" : Assert.True(y.AddNew())
         Dim ac As New ClsAccount
         Assert.Equal(2, ac.GetListAccount().Count)
-        ' The table gives the key (AccountId is left out of the Insert): the list finds the row.
-        Assert.True(ac.Fetch(ac.GetListAccount("AccountName = 'shop'")(0)("AccountId")))
+        Assert.True(ac.Fetch(x.AccountId))
         Assert.Equal("pw", ac.PassWord)
         ac.Logon = "buyer" : Assert.True(ac.Update())
         Assert.Equal("buyer", ac.GetListAccount("AccountName = 'shop'")(0)("Logon"))

@@ -234,6 +234,7 @@ Public Class ClsAccount
 
         sqlstring = "Insert Into Account ("
 
+        sqlstring += "  [AccountId],"
 
         sqlstring += "  [AccountName],"
 
@@ -247,7 +248,9 @@ Public Class ClsAccount
 
         sqlstring += "  [Hint])"
 
-        sqlstring += "Values ( @AccountName ,"
+        sqlstring += "Values ( @AccountId ,"
+
+        sqlstring += "  @AccountName ,"
 
         sqlstring += "  @Description ,"
 
@@ -264,6 +267,11 @@ Public Class ClsAccount
         TheOleDbCommand = New OleDbCommand(TheSqlstring, SqlConnection)
 
 
+        '*******************************************************************************************
+        ' The new key is written back to AccountId, so Update and Delete find the inserted row.
+        AccountId = Guid.NewGuid
+        TheOleDbCommand.Parameters.Add(New OleDbParameter("AccountId", OleDbType.Guid, 8, "AccountId"))
+        TheOleDbCommand.Parameters("AccountId").Value = AccountId
         '*******************************************************************************************
         TheOleDbCommand.Parameters.Add(New OleDbParameter("AccountName", OleDbType.VarWChar))
         TheOleDbCommand.Parameters("AccountName").Size = 50
