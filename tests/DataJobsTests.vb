@@ -300,5 +300,6 @@ Public Class DataJobsTests
         Assert.True(f.Delete())
         m.ResetList() : m.FetchFirst()
         Assert.Equal("Notepad", m.Name)
+        Assert.Equal(w.WindowProgramID, m.MixID)
     End Sub
 End Class

@@ -207,6 +207,7 @@ End Function
 Public Function Fetch(MixID As Guid) as boolean
 	Try
         Clear()
+        Me.MixID = MixID
 	    fetchMix(MixID)
         Return True
 	Catch SqlException As OleDbException
