@@ -870,9 +870,12 @@ Partial Public Class MainPage
             If FeedRoot.ColRssFeed(i).i_link = txt.Tag.ToString Then
                 FeedRoot.ColRssFeed(i).FontColor = New SolidColorBrush(Colors.Green)
                 FeedRoot.ColRssFeed(i).Read = True
+                ' busy keeps LstWebCloud_SelectionChanged from opening the item a second time.
+                busy = True
                 Me.LstWebCloud.ItemsSource = Nothing
                 Me.LstWebCloud.ItemsSource = FeedRoot.ColRssFeed
                 Me.LstWebCloud.SelectedIndex = i
+                busy = False
                 Exit For
 
             End If
@@ -1257,9 +1260,13 @@ Partial Public Class MainPage
         ' after the current selection.
         For i As Integer = 0 To FeedRoot.ColRssFeed.Count - 1
             If existinHistory(FeedRoot.ColRssFeed(i).i_link) = False Then
-                ' Setting SelectedIndex raises LstWebCloud_SelectionChanged while busy is False.
-                LstWebCloud.SelectedIndex = i
-                GotoItem(FeedRoot.ColRssFeed(i).i_link, FeedRoot.ColRssFeed(i).TargetLink)
+                ' Setting SelectedIndex raises LstWebCloud_SelectionChanged, which opens the item; an
+                ' item that is already selected raises no change and is opened here.
+                If LstWebCloud.SelectedIndex <> i Then
+                    LstWebCloud.SelectedIndex = i
+                Else
+                    GotoItem(FeedRoot.ColRssFeed(i).i_link, FeedRoot.ColRssFeed(i).TargetLink)
+                End If
                 Me.LstWebCloud.ScrollIntoView(LstWebCloud.Items(i))
                 Exit Sub
 
