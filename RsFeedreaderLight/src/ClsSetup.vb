@@ -91,6 +91,8 @@ Public Class ClsSetup
         Dim xmlR As Xml.XmlReader
         Select Case source
             Case SourceXML.EmbeddedFile
+                xmlR = Xml.XmlReader.Create(XmlFileName)
+                CurrentLocation = SourceXML.EmbeddedFile
 
             Case SourceXML.XMLString
                 ' The reader works on the given text itself, so FileName stays unset and
