@@ -36,13 +36,15 @@ Public Class GridBrowsers
         End Set
     End Property
     ''' <summary>
-    ''' Unlike New(), this overload doesn't load saved queries or set the search button.
+    ''' Loads the saved queries and sets the search button, as New() does.
     ''' </summary>
     Public Sub New(ConnectionString As String)
         ' This call is required by the designer.
         InitializeComponent()
         ' Add any initialization after the InitializeComponent() call.
         _ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
     End Sub
     Public DefaulValues As New Hashtable
     ''' <summary>

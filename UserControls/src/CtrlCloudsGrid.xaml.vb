@@ -58,6 +58,8 @@ Public Class GridClouds
         InitializeComponent()
 
         _ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
 
     End Sub
 

@@ -52,6 +52,8 @@ Public Class GridContactDetail
         InitializeComponent()
         ' Add any initialization after the InitializeComponent() call.
         Me._ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
 
     End Sub
     Private _UniqueIdentifier As String = ""

@@ -37,13 +37,15 @@ Partial Public Class GridContacts
     End Property
 
     ''' <summary>
-    ''' This overload only stores the connection string. It skips OpenQueries and the button setup
-    ''' that the parameterless constructor performs.
+    ''' This overload stores the connection string and loads the saved queries. It skips the
+    ''' statusButton setup that the parameterless constructor performs.
     ''' </summary>
     Public Sub New(ByVal ConnectionString As String)
 
         InitializeComponent()
         _ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
 
 
     End Sub

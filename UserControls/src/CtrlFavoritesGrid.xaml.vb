@@ -49,12 +49,14 @@ Partial Public Class GridFavorites
     End Property
     Dim NameSelection As Object = "Favorites Screen"
     ''' <summary>
-    ''' Unlike New(), this does not load queries or set the button state.
+    ''' Unlike New(), this does not set the Up and Down button state.
     ''' </summary>
     Sub New(ByVal ConnectionString As String)
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
         _ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
 
 
     End Sub

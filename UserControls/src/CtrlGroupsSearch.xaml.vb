@@ -49,6 +49,8 @@ Public Class GridGroups
     Public Sub New(ByVal ConnectionString As String)
         InitializeComponent()
         _ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
     End Sub
 
 

@@ -53,11 +53,13 @@ Partial Public Class GridHistory
     End Sub
     Public Property ConnectionString As String
     ''' <summary>
-    ''' This constructor does not load the saved queries; only the parameterless one does.
+    ''' This constructor stores the connection string and loads the saved queries.
     ''' </summary>
     Public Sub New(ByVal ConnectionString As String)
         InitializeComponent()
         Me._ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
     End Sub
     Private _UniqueIdentifier As String = ""
     Public Property UniqueIdentifier As String

@@ -46,6 +46,8 @@ Public Class GridMap
 
         ' Add any initialization after the InitializeComponent() call.
         _ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
     End Sub
 
     Private _UniqueIdentifier As String = ""

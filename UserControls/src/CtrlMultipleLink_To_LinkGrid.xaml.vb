@@ -62,6 +62,8 @@ Partial Public Class GridMultipleLink_To_Link
         ColActionFields = New ClsFieldsSearchActionCollection()
         InitializeComponent()
         _ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
 
     End Sub
 

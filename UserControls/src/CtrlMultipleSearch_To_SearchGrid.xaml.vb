@@ -51,8 +51,9 @@ Partial Public Class GridMultipleSearch_To_Search
 
         ' Dieser Aufruf ist für den Designer erforderlich.
         InitializeComponent()
-        ' Unlike New(), this constructor does not load the saved queries.
         _ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
         ' Fügen Sie Initialisierungen nach dem InitializeComponent()-Aufruf hinzu.
 
     End Sub

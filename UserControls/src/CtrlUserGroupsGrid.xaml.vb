@@ -56,6 +56,8 @@ Public Class GridUserGroups
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
         _ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
         ' Add any initialization after the InitializeComponent() call.
     End Sub
     Dim _UniqueIdentifier As String = ""

@@ -42,12 +42,14 @@ Public Class GridUsers
             End Property
 
   ''' <summary>
-  ''' This overload does not load the saved queries; call initCtrl to load the data.
+  ''' This overload loads the saved queries; call initCtrl to load the data.
   ''' </summary>
   Public Sub New(ByVal ConnectionString As String)
       MyBase.New()
       Me.InitializeComponent()
       Me._ConnectionString = ConnectionString
+      Me.OpenQueries()
+      Me.statusSearchButton()
   End Sub
 #End Region
 #Region " My Code "

@@ -48,6 +48,8 @@ Public Class GridWindowsProgram
         ' This call is required by the Windows Form Designer.
         InitializeComponent()
         Me._ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
         ' Add any initialization after the InitializeComponent() call.
 
     End Sub

@@ -48,6 +48,8 @@ Partial Public Class GridForbiddenWords
         MyBase.New()
         InitializeComponent()
         _ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
 
     End Sub
 

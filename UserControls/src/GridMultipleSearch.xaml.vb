@@ -72,12 +72,14 @@ Public Class GridMultipleSearch
 
 
     ''' <summary>
-    ''' Unlike the parameterless constructor, this one does not load saved queries or set the search
-    ''' button state.
+    ''' Loads the saved queries and sets the search button state, as the parameterless constructor
+    ''' does.
     ''' </summary>
     Public Sub New(ConnectionString As String)
         InitializeComponent()
         _ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
         ' Insert code required on object creation below this point.
     End Sub
 

@@ -65,6 +65,8 @@ Partial Public Class GridPsWds
 
         ' Add any initialization after the InitializeComponent() call.
         Me._ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
 
     End Sub
     Public Property UniqueIdentifier() As String

@@ -23,6 +23,8 @@ Public Class GridRssFeedRoot
         MyBase.New()
         InitializeComponent()
         _ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
     End Sub
     Public DefaulValues As New Hashtable
     Dim NameSelection = "RssFeedRoot Screen"

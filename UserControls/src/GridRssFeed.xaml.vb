@@ -88,6 +88,8 @@ Partial Public Class GridRssFeed
 
 		' Add any initialization after the InitializeComponent() call.
 		_ConnectionString = ConnectionString
+		OpenQueries()
+		statusSearchButton()
 	End Sub
 
 	''' <summary>

@@ -42,8 +42,9 @@ Partial Public Class GridConnections
     Public Sub New(ByVal ConnectionString As String)
         MyBase.New()
         InitializeComponent()
-        ' Unlike the parameterless constructor, this one does not load the saved queries.
         _ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
     End Sub
 
     Dim _UniqueIdentifier As String = ""

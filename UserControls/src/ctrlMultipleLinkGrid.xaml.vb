@@ -23,7 +23,7 @@ Partial Public Class GridMultipleLink
     Private CurrentSortDirection As String
 
     ''' <summary>
-    ''' Unlike the parameterless constructor, this one loads no saved queries.
+    ''' Unlike the parameterless constructor, this one sets no Up and Down button state.
     ''' </summary>
     Sub New(ByVal ConnectionString As String)
         ' This call is required by the designer.
@@ -31,6 +31,8 @@ Partial Public Class GridMultipleLink
         InitializeComponent()
         ' Add any initialization after the InitializeComponent() call.
         myConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
     End Sub
 
     Private Sub GridViewColumnHeader_Click(ByVal sender As Object, ByVal e As RoutedEventArgs)

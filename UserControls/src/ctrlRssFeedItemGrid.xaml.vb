@@ -67,13 +67,15 @@ Partial Public Class GridRssFeedItem
 
 
     ''' <summary>
-    ''' This constructor does not load saved queries or set the button states as the parameterless
-    ''' one does.
+    ''' This constructor loads the saved queries but does not set the Up and Down button states as the
+    ''' parameterless one does.
     ''' </summary>
     Public Sub New(ByVal ConnectionString As String)
         ' This call is required by the designer.
         InitializeComponent()
         Me._ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
     End Sub
 
     Public Property UniqueIdentifier() As String

@@ -83,9 +83,11 @@ Partial Public Class GridSearch
         ' This call is required by the designer.
         Me.InitializeComponent()
 
-        ' This only stores the connection string. initCtrl still has to be called to load
-        ' data.
+        ' This stores the connection string and loads the saved queries. initCtrl still has to
+        ' be called to load data.
         Me._ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
         ' Add any initialization after the InitializeComponent() call.
 
     End Sub

@@ -63,9 +63,10 @@ Partial Public Class GridSearchRobots
         ' This call is required by the designer.
         InitializeComponent()
 
-        ' Unlike the parameterless constructor, this one does not load saved queries or set the
-        ' button state.
+        ' Unlike the parameterless constructor, this one does not set the Up and Down button state.
         _ConnectionString = ConnectionString
+        OpenQueries()
+        statusSearchButton()
 
     End Sub
     'Mechanism Used to lock a Record
