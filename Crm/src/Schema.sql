@@ -7,7 +7,7 @@
 -- classes leave out of their Insert and read back with Max(). Contacts.Hidden and MultipleLink.Hidden are
 -- only read (GrGroupName/GetGroupName with NoHidden), so they keep their default.
 CREATE TABLE Account (
-    AccountId GUID PRIMARY KEY DEFAULT (lower(hex(randomblob(4)) || '-' || hex(randomblob(2)) || '-' || hex(randomblob(2)) || '-' || hex(randomblob(2)) || '-' || hex(randomblob(6)))),
+    AccountId GUID PRIMARY KEY,
     AccountName TEXT COLLATE NOCASE,
     Description TEXT COLLATE NOCASE,
     Logon TEXT COLLATE NOCASE,
