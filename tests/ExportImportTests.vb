@@ -81,7 +81,7 @@ Public Class ExportImportTests
     End Function
 
     ' Two records of a kind exported through one ExportBuisiness, the second export writing the file
-    ' the save dialog is answered with; a fresh database, Import: the records come back with their groups (Groups: a group's items; a bundle: its link rows and the
+    ' the save dialog is answered with; a fresh database, Import: the records come back with their groups (Groups: a group's favourites and search robots; a bundle: its link rows and the
     ' favourites they point at; a link row exported alone: that row).
     <Theory>
     <InlineData("Clouds")> <InlineData("Favorites")> <InlineData("Map")> <InlineData("RssFeed")>
@@ -94,12 +94,13 @@ Public Class ExportImportTests
         CommonLib.Dialog.Answer = file
         Dim records As String = If(kind = "Groups", "Favorites", kind.Split("_"c)(0))
         Dim rowsAlone As Boolean = kind.Contains("_")
-        Dim ids As New List(Of Guid), groups As New List(Of Guid), links As New List(Of Guid), favorites As New List(Of Guid)
+        Dim ids As New List(Of Guid), groups As New List(Of Guid), links As New List(Of Guid), favorites As New List(Of Guid), robots As New List(Of Guid)
         For i As Integer = 0 To 1
             Dim g As New ClsGroups : g.GroupName = "Group" & i : Assert.True(g.AddNew())
             groups.Add(g.GroupID)
             ids.Add(Make(records, kind & i, g.GroupID))
             If records.StartsWith("Multiple") Then favorites.Add(Make("Favorites", "Linked" & i, g.GroupID))
+            If kind = "Groups" Then robots.Add(Make("SearchRobots", "Robot" & i, g.GroupID))
             If records = "MultipleLink" Then
                 Dim l As New ClsMultipleLink_To_Link : l.MultipleLinkID = ids(i) : l.ReferenceID = favorites(i) : l.TypeLinkId = 1 : Assert.True(l.AddNew())
                 links.Add(l.MultipleToLinkID)
@@ -118,6 +119,7 @@ Public Class ExportImportTests
             Found(records, ids(i), kind & i)
             If kind <> "Search" Then Assert.True(New ClsGroups().Fetch(groups(i)))
             If favorites.Count > 0 Then Found("Favorites", favorites(i), "Linked" & i)
+            If robots.Count > 0 Then Found("SearchRobots", robots(i), "Robot" & i)
         Next
     End Sub
 

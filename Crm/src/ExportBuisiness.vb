@@ -121,6 +121,11 @@ Public Class ExportBuisiness
                For i As Integer = 0 To dt.Count - 1
                    ExportMap(dt.Item(i).Item("MapID"), False)
                Next
+               Dim sr As New ClsSearchRobots
+               dt = sr.GetListSearchRobots("Groups.GroupID = {guid {" & GroupID.ToString & "}}")
+               For i As Integer = 0 To dt.Count - 1
+                   ExportSearchRobots(dt.Item(i).Item("SearchRobotsID"), False)
+               Next
                Dim wp As New ClsWindowsProgram
                dt = wp.GetListWindowsProgram("Groups.GroupID = {guid {" & GroupID.ToString & "}}")
                For i As Integer = 0 To dt.Count - 1
