@@ -1799,9 +1799,9 @@ Public Class ClsUsers
 
         Catch
 
+        Finally
+            Closeconnection()
         End Try
-
-        Closeconnection()
 
     End Function
     Private _noNewguid As Boolean
