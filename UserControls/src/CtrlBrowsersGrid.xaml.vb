@@ -495,6 +495,12 @@ Public Class GridBrowsers
     Private Sub SaveQuery() Handles ColActionFields.HideClick
         ' If the index actually changes, this triggers CmbQueries_SelectionChanged, which
         ' reloads the list without a query.
+        ' Already at index 0 no change event comes, so the list is reloaded here.
+        If CmbQueries.SelectedIndex = 0 Then
+            Me.Browsers.ResetList()
+            Me.Browsers.DvwBrowsers.RowFilter = Me.Filter
+            BindData()
+        End If
         CmbQueries.SelectedIndex = 0
         GrdSelection.Children.Clear()
     End Sub

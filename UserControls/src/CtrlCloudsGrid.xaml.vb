@@ -598,6 +598,12 @@ Public Class GridClouds
 
         ' Setting index 0 raises CmbQueries_SelectionChanged, which reloads the full list once the
         ' control is loaded.
+        ' Already at index 0 no change event comes, so the list is reloaded here.
+        If CmbQueries.SelectedIndex = 0 Then
+            Clouds.ResetList()
+            Clouds.DvwClouds.RowFilter = Filter
+            BindData()
+        End If
         CmbQueries.SelectedIndex = 0
         GrdSelection.Children.Clear()
     End Sub

@@ -208,6 +208,8 @@ Public Class GridContactDetail
         Me._ContactDetail.DvwContactDetail.RowFilter = Filter
         Me._ContactDetail.DvwContactDetail.Sort = "Sequence"
         Me.DvwContactDetail = Me._ContactDetail.DvwContactDetail
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
     End Function
 
     Public Sub AddNewRecord()
@@ -509,6 +511,12 @@ Public Class GridContactDetail
     Private Sub SaveQuery() Handles ColActionFields.HideClick
         ' Setting index 0 runs the index-0 branch of CmbQueries_SelectionChanged once the control
         ' is loaded.
+        ' Already at index 0 no change event comes, so the list is reloaded here.
+        If Me.CmbQueries.SelectedIndex = 0 Then
+            Me.ContactDetail.ResetList()
+            Me.ContactDetail.DvwContactDetail.RowFilter = Filter
+            Me.BindData()
+        End If
         Me.CmbQueries.SelectedIndex = 0
         GrdSelection.Children.Clear()
     End Sub

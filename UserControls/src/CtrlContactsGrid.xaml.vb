@@ -578,6 +578,12 @@ Partial Public Class GridContacts
     Private Sub SaveQuery() Handles ColActionFields.HideClick
         ' This can raise CmbQueries_SelectionChanged, which resets the list when the index
         ' actually changes.
+        ' Already at index 0 no change event comes, so the list is reloaded here.
+        If CmbQueries.SelectedIndex = 0 Then
+            Contacts.ResetList()
+            Contacts.DvwContacts.RowFilter = Filter
+            BindData()
+        End If
         CmbQueries.SelectedIndex = 0
         GrdSelection.Children.Clear()
     End Sub

@@ -231,6 +231,8 @@ Partial Public Class GridFavorites
         Favorites.DvwFavorites.RowFilter = Filter
         Favorites.DvwFavorites.Sort = "Sequence"
         DvwFavorites = Favorites.DvwFavorites
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
 
     End Function
 
@@ -532,6 +534,12 @@ Partial Public Class GridFavorites
     Private Sub SaveQuery() Handles ColActionFields.HideClick
 
         ' If loaded, this also triggers CmbQueries_SelectionChanged, which reloads the full list.
+        ' Already at index 0 no change event comes, so the list is reloaded here.
+        If CmbQueries.SelectedIndex = 0 Then
+            Favorites.ResetList()
+            Favorites.DvwFavorites.RowFilter = Filter
+            BindData()
+        End If
         CmbQueries.SelectedIndex = 0
         GrdSelection.Children.Clear()
 

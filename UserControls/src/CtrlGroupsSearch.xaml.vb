@@ -487,6 +487,12 @@ Public Class GridGroups
     Private Sub SaveQuery() Handles ColActionFields.HideClick
         ' Once the control is loaded, this fires CmbQueries_SelectionChanged, which reloads the
         ' unfiltered list.
+        ' Already at index 0 no change event comes, so the list is reloaded here.
+        If CmbQueries.SelectedIndex = 0 Then
+            Me.Groups.ResetList()
+            Me.Groups.DvwGroups.RowFilter = Me.Filter
+            Me.BindData()
+        End If
         CmbQueries.SelectedIndex = 0
         Me.GrdSelection.Children.Clear()
 

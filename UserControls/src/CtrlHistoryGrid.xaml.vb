@@ -496,6 +496,12 @@ Partial Public Class GridHistory
     Private Sub SaveQuery() Handles ColActionFields.HideClick
         ' Changing the index raises CmbQueries_SelectionChanged, which reloads the unfiltered list
         ' once the control is loaded.
+        ' Already at index 0 no change event comes, so the list is reloaded here.
+        If CmbQueries.SelectedIndex = 0 Then
+            History.ResetList()
+            History.DvwHistory.RowFilter = Filter
+            BindData()
+        End If
         CmbQueries.SelectedIndex = 0
         GrdSelection.Children.Clear()
     End Sub

@@ -205,6 +205,8 @@ Public Class GridMap
         Map.DvwMap.RowFilter = Filter
         Map.DvwMap.Sort = "Sequence"
         DvwMap = Map.DvwMap
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
     End Function
 
     Public Sub AddNewRecord()
@@ -471,6 +473,12 @@ Public Class GridMap
     Private Sub SaveQuery() Handles ColActionFields.HideClick
         ' Setting index 0 fires CmbQueries_SelectionChanged, which reloads the unsearched list
         ' once the control is loaded.
+        ' Already at index 0 no change event comes, so the list is reloaded here.
+        If CmbQueries.SelectedIndex = 0 Then
+            Map.ResetList()
+            Map.DvwMap.RowFilter = Filter
+            BindData()
+        End If
         CmbQueries.SelectedIndex = 0
         GrdSelection.Children.Clear()
     End Sub

@@ -242,6 +242,8 @@ Partial Public Class GridMultipleLink_To_Link
         Me.MultipleLink_To_Link.DvwMultipleLink_To_Link.RowFilter = Filter
         Me.MultipleLink_To_Link.DvwMultipleLink_To_Link.Sort = "Sequence"
         Me.DvwMultipleLink_To_Link = MultipleLink_To_Link.DvwMultipleLink_To_Link
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
 
     End Function
 
@@ -588,6 +590,12 @@ Partial Public Class GridMultipleLink_To_Link
     Private Sub SaveQuery() Handles ColActionFields.HideClick
         ' Setting index 0 goes through CmbQueries_SelectionChanged, which reloads the full
         ' list once the control is loaded.
+        ' Already at index 0 no change event comes, so the list is reloaded here.
+        If CmbQueries.SelectedIndex = 0 Then
+            MultipleLink_To_Link.ResetList()
+            MultipleLink_To_Link.DvwMultipleLink_To_Link.RowFilter = Filter
+            BindData()
+        End If
         CmbQueries.SelectedIndex = 0
         GrdSelection.Children.Clear()
     End Sub

@@ -207,6 +207,8 @@ Partial Public Class GridMultipleSearch_To_Search
         CurrentSortField = "Sequence"
         MultipleSearch_To_Search.DvwMultipleSearch_To_Search.Sort = "Sequence"
         DvwMultipleSearch_To_Search = MultipleSearch_To_Search.DvwMultipleSearch_To_Search
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
     End Function
 
     Public Function BindDataFilter(ByVal Filter As String) As Boolean
@@ -215,6 +217,8 @@ Partial Public Class GridMultipleSearch_To_Search
         MultipleSearch_To_Search.DvwMultipleSearch_To_Search.RowFilter = Filter
         MultipleSearch_To_Search.DvwMultipleSearch_To_Search.Sort = "Sequence"
         DvwMultipleSearch_To_Search = MultipleSearch_To_Search.DvwMultipleSearch_To_Search
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
     End Function
 
     Public Sub AddNewRecord()
@@ -512,6 +516,12 @@ Partial Public Class GridMultipleSearch_To_Search
     Private Sub SaveQuery() Handles ColActionFields.HideClick
         ' Setting index 0 raises CmbQueries_SelectionChanged, which reloads the full list once the
         ' control is loaded.
+        ' Already at index 0 no change event comes, so the list is reloaded here.
+        If CmbQueries.SelectedIndex = 0 Then
+            MultipleSearch_To_Search.ResetList()
+            MultipleSearch_To_Search.DvwMultipleSearch_To_Search.RowFilter = Filter
+            BindData()
+        End If
         CmbQueries.SelectedIndex = 0
         GrdSelection.Children.Clear()
     End Sub

@@ -443,6 +443,12 @@ Public Class GridUserGroups
     Private Sub SaveQuery() Handles ColActionFields.HideClick
         ' Setting index 0 raises CmbQueries_SelectionChanged, which reloads the unqueried list
         ' once the control is loaded.
+        ' Already at index 0 no change event comes, so the list is reloaded here.
+        If Me.CmbQueries.SelectedIndex = 0 Then
+            Me.UserGroups.ResetList()
+            Me.UserGroups.DvwUserGroups.RowFilter = Filter
+            Me.BindData()
+        End If
         Me.CmbQueries.SelectedIndex = 0
         Me.GrdSelection.Children.Clear()
     End Sub

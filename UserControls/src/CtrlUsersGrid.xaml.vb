@@ -495,6 +495,12 @@ Public Class GridUsers
   Private Sub SaveQuery() Handles ColActionFields.HideClick
     ' Setting index 0 raises CmbQueries_SelectionChanged, which reloads the unsearched list once
     ' the control is loaded.
+    ' Already at index 0 no change event comes, so the list is reloaded here.
+    If Me.CmbQueries.SelectedIndex = 0 Then
+      Me.Users.ResetList()
+      Me.Users.DvwUsers.RowFilter = Me.Filter
+      Me.BindData()
+    End If
     Me.CmbQueries.SelectedIndex = 0
 
     GrdSelection.Children.Clear()

@@ -216,6 +216,8 @@ Public Class GridWindowsProgram
         WindowsProgram.DvwWindowsProgram.RowFilter = Filter
         WindowsProgram.DvwWindowsProgram.Sort = "Sequence"
         DvwWindowsProgram = WindowsProgram.DvwWindowsProgram
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
     End Function
 
     Sub AddNewRecord()
@@ -513,6 +515,12 @@ Public Class GridWindowsProgram
     End Sub
     Private Sub SaveQuery() Handles ColActionFields.HideClick
         'Hide the Underhood screen
+        ' Already at index 0 no change event comes, so the list is reloaded here.
+        If CmbQueries.SelectedIndex = 0 Then
+            WindowsProgram.ResetList()
+            WindowsProgram.DvwWindowsProgram.RowFilter = Filter
+            BindData()
+        End If
         CmbQueries.SelectedIndex = 0
         GrdSelection.Children.Clear()
     End Sub

@@ -473,6 +473,12 @@ Partial Public Class GridForbiddenWords
     Private Sub SaveQuery() Handles ColActionFields.HideClick
         ' Setting index 0 also raises CmbQueries_SelectionChanged, which reloads the full list
         ' once the control is loaded.
+        ' Already at index 0 no change event comes, so the list is reloaded here.
+        If CmbQueries.SelectedIndex = 0 Then
+            ForbiddenWords.ResetList()
+            ForbiddenWords.DvwForbiddenWords.RowFilter = Filter
+            BindData()
+        End If
         CmbQueries.SelectedIndex = 0
         GrdSelection.Children.Clear()
     End Sub

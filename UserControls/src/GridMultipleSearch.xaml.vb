@@ -591,6 +591,12 @@ Public Class GridMultipleSearch
     ''' control is loaded.
     ''' </summary>
     Private Sub SaveQuery() Handles ColActionFields.HideClick
+        ' Already at index 0 no change event comes, so the list is reloaded here.
+        If CmbQueries.SelectedIndex = 0 Then
+            MultipleSearch.ResetList()
+            MultipleSearch.DvwMultipleSearch.RowFilter = Filter
+            BindData()
+        End If
         CmbQueries.SelectedIndex = 0
         GrdSelection.Children.Clear()
         Exit Sub

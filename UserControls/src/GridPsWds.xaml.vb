@@ -472,6 +472,12 @@ Partial Public Class GridPsWds
     Private Sub SaveQuery() Handles ColActionFields.HideClick
         ' Going back to index 0 fires CmbQueries_SelectionChanged, which rebuilds the unfiltered
         ' list once the control is loaded.
+        ' Already at index 0 no change event comes, so the list is reloaded here.
+        If CmbQueries.SelectedIndex = 0 Then
+            PsWds.ResetList()
+            PsWds.DvwPsWds.RowFilter = Me.Filter
+            BindData()
+        End If
         CmbQueries.SelectedIndex = 0
         GrdSelection.Children.Clear()
     End Sub

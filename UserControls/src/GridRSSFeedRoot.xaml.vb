@@ -180,6 +180,8 @@ Public Class GridRssFeedRoot
         RssFeedRoot.DvwRssFeedRoot.Sort = "Sequence"
 
         DvwRssFeedRoot = RssFeedRoot.DvwRssFeedRoot
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
 
 
     End Function
@@ -432,6 +434,12 @@ Public Class GridRssFeedRoot
     Private Sub SaveQuery() Handles ColActionFields.HideClick
         ' Setting index 0 also raises SelectionChanged, which reloads the list without a query
         ' once the control is loaded.
+        ' Already at index 0 no change event comes, so the list is reloaded here.
+        If CmbQueries.SelectedIndex = 0 Then
+            RssFeedRoot.ResetList()
+            RssFeedRoot.DvwRssFeedRoot.RowFilter = Filter
+            BindData()
+        End If
         CmbQueries.SelectedIndex = 0
         GrdSelection.Children.Clear()
     End Sub

@@ -731,6 +731,12 @@ Partial Public Class GridRssFeed
 	Private Sub SaveQuery() Handles ColActionFields.HideClick
 		' Setting index 0 raises CmbQueries_SelectionChanged, which clears the criteria and
 		' reloads the list.
+		' Already at index 0 no change event comes, so the list is reloaded here.
+		If CmbQueries.SelectedIndex = 0 Then
+			RssFeed.ResetList()
+			RssFeed.DvwRssFeed.RowFilter = Filter
+			BindData()
+		End If
 		CmbQueries.SelectedIndex = 0
 		GrdSelection.Children.Clear()
 	End Sub

@@ -527,6 +527,12 @@ Partial Public Class GridConnections
     Private Sub SaveQuery() Handles ColActionFields.HideClick
         ' Setting index 0 fires CmbQueries_SelectionChanged, which reloads the list without the
         ' query.
+        ' Already at index 0 no change event comes, so the list is reloaded here.
+        If CmbQueries.SelectedIndex = 0 Then
+            Connections.ResetList()
+            Connections.DvwConnections.RowFilter = Filter
+            BindData()
+        End If
         CmbQueries.SelectedIndex = 0
         GrdSelection.Children.Clear()
     End Sub

@@ -209,6 +209,8 @@ Partial Public Class GridMultipleLink
         CurrentSortField = "Sequence"
         MultipleLink.DvwMultipleLink.Sort = "Sequence"
         DvwMultipleLink = MultipleLink.DvwMultipleLink
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
     End Function
     Public Function BindDataFilter(ByVal Filter As String) As Boolean
         _Filter = Filter
@@ -216,6 +218,8 @@ Partial Public Class GridMultipleLink
         MultipleLink.DvwMultipleLink.RowFilter = Filter
         MultipleLink.DvwMultipleLink.Sort = "Sequence"
         DvwMultipleLink = MultipleLink.DvwMultipleLink
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
 
     End Function
     Private _FilerValue As Integer
@@ -527,6 +531,12 @@ Partial Public Class GridMultipleLink
     Private Sub SaveQuery() Handles ColActionFields.HideClick
         ' Setting index 0 goes through CmbQueries_SelectionChanged, which clears the panel and
         ' rebinds when the control is loaded and the index actually changes.
+        ' Already at index 0 no change event comes, so the list is reloaded here.
+        If CmbQueries.SelectedIndex = 0 Then
+            MultipleLink.ResetList()
+            MultipleLink.DvwMultipleLink.RowFilter = Filter
+            BindData()
+        End If
         CmbQueries.SelectedIndex = 0
         GrdSelection.Children.Clear()
     End Sub

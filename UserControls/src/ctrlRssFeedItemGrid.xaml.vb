@@ -627,9 +627,15 @@ Partial Public Class GridRssFeedItem
 
     ''' <summary>
     ''' Setting index 0 raises CmbQueries_SelectionChanged, which reloads the list. If index 0 is
-    ''' already selected, only the panel is cleared.
+    ''' already selected, the list is reloaded here.
     ''' </summary>
     Private Sub SaveQuery() Handles ColActionFields.HideClick
+        ' Already at index 0 no change event comes, so the list is reloaded here.
+        If Me.CmbQueries.SelectedIndex = 0 Then
+            Me.RssFeedItem.ResetList()
+            Me.RssFeedItem.DvwRssFeedItem.RowFilter = Filter
+            Me.BindData()
+        End If
         Me.CmbQueries.SelectedIndex = 0
         GrdSelection.Children.Clear()
     End Sub

@@ -559,6 +559,12 @@ Partial Public Class GridSearch
     Private Sub SaveQuery() Handles ColActionFields.HideClick
         ' Once the control is loaded, changing the index to 0 raises
         ' CmbQueries_SelectionChanged, which clears the criteria and reloads the list.
+        ' Already at index 0 no change event comes, so the list is reloaded here.
+        If Me.CmbQueries.SelectedIndex = 0 Then
+            Me.Search.ResetList()
+            Me.Search.DvwSearch.RowFilter = Me.Filter
+            Me.BindData()
+        End If
         Me.CmbQueries.SelectedIndex = 0
         Me.GrdSelection.Children.Clear()
     End Sub

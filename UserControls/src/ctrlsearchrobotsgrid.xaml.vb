@@ -235,6 +235,8 @@ Partial Public Class GridSearchRobots
         SearchRobots.DvwSearchRobots.RowFilter = Filter
         SearchRobots.DvwSearchRobots.Sort = "Sequence"
         DvwSearchRobots = SearchRobots.DvwSearchRobots
+        BtnUp.IsEnabled = True
+        BtnDown.IsEnabled = True
 
     End Function
 
@@ -522,6 +524,12 @@ Partial Public Class GridSearchRobots
     Private Sub SaveQuery() Handles ColActionFields.HideClick
         ' Returning the combo to index 0 makes CmbQueries_SelectionChanged reload the list once
         ' the control is loaded.
+        ' Already at index 0 no change event comes, so the list is reloaded here.
+        If CmbQueries.SelectedIndex = 0 Then
+            SearchRobots.ResetList()
+            SearchRobots.DvwSearchRobots.RowFilter = Filter
+            BindData()
+        End If
         CmbQueries.SelectedIndex = 0
         GrdSelection.Children.Clear()
 
